@@ -1,0 +1,10 @@
+Imports System.Web.Services
+Imports System.Web.Services.Protocols
+
+Namespace CTeStatusServicoV4
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9221.0")>  _
+    Public Delegate Sub cteStatusServicoCTCompletedEventHandler(ByVal sender As Object, ByVal e As cteStatusServicoCTCompletedEventArgs)
+    
+End Namespace
