@@ -1,0 +1,19 @@
+Imports System.Configuration
+
+''' <summary>The start: opens the database, creates each worker once and runs their passes.</summary>
+Module Start
+    Sub Main()
+        Dim settings = ConfigurationManager.AppSettings
+        Dim db As New CentralDranolix.Net.Connection With {.Server = settings("Server"), .Database = settings("Database"), .uid = settings("uid"), .pwd = settings("pwd")}
+        db.Open()
+        Dim commander As New CentralDranolix.Net.Commander With {.Caminho = settings("Caminho"), .IDTerminal = CInt(settings("IDTerminal")), .Operador = CInt(settings("Operador"))}
+        Dim workers As New List(Of Object) From {
+        }
+        Do
+            For Each worker In workers
+                worker.Processa()
+            Next
+            Threading.Thread.Sleep(1000 * CInt(settings("SegundosEntrePassadas")))
+        Loop
+    End Sub
+End Module
