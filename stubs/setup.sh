@@ -17,7 +17,7 @@ STANDIN_HOSTS="mdfe.svrs.rs.gov.br mdfe-homologacao.svrs.rs.gov.br
  integra-api.nddcargo.com.br integra-api-hmg.nddcargo.com.br
  transportesbra.com.br dev.transportesbra.com.br sistema.efrete.com dev.efrete.com
  webserver.averba.com.br tms.lognex.com.br portalws.simfrete.com portaltest.simfrete.com"
-mkdir -p "$PKI" && chmod 700 "$PKI"
+mkdir -p "$PKI"
 
 # Local CA, trusted by the system and by Mono.
 if [ ! -s "$PKI/ca.crt" ]; then
@@ -84,6 +84,13 @@ if [ ! -s "$PKI/a1.pfx" ] || ! openssl pkcs12 -in "$PKI/a1.pfx" -passin "file:$P
   si_a1 a1 "$(date -u -d "-1 day" +%Y%m%d000000Z)" "$(date -u -d '+2 years' +%Y%m%d000000Z)"
 fi
 [ -s "$PKI/a1-expired.pfx" ] || si_a1 a1-expired "$(date -u -d '-2 years' +%Y%m%d000000Z)" "$(date -u -d '-1 day' +%Y%m%d000000Z)"
+# Branches without a certificate get the valid A1 the way ObterCertificado reads it (once the columns exist).
+SI_DB="${SI_DB:-veldatia}"
+if runuser -u postgres -- psql -d "$SI_DB" -tAc "SELECT 1 FROM information_schema.columns WHERE table_schema='crp0001'
+     AND lower(table_name)='filial' AND lower(column_name)='certificadobase64'" 2>/dev/null | grep -q 1; then
+  echo "UPDATE crp0001.Filial SET CertificadoBase64='$(base64 -w0 "$PKI/a1.pfx")', CertificadoSenha='$(cat "$PKI/a1.pwd")'
+        WHERE COALESCE(CertificadoBase64,'')='';" | runuser -u postgres -- psql -q -d "$SI_DB"
+fi
 
 # The stand-in: built, (re)started in the background, waited for.
 dotnet build "$SI_ROOT/stubs/StandIn/StandIn.vbproj" -nologo -v q
