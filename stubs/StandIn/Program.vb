@@ -26,10 +26,12 @@ Public Class Rota
 End Class
 
 Module Program
-    ' The one routing table; first matching entry wins. Each service adds its lines, e.g.:
-    ' New Rota("mdfe*.svrs.rs.gov.br", "/ws/MDFeStatusServico/", AddressOf Mdfe.StatusServico, "mdfeStatusServicoMDF"),
-    Public ReadOnly Rotas As New List(Of Rota)(New Rota() {
-    })
+    ' The one routing table (host pattern, path prefix, handler[, SOAPAction part]); first match wins.
+    Public ReadOnly Rotas As New List(Of Rota)
+
+    Private Sub PreencheRotas()
+        ' Each service adds its lines here, e.g.: Rotas.Add(New Rota("mdfe*.svrs.rs.gov.br", "/ws/MDFeStatusServico/", AddressOf Mdfe.StatusServico, "mdfeStatusServicoMDF"))
+    End Sub
 
     Private fContadores As New Dictionary(Of String, Long)
     Private fLog As String, fNumero As Integer
@@ -39,6 +41,7 @@ Module Program
         fLog = If(args.Length > 1, args(1), "/tmp/standin")
         Directory.CreateDirectory(fLog)
         fNumero = Directory.GetFiles(fLog, "*.txt").Length
+        PreencheRotas()
         Dim ouvinte As New HttpListener
         ' Mono hands over only requests whose Host header matches a prefix, and nginx keeps the service's
         ' host name, so the prefix takes any host (Mono then binds every address): Atende answers 403 to
@@ -95,6 +98,7 @@ Module Program
 
     ' ---- helpers for the handlers ----
 
+    ' The reply body always goes out as UTF-8.
     Public Function Responde(byStatus As Integer, byCorpo As String, Optional byTipo As String = "text/plain; charset=utf-8") As Resposta
         Return New Resposta With {.Status = byStatus, .Corpo = byCorpo, .Tipo = byTipo}
     End Function
