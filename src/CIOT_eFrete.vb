@@ -58,6 +58,29 @@ Partial Public Class CIOT_eFrete
     Public Sub IniciaProcesso()
         Dim tblQuery As New CentralDranolix.Net.Recordset
         Dim nmQuery As String = ""
+
+        ' One pass at a time: the branches that use this layout (LayoutCIOT 3), each job in turn.
+        If Not fRodando Then
+            fRodando = True
+            fControle = 0
+
+            nmQuery = "SELECT Codigo, UF, AmbienteCIOT, VersaoCIOT, Documento, Certificado, CertificadoSenha, CertificadoA3, CertificadoA3Senha"
+            nmQuery &= " FROM CRP0001.dbo.Filial AS Filial"
+            nmQuery &= " INNER JOIN UFRegiao ON Filial.UF = UFRegiao.Estado"
+            nmQuery &= " WHERE UsarCIOT = 1 AND LayoutCIOT = 3"
+            tblQuery.Open(nmQuery, dbCIOT, True, 0, 10, 0, "")
+
+            Do While Not tblQuery.EOF
+                LeCIOT(tblQuery)
+                LeCIOTViagem(tblQuery)
+                LePDF(tblQuery)
+                LeEncerrar(tblQuery)
+                LeRetificar(tblQuery)
+                tblQuery.MoveNext()
+            Loop
+
+            fRodando = False
+        End If
     End Sub
 
 #Region "CIOT"

@@ -33,7 +33,7 @@ Partial Public Class CIOT_eFrete
 
         Dim Viagens(0) As Viagem
         Dim ValoresOperacaoPrincipal As New ViagemValores
-        Dim NotaFiscalDaOperacaoPrincipal() As NotaFiscal
+        Dim NotaFiscalDaOperacaoPrincipal() As CIOT_efrete_PEF.NotaFiscal
         Dim Pagamentos_OperacaoPrincipal() As Pagamento
         Dim Tolerancia As New ToleranciaDePerdaDeMercadoria
         Dim DiferencaDeFrete As New DiferencaDeFrete
@@ -210,7 +210,7 @@ Partial Public Class CIOT_eFrete
                                 ' The array is indexed by the recordset's AbsolutePosition rather
                                 ' than by a counter. Rows are therefore expected to arrive at
                                 ' positions 0 to RecordCount - 1, matching the ReDim bounds above.
-                                NotaFiscalDaOperacaoPrincipal(tbRepres.AbsolutePosition) = New NotaFiscal
+                                NotaFiscalDaOperacaoPrincipal(tbRepres.AbsolutePosition) = New CIOT_efrete_PEF.NotaFiscal
                                 NotaFiscalDaOperacaoPrincipal(tbRepres.AbsolutePosition).Numero = tbRepres("Numero")
                                 NotaFiscalDaOperacaoPrincipal(tbRepres.AbsolutePosition).Serie = tbRepres("Serie")
                                 If IsDate(tbRepres("Data")) = True Then
@@ -251,6 +251,7 @@ Partial Public Class CIOT_eFrete
                                 NotaFiscalDaOperacaoPrincipal(tbRepres.AbsolutePosition).QuantidadeDaMercadoriaNoEmbarque = tbRepres("QuantidadeDaMercadoriaNoEmbarque")
                                 ' The loss tolerance type is mandatory per invoice: only "Nenhum",
                                 ' "Porcentagem" or "Valor Absoluto" are accepted.
+                                Tolerancia = New ToleranciaDePerdaDeMercadoria
                                 Select Case tbRepres("ToleranciaDePerdaDeMercadoriaTipo")
                                     Case "Nenhum" : Tolerancia.Tipo = TipoToleranciaDePerdaDeMercadoria.Nenhum
                                     Case "Porcentagem" : Tolerancia.Tipo = TipoToleranciaDePerdaDeMercadoria.Porcentagem
@@ -266,6 +267,8 @@ Partial Public Class CIOT_eFrete
                                 ' block for this invoice. When it is filled, the base, tolerance
                                 ' and both margin types must all map, or the transmission aborts.
                                 If Trim(tbRepres("DiferencaDeFreteTipo")) <> "" Then
+                                    DiferencaDeFrete = New DiferencaDeFrete : Tolerancia_DiferencaDeFrete = New DiferencaFreteTolerancia
+                                    MargemGanho_DiferencaDeFrete = New DiferencaFreteMargem : MargemPerda_DiferencaDeFrete = New DiferencaFreteMargem
                                     Select Case tbRepres("DiferencaDeFreteTipo")
                                         Case "Sem Diferença" : DiferencaDeFrete.Tipo = DiferencaFreteTipo.SemDiferenca
                                         Case "Somente Ultrapassado" : DiferencaDeFrete.Tipo = DiferencaFreteTipo.SomenteUltrapassado
@@ -387,7 +390,7 @@ Partial Public Class CIOT_eFrete
                             ' Bank details are attached only to bank-transfer payments. eFRETE
                             ' payments send none.
                             If tbPagamentos("TipoPagamento") = "Transferência Bancária" Then
-
+                                Informacoes_Bancarias = New InformacoesBancarias
                                 Informacoes_Bancarias.InstituicaoBancaria = tbPagamentos("InstituicaoBancaria")
                                 Informacoes_Bancarias.Agencia = tbPagamentos("Agencia")
                                 Informacoes_Bancarias.Conta = tbPagamentos("Conta")
@@ -897,8 +900,6 @@ Partial Public Class CIOT_eFrete
             Catch ex As Exception
                 Imprime("Erro ao tentar enviar CIOT. Erro: " & ex.Message, byTblCIOT("Controle"), True, True, False, 0, False, 0, False)
             End Try
-
-            TransmiteCIOT = True
 
         End If
     End Function

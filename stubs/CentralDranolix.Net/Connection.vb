@@ -14,8 +14,8 @@ Public Class Connection
     End Sub
 
     ''' <summary>Runs a statement; the one DECLARE batch runs statement by statement with its variables.</summary>
-    Public Function Execute(ByVal sql As String) As Integer
-        If Not Regex.IsMatch(sql, "^\s*DECLARE\s", RegexOptions.IgnoreCase) Then Return Run(TSql.Translate(sql))
+    Public Function Execute(ByVal sql As String, Optional ByVal parametros As IDictionary(Of String, Object) = Nothing) As Integer
+        If Not Regex.IsMatch(sql, "^\s*DECLARE\s", RegexOptions.IgnoreCase) Then Return Run(TSql.Translate(sql), parametros)
         Dim vars As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         Dim count = 0
         For Each part In TSql.SplitStatements(sql)
@@ -46,9 +46,17 @@ Public Class Connection
         End Using
     End Function
 
-    Private Function Run(ByVal sql As String) As Integer
+    Private Function Run(ByVal sql As String, Optional ByVal parametros As IDictionary(Of String, Object) = Nothing) As Integer
         Using cmd As New NpgsqlCommand(sql, Cn)
+            If parametros IsNot Nothing Then Parametriza(cmd, parametros)
             Return cmd.ExecuteNonQuery()
         End Using
     End Function
+
+    ''' <summary>The values of the @names of new SQL, handed to PostgreSQL as parameters.</summary>
+    Friend Shared Sub Parametriza(ByVal cmd As NpgsqlCommand, ByVal parametros As IDictionary(Of String, Object))
+        For Each p In parametros
+            cmd.Parameters.AddWithValue(p.Key.TrimStart("@"c), If(p.Value, DBNull.Value))
+        Next
+    End Sub
 End Class

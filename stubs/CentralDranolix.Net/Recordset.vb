@@ -61,11 +61,12 @@ Public Class Recordset
 
     Public Property State As RecordsetState
 
-    Public Sub Open(ByVal sql As String, ByVal conn As Connection, Optional ByVal b As Boolean = False, Optional ByVal i1 As Integer = 0, Optional ByVal i2 As Integer = 0, Optional ByVal i3 As Integer = 0, Optional ByVal s As String = "")
+    Public Sub Open(ByVal sql As String, ByVal conn As Connection, Optional ByVal b As Boolean = False, Optional ByVal i1 As Integer = 0, Optional ByVal i2 As Integer = 0, Optional ByVal i3 As Integer = 0, Optional ByVal s As String = "", Optional ByVal parametros As IDictionary(Of String, Object) = Nothing)
         fNames.Clear()
         fRows.Clear()
         fPosition = 0
         Using cmd As New NpgsqlCommand(TSql.Translate(sql), conn.Cn)
+            If parametros IsNot Nothing Then Connection.Parametriza(cmd, parametros)
             Using reader = cmd.ExecuteReader()
                 For i = 0 To reader.FieldCount - 1
                     If Not fNames.ContainsKey(reader.GetName(i)) Then fNames.Add(reader.GetName(i), i)
