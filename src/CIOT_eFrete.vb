@@ -64,7 +64,7 @@ Partial Public Class CIOT_eFrete
             fRodando = True
             fControle = 0
 
-            nmQuery = "SELECT Codigo, UF, AmbienteCIOT, VersaoCIOT, Documento, Certificado, CertificadoSenha, CertificadoA3, CertificadoA3Senha"
+            nmQuery = "SELECT Filial.Codigo, Filial.UF, Filial.AmbienteCIOT, Filial.VersaoCIOT, Filial.Documento, Filial.Certificado, Filial.CertificadoSenha, Filial.CertificadoA3, Filial.CertificadoA3Senha"
             nmQuery &= " FROM CRP0001.dbo.Filial AS Filial"
             nmQuery &= " INNER JOIN UFRegiao ON Filial.UF = UFRegiao.Estado"
             nmQuery &= " WHERE UsarCIOT = 1 AND LayoutCIOT = 3"

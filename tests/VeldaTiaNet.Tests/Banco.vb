@@ -5,8 +5,11 @@ Imports System.Configuration
 ''' <summary>The database and Commander the tests run the workers with, as the start makes them.
 ''' VELDATIA_DB and VELDATIA_CAMINHO override the configured database and folder.</summary>
 Public Module Banco
+    ' Copied once: under Mono, the program's My.Settings (read by every web service proxy) empties AppSettings.
+    Private ReadOnly fSettings As New Specialized.NameValueCollection(ConfigurationManager.AppSettings)
+
     Public Function Setting(ByVal key As String) As String
-        Return If(Environment.GetEnvironmentVariable("VELDATIA_" & key.ToUpper()), ConfigurationManager.AppSettings(key))
+        Return If(Environment.GetEnvironmentVariable("VELDATIA_" & key.ToUpper()), fSettings(key))
     End Function
 
     Public Function Conectar() As Connection
