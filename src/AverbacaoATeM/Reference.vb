@@ -610,6 +610,29 @@ Namespace AverbacaoATeM
             End Get
         End Property
     End Class
+    
+    '''<summary>The reply of averbaCTe and averbaNFe: the errors, or the registration with its insurer data.</summary>
+    <System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="urn:ATMWebSvr")>  _
+    Partial Public Class Retorno
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlArrayAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified),  _
+         System.Xml.Serialization.XmlArrayItemAttribute("Erro", Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, IsNullable:=false)>  _
+        Public Property Erros() As ErroProcesso()
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property Averbado() As SuccessProcesso
+    End Class
+    
+    Public Delegate Sub averbaCTeCompletedEventHandler(ByVal sender As Object, ByVal e As averbaCTeCompletedEventArgs)
+    
+    Public Delegate Sub averbaNFeCompletedEventHandler(ByVal sender As Object, ByVal e As averbaNFeCompletedEventArgs)
+    
+    Public Delegate Sub declaraMDFeCompletedEventHandler(ByVal sender As Object, ByVal e As declaraMDFeCompletedEventArgs)
+    
+    Public Delegate Sub AddBackMailCompletedEventHandler(ByVal sender As Object, ByVal e As AddBackMailCompletedEventArgs)
 End Namespace
 
 Namespace CIOT_efrete_Faturamento
