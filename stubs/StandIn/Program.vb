@@ -31,6 +31,10 @@ Module Program
 
     Private Sub PreencheRotas()
         ' Each service adds its lines here, e.g.: Rotas.Add(New Rota("mdfe*.svrs.rs.gov.br", "/ws/MDFeStatusServico/", AddressOf Mdfe.StatusServico, "mdfeStatusServicoMDF"))
+        Rotas.Add(New Rota("webserver.averba.com.br", "/", AddressOf Atem.Averba, "urn:ATMWebSvr#"))
+        Rotas.Add(New Rota("tms.lognex.com.br", "/api/v1/lognex/integrations/edi/ocorens", AddressOf Lognex.Ocoren))
+        Rotas.Add(New Rota("tms.lognex.com.br", "/api/v1/lognex/integrations/edi/doccobs", AddressOf Lognex.Doccob))
+        Rotas.Add(New Rota("portal*.simfrete.com", "/Api/Tracking", AddressOf SimFrete.Tracking))
     End Sub
 
     Private fContadores As New Dictionary(Of String, Long)
