@@ -611,7 +611,7 @@ Public Class AverbaATeM
         Dim tblTransportadoraAverbacao As New CentralDranolix.Net.Recordset
         Dim lsSQL As String
 
-        If fCommander.ValNull(byTblFilial.Fields("AverbacaoAverbaCTe"), "**") = 0 Then Exit Sub
+        If fCommander.ValNull(byTblFilial.Fields("AverbacaoAverbaNFeCargaPropria"), "**") = 0 Then Exit Sub
 
         ' Selects NF-e rows of this branch that are waiting for issue or cancellation.
         lsSQL = "SELECT Controle, ControleOrigem, Chave, Status, StatusCancelar" &
@@ -953,7 +953,7 @@ Public Class AverbaATeM
             lsXml = lsXml & "<nCT>" & tblMovimentoCTE.Fields("Numero") & "</nCT>"
             ' The date from DataColeta and the time from HoraColetaI are joined with a fixed
             ' "-03:00" offset, whatever the server's time zone.
-            lsXml = lsXml & "<dhEmi>" & Format(tblMovimentoCTE.Fields("DataColeta"), "yyyy-MM-dd") & "T" & Format(tblMovimentoCTE.Fields("HoraColetaI"), "hh:mm:ss") & "-03:00" & "</dhEmi>"
+            lsXml = lsXml & "<dhEmi>" & Format(tblMovimentoCTE.Fields("DataColeta"), "yyyy-MM-dd") & "T" & Format(tblMovimentoCTE.Fields("HoraColetaI"), "HH:mm:ss") & "-03:00" & "</dhEmi>"
             If tblMovimentoCTE.Fields("AmbienteCTE") = 1 Then
                 lsXml = lsXml & "<tpAmb>1</tpAmb>"
             Else
@@ -1010,7 +1010,7 @@ Public Class AverbaATeM
                     lsXml = lsXml & "</toma04>"
                 Else
                     ' Returns "" before </ide> is written, so no partial XML leaves the function.
-                    Imprime("Tomador não encontrado.", byControleColeta, fImprimeErroModo)
+                    Imprime("Tomador não encontrado.", fControle, fImprimeErroModo)
                     Exit Function
                 End If
             End If
@@ -1097,7 +1097,7 @@ Public Class AverbaATeM
             lsXml = lsXml & "</cteProc>"
 
         Else
-            Imprime("Problema com a busca das informações da coleta.", byControleColeta, fImprimeErroModo)
+            Imprime("Problema com a busca das informações da coleta.", fControle, fImprimeErroModo)
             Exit Function
         End If
 
@@ -1142,7 +1142,7 @@ Public Class AverbaATeM
             lsXml = lsXml & "</infCanc>"
             lsXml = lsXml & "</retCancCTe>"
         Else
-            Imprime("Problema com a busca das informações da coleta para cancelamento.", byControleColeta, fImprimeErroModo)
+            Imprime("Problema com a busca das informações da coleta para cancelamento.", fControle, fImprimeErroModo)
             Exit Function
         End If
 
