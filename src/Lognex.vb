@@ -229,7 +229,7 @@ Public Class Lognex
 
                     ' Overwritten for every CTe, so the payload carries the issuer from the NF
                     ' rows of the last CTe read.
-                    lsDoccob.cnpjEmissorNfe = Regex.Replace(TableNFe.Fields("Cnpj").ToString(), "[^a-zA-Z0-9]", "")
+                    If Not TableNFe.EOF Then lsDoccob.cnpjEmissorNfe = Regex.Replace(TableNFe.Fields("Cnpj").ToString(), "[^a-zA-Z0-9]", "")
 
                     While Not TableNFe.EOF
                         lsNFe = New NFes
