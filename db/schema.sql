@@ -81,6 +81,10 @@ ALTER TABLE geral.TransportadoraAverbacao ADD COLUMN IF NOT EXISTS ControleOrige
     ADD COLUMN IF NOT EXISTS AverbacaoProtocoloEncerrar text, ADD COLUMN IF NOT EXISTS AverbacaoDataEncerrar timestamp,
     ADD COLUMN IF NOT EXISTS DataAlt timestamp, ADD COLUMN IF NOT EXISTS OperadorAlt int;
 
+-- The GUIDs are uuid whichever section made the columns: AverbaATeM reads the row's GUID back as a Guid.
+ALTER TABLE geral.TransportadoraAverbacao ALTER COLUMN GUIDFilialAverbacao TYPE uuid USING NULLIF(GUIDFilialAverbacao::text, '')::uuid;
+ALTER TABLE crp0001.FilialAverbacao ALTER COLUMN GUID TYPE uuid USING NULLIF(GUID::text, '')::uuid;
+
 -- SeguroValorAverbado holds the reply's value with a decimal comma, as the code writes it.
 CREATE TABLE IF NOT EXISTS geral.TransportadoraAverbacaoDadosSeguro (
     Controle float8 PRIMARY KEY, ControleAverbacao float8, SeguroNumeroAverbacao text, SeguroCNPJ text, SeguroNome text,
