@@ -3,11 +3,12 @@
 set -uo pipefail
 cd "$(dirname "$0")/.."
 export LANG=pt_BR.UTF-8 TZ=America/Sao_Paulo MONO_IOMAP=all
+out=$(mktemp)
 dotnet build -v q -nologo tests/VeldaTiaNet.Tests/VeldaTiaNet.Tests.vbproj || exit 1
 mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe" \
-  tests/VeldaTiaNet.Tests/bin/Debug/net48/VeldaTiaNet.Tests.dll -noshadow -parallel none "$@" | tee /tmp/xunit.out
-total=$(grep -oP 'Total: \K\d+' /tmp/xunit.out | tail -1); failed=$(grep -oP 'Failed: \K\d+' /tmp/xunit.out | tail -1)
-errors=$(grep -oP 'Errors: \K\d+' /tmp/xunit.out | tail -1); skipped=$(grep -oP 'Skipped: \K\d+' /tmp/xunit.out | tail -1)
+  tests/VeldaTiaNet.Tests/bin/Debug/net48/VeldaTiaNet.Tests.dll -noshadow -parallel none "$@" | tee "$out"
+total=$(grep -oP 'Total: \K\d+' "$out" | tail -1); failed=$(grep -oP 'Failed: \K\d+' "$out" | tail -1)
+errors=$(grep -oP 'Errors: \K\d+' "$out" | tail -1); skipped=$(grep -oP 'Skipped: \K\d+' "$out" | tail -1)
 total=${total:-0}; failed=${failed:-0}
 echo "$(( total - failed - ${skipped:-0} )) passed, $(( failed + ${errors:-0} )) failed"
 [ "$total" -gt 0 ] && [ "$(( failed + ${errors:-0} ))" -eq 0 ]

@@ -6,7 +6,7 @@ Imports System.Configuration
 ''' VELDATIA_DB and VELDATIA_CAMINHO override the configured database and folder.</summary>
 Public Module Banco
     Public Function Setting(ByVal key As String) As String
-        Return If(Environment.GetEnvironmentVariable("VELDATIA_" & key.ToUpper()), ConfigurationManager.AppSettings(key))
+        Return If(Environment.GetEnvironmentVariable("VELDATIA_" & If(key = "Database", "DB", key.ToUpper())), ConfigurationManager.AppSettings(key))
     End Function
 
     Public Function Conectar() As Connection
