@@ -440,11 +440,11 @@ Public Class PDFCTe
                     ' PdfStamper does not go through the scaling helpers, so the position and the
                     ' 8-point size are multiplied by fPercMeiaFolha here (8 × 0.71 = 5.68 points).
                     If fMeiaFolha Then
-                        fonte = iTextSharp.text.FontFactory.GetFont(iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8 * fPercMeiaFolha, iTextSharp.text.Font.BOLD)
+                        fonte = iTextSharp.text.FontFactory.GetFont(iTextSharp.text.FontFactory.HELVETICA, 8 * fPercMeiaFolha, iTextSharp.text.Font.BOLD)
                         iTextSharp.text.pdf.ColumnText.ShowTextAligned(tStamper.GetOverContent(i), iTextSharp.text.Element.ALIGN_CENTER, New iTextSharp.text.Phrase(String.Format("{0}/{1}", i, vPdfReader.NumberOfPages), fonte), fXFolhas * fPercMeiaFolha, fYFolhas * fPercMeiaFolha, 0)
                         iTextSharp.text.pdf.ColumnText.ShowTextAligned(tStamper.GetOverContent(i), iTextSharp.text.Element.ALIGN_CENTER, New iTextSharp.text.Phrase(String.Format("{0}/{1}", i, vPdfReader.NumberOfPages), fonte), (fXFolhas + fAltura) * fPercMeiaFolha, fYFolhas * fPercMeiaFolha, 0)
                     Else
-                        fonte = iTextSharp.text.FontFactory.GetFont(iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.Font.BOLD)
+                        fonte = iTextSharp.text.FontFactory.GetFont(iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.Font.BOLD)
                         iTextSharp.text.pdf.ColumnText.ShowTextAligned(tStamper.GetOverContent(i), iTextSharp.text.Element.ALIGN_CENTER, New iTextSharp.text.Phrase(String.Format("{0}/{1}", i, vPdfReader.NumberOfPages), fonte), fXFolhas, fYFolhas, 0)
                     End If
                 Next
@@ -506,19 +506,19 @@ Public Class PDFCTe
         fY = fY - 20
         If byImprime Then
             PDFRetangulo(fX + 10, fY, 558, 10)
-            PDFTexto(fX + 12 + 279, fY + 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "DECLARO QUE RECEBI OS VOLUMES DESTE CONHECIMENTO EM PERFEITO ESTADO PELO QUE DOU POR CUMPRIDO O PRESENTE CONTRATO DE TRANSPORTE")
+            PDFTexto(fX + 12 + 279, fY + 2, iTextSharp.text.FontFactory.HELVETICA, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "DECLARO QUE RECEBI OS VOLUMES DESTE CONHECIMENTO EM PERFEITO ESTADO PELO QUE DOU POR CUMPRIDO O PRESENTE CONTRATO DE TRANSPORTE")
         End If
 
         fY -= 23
         If byImprime Then
             PDFRetangulo(fX + 10, fY, 168, 23)
-            PDFTexto(fX + 12, fY + 18, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "NOME")
+            PDFTexto(fX + 12, fY + 18, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "NOME")
         End If
 
         fY -= 23
         If byImprime Then
             PDFRetangulo(fX + 10, fY, 168, 23)
-            PDFTexto(fX + 12, fY + 18, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CPF\RG")
+            PDFTexto(fX + 12, fY + 18, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CPF\RG")
         End If
 
         fY = fY
@@ -526,28 +526,28 @@ Public Class PDFCTe
             ' The signature, date and number boxes are 46 high and share this bottom edge,
             ' spanning both 23-point rows on the left.
             PDFRetangulo(fX + 178, fY, 145, 46)
-            PDFTexto(fX + 250.5, fY + 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "ASSINATURA/CARIMBO")
+            PDFTexto(fX + 250.5, fY + 2, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "ASSINATURA/CARIMBO")
         End If
 
         fY = fY
         If byImprime Then
             PDFRetangulo(fX + 323, fY, 145, 46)
-            PDFTexto(fX + 395.5, fY + 41, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "INÍCIO DA PRESTAÇÃO - DATA/HORA")
-            PDFTexto(fX + 395.5, fY + 27, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 10, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "___/___/______   ___:___")
-            PDFTexto(fX + 395.5, fY + 18, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "TÉRMINO DA PRESTAÇÃO - DATA/HORA")
-            PDFTexto(fX + 395.5, fY + 4, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 10, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "___/___/______   ___:___")
+            PDFTexto(fX + 395.5, fY + 41, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "INÍCIO DA PRESTAÇÃO - DATA/HORA")
+            PDFTexto(fX + 395.5, fY + 27, iTextSharp.text.FontFactory.HELVETICA, 10, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "___/___/______   ___:___")
+            PDFTexto(fX + 395.5, fY + 18, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "TÉRMINO DA PRESTAÇÃO - DATA/HORA")
+            PDFTexto(fX + 395.5, fY + 4, iTextSharp.text.FontFactory.HELVETICA, 10, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "___/___/______   ___:___")
         End If
 
         fY = fY
         If byImprime Then
             PDFRetangulo(fX + 468, fY, 100, 46)
-            PDFTexto(fX + 518, fY + 39, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "CT-E")
-            PDFTexto(fX + 470, fY + 30, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "Nº DOCUMENTO")
+            PDFTexto(fX + 518, fY + 39, iTextSharp.text.FontFactory.HELVETICA, 7, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "CT-E")
+            PDFTexto(fX + 470, fY + 30, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "Nº DOCUMENTO")
             ' nCT is converted to a number so it prints with the thousands separators of the
             ' current culture.
-            PDFTexto(fX + 518, fY + 22, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, Format(CDbl(fDS.Tables("ide").Rows(0)("nCT")), "###,###,##0"))
-            PDFTexto(fX + 470, fY + 14, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "SÉRIE")
-            PDFTexto(fX + 518, fY + 6, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, fDS.Tables("ide").Rows(0)("Serie"))
+            PDFTexto(fX + 518, fY + 22, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, Format(CDbl(fDS.Tables("ide").Rows(0)("nCT")), "###,###,##0"))
+            PDFTexto(fX + 470, fY + 14, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "SÉRIE")
+            PDFTexto(fX + 518, fY + 6, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, fDS.Tables("ide").Rows(0)("Serie"))
         End If
 
         fY = fY - 5
@@ -623,7 +623,7 @@ Public Class PDFCTe
         If byImprime Then
             vLargura = 558
             PDFRetangulo(fX + 10, fY, vLargura, vAltura)
-            PDFTexto(fX + 12 + 279, fY + 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "USO EXCLUSIVO DO EMISSOR DO CT-E")
+            PDFTexto(fX + 12 + 279, fY + 2, iTextSharp.text.FontFactory.HELVETICA, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "USO EXCLUSIVO DO EMISSOR DO CT-E")
         End If
 
         'LINHA 1 - Cria a linha 2
@@ -635,10 +635,10 @@ Public Class PDFCTe
             ' the 558 points, about 345.4.
             vLargura = iTextSharp.text.Utilities.MillimetersToPoints(75)
             PDFRetangulo(fX + 10, fY, vLargura, vAltura)
-            PDFTexto(fX + 10 + (vLargura / 2), fY + vAltura - 5, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "CONTROLE DO FISCO")
+            PDFTexto(fX + 10 + (vLargura / 2), fY + vAltura - 5, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "CONTROLE DO FISCO")
             ' Groups the 44 characters after the Id's three-character prefix into 11 blocks of 4,
             ' taken from Mid positions 4 to 47.
-            PDFTexto(fX + 10 + (vLargura / 2), fY + 77, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, Mid(fDS.Tables("infCTE").Rows(0)("Id"), 4, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 8, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 12, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 16, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 20, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 24, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 28, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 32, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 36, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 40, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 44, 4))
+            PDFTexto(fX + 10 + (vLargura / 2), fY + 77, iTextSharp.text.FontFactory.HELVETICA, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, Mid(fDS.Tables("infCTE").Rows(0)("Id"), 4, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 8, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 12, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 16, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 20, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 24, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 28, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 32, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 36, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 40, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 44, 4))
 
             ' Observation text is compl/xObs followed by every ObsCont xTexto, separated by single
             ' spaces. Whatever does not fit the 64-point-high column is not drawn.
@@ -651,13 +651,13 @@ Public Class PDFCTe
             Next
             vTexto = Trim(vTexto)
 
-            PDFParagrafo(fX + 11, fY + 9, vLargura - 2, 64, 0, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, vTexto, 0.9, True)
-            PDFTexto(fX + 10 + 3, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CT-e " & fDS.Tables("ide").Rows(0)("nCT") & "-" & fDS.Tables("ide").Rows(0)("serie"))
-            PDFTexto(fX + 10 + (vLargura / 2), fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, Format(CDate(fDS.Tables("ide").Rows(0)("dhEmi")), "dd/MM/yyyy HH:mm"))
+            PDFParagrafo(fX + 11, fY + 9, vLargura - 2, 64, 0, iTextSharp.text.FontFactory.HELVETICA, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, vTexto, 0.9, True)
+            PDFTexto(fX + 10 + 3, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CT-e " & fDS.Tables("ide").Rows(0)("nCT") & "-" & fDS.Tables("ide").Rows(0)("serie"))
+            PDFTexto(fX + 10 + (vLargura / 2), fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, Format(CDate(fDS.Tables("ide").Rows(0)("dhEmi")), "dd/MM/yyyy HH:mm"))
             ' Amounts in the XML use a dot as decimal separator. The dot is swapped for a comma
             ' before CDbl, so this conversion expects a current culture whose decimal separator is
             ' a comma. Example: "1234.50" becomes 1234.5 and prints as "1.234,50".
-            PDFTexto(fX + 10 + vLargura - 3, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.NORMAL, "R$ " & Format(CDbl(Replace(fDS.Tables("vPrest").Rows(0)("vRec"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 10 + vLargura - 3, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.NORMAL, "R$ " & Format(CDbl(Replace(fDS.Tables("vPrest").Rows(0)("vRec"), ".", ",")), "###,###,##0.00"))
             ' fX moves to the receipt box for the drawing below and is restored from vX at the
             ' end.
             fX += vLargura
@@ -665,10 +665,10 @@ Public Class PDFCTe
             vLargura = 558 - vLargura
 
             PDFRetangulo(fX + 10, fY, vLargura, vAltura)
-            PDFTexto(fX + 20, fY + vAltura - 11, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "DECLARO QUE RECEBI OS VOLUMES DESTE CONHECIMENTO EM PERFEITO ESTADO PELO QUE DOU POR CUMPRIDO O")
-            PDFTexto(fX + 20, fY + vAltura - 17, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PRESENTE CONTRATO DE TRANSPORTE.")
+            PDFTexto(fX + 20, fY + vAltura - 11, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "DECLARO QUE RECEBI OS VOLUMES DESTE CONHECIMENTO EM PERFEITO ESTADO PELO QUE DOU POR CUMPRIDO O")
+            PDFTexto(fX + 20, fY + vAltura - 17, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PRESENTE CONTRATO DE TRANSPORTE.")
 
-            PDFTexto(fX + 10 + (vLargura / 2), fY + vAltura - 40, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "CHEGADA DATA: ____/____/________  HORA: ____:____")
+            PDFTexto(fX + 10 + (vLargura / 2), fY + vAltura - 40, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "CHEGADA DATA: ____/____/________  HORA: ____:____")
 
             ' Processar sets fExibirRaio when the paying party has BloquearVenda set.
             If fExibirRaio Then
@@ -676,30 +676,30 @@ Public Class PDFCTe
                 PDFImagem(fX + vLargura - I.Width + 20, fY + I.Height + 20, I, 70)
             End If
 
-            PDFTexto(fX + 20, fY + vAltura - 57, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "Remetente: " & fCommander.ValNull(fDS.Tables("rem").Rows(0)("xNome"), ""))
+            PDFTexto(fX + 20, fY + vAltura - 57, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "Remetente: " & fCommander.ValNull(fDS.Tables("rem").Rows(0)("xNome"), ""))
 
             vTexto = " "
             If fDS.Tables("dest").Rows.Count > 0 Then
                 vTexto = fDS.Tables("dest").Rows(0)("xNome")
             End If
-            PDFTexto(fX + 20, fY + vAltura - 63, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "Destinatário: " & vTexto)
+            PDFTexto(fX + 20, fY + vAltura - 63, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "Destinatário: " & vTexto)
 
             ' The payer is toma4 when present; otherwise it is the party chosen by toma3/toma (0
             ' sender, 1 shipper, 2 receiver, 3 recipient). Any other code prints no payer line.
             ' When toma4 is empty, a missing toma3 row raises on Rows(0).
             If fDS.Tables("toma4").Rows.Count > 0 Then
-                PDFParagrafo(fX + 20, fY + vAltura - 74, vLargura - 10, 20, 0, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PAGADOR: " & fCommander.ValNull(fDS.Tables("toma4").Rows(0)("xNome"), "") & " - " & fCommander.ValNull(fDS.Tables("enderToma").Rows(0)("xMun"), "") & " / " & fCommander.ValNull(fDS.Tables("enderToma").Rows(0)("UF"), ""), 0.8, False)
+                PDFParagrafo(fX + 20, fY + vAltura - 74, vLargura - 10, 20, 0, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PAGADOR: " & fCommander.ValNull(fDS.Tables("toma4").Rows(0)("xNome"), "") & " - " & fCommander.ValNull(fDS.Tables("enderToma").Rows(0)("xMun"), "") & " / " & fCommander.ValNull(fDS.Tables("enderToma").Rows(0)("UF"), ""), 0.8, False)
             Else
 
                 Select Case fCommander.ValNull(fDS.Tables("toma3").Rows(0)("toma"), "**")
                     Case 0
-                        PDFParagrafo(fX + 20, fY + vAltura - 74, vLargura - 10, 20, 0, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PAGADOR: " & fCommander.ValNull(fDS.Tables("rem").Rows(0)("xNome"), "") & " - " & fCommander.ValNull(fDS.Tables("enderReme").Rows(0)("xMun"), "") & " / " & fCommander.ValNull(fDS.Tables("enderReme").Rows(0)("UF"), ""), 0.8, False)
+                        PDFParagrafo(fX + 20, fY + vAltura - 74, vLargura - 10, 20, 0, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PAGADOR: " & fCommander.ValNull(fDS.Tables("rem").Rows(0)("xNome"), "") & " - " & fCommander.ValNull(fDS.Tables("enderReme").Rows(0)("xMun"), "") & " / " & fCommander.ValNull(fDS.Tables("enderReme").Rows(0)("UF"), ""), 0.8, False)
                     Case 1
-                        PDFParagrafo(fX + 20, fY + vAltura - 74, vLargura - 10, 20, 0, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PAGADOR: " & fCommander.ValNull(fDS.Tables("exped").Rows(0)("xNome"), "") & " - " & fCommander.ValNull(fDS.Tables("enderExped").Rows(0)("xMun"), "") & " / " & fCommander.ValNull(fDS.Tables("enderExped").Rows(0)("UF"), ""), 0.8, False)
+                        PDFParagrafo(fX + 20, fY + vAltura - 74, vLargura - 10, 20, 0, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PAGADOR: " & fCommander.ValNull(fDS.Tables("exped").Rows(0)("xNome"), "") & " - " & fCommander.ValNull(fDS.Tables("enderExped").Rows(0)("xMun"), "") & " / " & fCommander.ValNull(fDS.Tables("enderExped").Rows(0)("UF"), ""), 0.8, False)
                     Case 2
-                        PDFParagrafo(fX + 20, fY + vAltura - 74, vLargura - 10, 20, 0, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PAGADOR: " & fCommander.ValNull(fDS.Tables("receb").Rows(0)("xNome"), "") & " - " & fCommander.ValNull(fDS.Tables("enderReceb").Rows(0)("xMun"), "") & " / " & fCommander.ValNull(fDS.Tables("enderReceb").Rows(0)("UF"), ""), 0.8, False)
+                        PDFParagrafo(fX + 20, fY + vAltura - 74, vLargura - 10, 20, 0, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PAGADOR: " & fCommander.ValNull(fDS.Tables("receb").Rows(0)("xNome"), "") & " - " & fCommander.ValNull(fDS.Tables("enderReceb").Rows(0)("xMun"), "") & " / " & fCommander.ValNull(fDS.Tables("enderReceb").Rows(0)("UF"), ""), 0.8, False)
                     Case 3
-                        PDFParagrafo(fX + 20, fY + vAltura - 74, vLargura - 10, 20, 0, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PAGADOR: " & fCommander.ValNull(fDS.Tables("dest").Rows(0)("xNome"), "") & " - " & fCommander.ValNull(fDS.Tables("enderDest").Rows(0)("xMun"), "") & " / " & fCommander.ValNull(fDS.Tables("enderDest").Rows(0)("UF"), ""), 0.8, False)
+                        PDFParagrafo(fX + 20, fY + vAltura - 74, vLargura - 10, 20, 0, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PAGADOR: " & fCommander.ValNull(fDS.Tables("dest").Rows(0)("xNome"), "") & " - " & fCommander.ValNull(fDS.Tables("enderDest").Rows(0)("xMun"), "") & " / " & fCommander.ValNull(fDS.Tables("enderDest").Rows(0)("UF"), ""), 0.8, False)
                 End Select
 
             End If
@@ -709,14 +709,14 @@ Public Class PDFCTe
             PDFRetangulo(fX + 12, fY + 2, (vLargura / 2) - 4, vAltura - 75, True)
 
             PDFLinha(fX + 15, fY + 35, fX + 4 + (vLargura / 2) - 2)
-            PDFTexto(fX + 12 + ((vLargura / 2) / 2), fY + 29, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "NOME LEGÍVEL")
+            PDFTexto(fX + 12 + ((vLargura / 2) / 2), fY + 29, iTextSharp.text.FontFactory.HELVETICA, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "NOME LEGÍVEL")
 
             PDFLinha(fX + 15, fY + 10, fX + 4 + (vLargura / 2) - 2)
-            PDFTexto(fX + 12 + ((vLargura / 2) / 2), fY + 4, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "CPF/RG")
+            PDFTexto(fX + 12 + ((vLargura / 2) / 2), fY + 4, iTextSharp.text.FontFactory.HELVETICA, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "CPF/RG")
 
             PDFRetangulo(fX + 10 + (vLargura / 2), fY + 2, (vLargura / 2) - 2, vAltura - 75, True)
             PDFLinha(fX + 15 + (vLargura / 2), fY + 9, fX + 4 + (vLargura / 2) + (vLargura / 2) - 2)
-            PDFTexto(fX + 10 + (vLargura / 2) + ((vLargura / 2) / 2), fY + 4, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "ASSINATURA/CARIMBO")
+            PDFTexto(fX + 10 + (vLargura / 2) + ((vLargura / 2) / 2), fY + 4, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "ASSINATURA/CARIMBO")
 
             fX = vX
 
@@ -938,15 +938,15 @@ Public Class PDFCTe
         ' phone at 20, address at 29, name at 38.
         If vShare = 0 Then
 
-            If vTexto2 <> "" Then PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 28 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, vTexto2)
-            PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 20 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, vTexto)
-            PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 11 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, fDS.Tables("enderemit").Rows(0)("xLGR") & ", " & fDS.Tables("enderemit").Rows(0)("NRO") & " - " & fDS.Tables("enderemit").Rows(0)("xbairro"))
+            If vTexto2 <> "" Then PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 28 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, vTexto2)
+            PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 20 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, vTexto)
+            PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 11 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, fDS.Tables("enderemit").Rows(0)("xLGR") & ", " & fDS.Tables("enderemit").Rows(0)("NRO") & " - " & fDS.Tables("enderemit").Rows(0)("xbairro"))
             ' A 10-digit phone uses the mask with a 4-digit prefix; any other length uses the
             ' 5-digit one.
             If Len(fCommander.ValNull(fDS.Tables("enderemit").Rows(0)("fone"), "")) = 10 Then
-                PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, Format(CDbl(fDS.Tables("enderemit").Rows(0)("cep")), "00\.000\-000") & " - " & fDS.Tables("enderemit").Rows(0)("xmun") & " - " & fDS.Tables("enderemit").Rows(0)("UF") & " - Fone: " & Format(CDbl(fCommander.ValNull(fDS.Tables("enderemit").Rows(0)("fone"), 0)), "\(00\) 0000\-0000"))
+                PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, Format(CDbl(fDS.Tables("enderemit").Rows(0)("cep")), "00\.000\-000") & " - " & fDS.Tables("enderemit").Rows(0)("xmun") & " - " & fDS.Tables("enderemit").Rows(0)("UF") & " - Fone: " & Format(CDbl(fCommander.ValNull(fDS.Tables("enderemit").Rows(0)("fone"), 0)), "\(00\) 0000\-0000"))
             Else
-                PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, Format(CDbl(fDS.Tables("enderemit").Rows(0)("cep")), "00\.000\-000") & " - " & fDS.Tables("enderemit").Rows(0)("xmun") & " - " & fDS.Tables("enderemit").Rows(0)("UF") & " - Fone: " & Format(CDbl(fCommander.ValNull(fDS.Tables("enderemit").Rows(0)("fone"), 0)), "\(00\) 00000\-0000"))
+                PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, Format(CDbl(fDS.Tables("enderemit").Rows(0)("cep")), "00\.000\-000") & " - " & fDS.Tables("enderemit").Rows(0)("xmun") & " - " & fDS.Tables("enderemit").Rows(0)("UF") & " - Fone: " & Format(CDbl(fCommander.ValNull(fDS.Tables("enderemit").Rows(0)("fone"), 0)), "\(00\) 00000\-0000"))
             End If
 
             If vMostrarCPFCNPJFilialEmitente > 0 Then
@@ -954,12 +954,12 @@ Public Class PDFCTe
                 ' Expects a 14-digit CNPJ, e.g. "12345678000199" becomes "12.345.678/0001-99"; a
                 ' shorter value makes Substring throw.
                 vTexto = String.Format("{0}.{1}.{2}/{3}-{4}", vTexto.Substring(0, 2), vTexto.Substring(2, 3), vTexto.Substring(5, 3), vTexto.Substring(8, 4), vTexto.Substring(12, 2))
-                PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2 + EmailEmitenteNFE, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "CNPJ: " & vTexto & " - IE: " & fDS.Tables("emit").Rows(0)("IE"))
+                PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2 + EmailEmitenteNFE, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "CNPJ: " & vTexto & " - IE: " & fDS.Tables("emit").Rows(0)("IE"))
                 vTexto = ""
             End If
 
 
-            If fEmailEmitente <> "" And EmailEmitenteNFE > 1 Then PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, fEmailEmitente)
+            If fEmailEmitente <> "" And EmailEmitenteNFE > 1 Then PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, fEmailEmitente)
 
         Else
 
@@ -971,27 +971,27 @@ Public Class PDFCTe
                 vYLinhas2 = vYLinhas2 + 17 - (vMostrarCPFCNPJFilialEmitente / 2)
             End If
 
-            If vTexto2 <> "" Then PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 37 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, vTexto2)
-            PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 29 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, vTexto)
+            If vTexto2 <> "" Then PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 37 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, vTexto2)
+            PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 29 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, vTexto)
 
-            PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 20 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, fDS.Tables("enderemit").Rows(0)("xLGR") & ", " & fDS.Tables("enderemit").Rows(0)("NRO") & " - " & fDS.Tables("enderemit").Rows(0)("xbairro"))
-            PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 11 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, Format(CDbl(fDS.Tables("enderemit").Rows(0)("cep")), "00\.000\-000") & " - " & fDS.Tables("enderemit").Rows(0)("xmun") & " - " & fDS.Tables("enderemit").Rows(0)("UF"))
+            PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 20 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, fDS.Tables("enderemit").Rows(0)("xLGR") & ", " & fDS.Tables("enderemit").Rows(0)("NRO") & " - " & fDS.Tables("enderemit").Rows(0)("xbairro"))
+            PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 11 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, Format(CDbl(fDS.Tables("enderemit").Rows(0)("cep")), "00\.000\-000") & " - " & fDS.Tables("enderemit").Rows(0)("xmun") & " - " & fDS.Tables("enderemit").Rows(0)("UF"))
             ' In layout 1 the phone has its own line, so an empty phone still prints the label.
             If fCommander.ValNull(fDS.Tables("enderemit").Rows(0)("fone"), "") = "" Then
-                PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "Fone: ")
+                PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "Fone: ")
             ElseIf Len(fDS.Tables("enderemit").Rows(0)("fone")) = 10 Then
-                PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "Fone: " & Format(CDbl(fCommander.ValNull(fDS.Tables("enderemit").Rows(0)("fone"), 0)), "\(00\) 0000\-0000"))
+                PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "Fone: " & Format(CDbl(fCommander.ValNull(fDS.Tables("enderemit").Rows(0)("fone"), 0)), "\(00\) 0000\-0000"))
             Else
-                PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "Fone: " & Format(CDbl(fCommander.ValNull(fDS.Tables("enderemit").Rows(0)("fone"), 0)), "\(00\) 00000\-0000"))
+                PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2 + vMostrarCPFCNPJFilialEmitente + EmailEmitenteNFE, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "Fone: " & Format(CDbl(fCommander.ValNull(fDS.Tables("enderemit").Rows(0)("fone"), 0)), "\(00\) 00000\-0000"))
             End If
 
             If vMostrarCPFCNPJFilialEmitente > 0 Then
                 vTexto = fDS.Tables("emit").Rows(0)("CNPJ")
                 vTexto = String.Format("{0}.{1}.{2}/{3}-{4}", vTexto.Substring(0, 2), vTexto.Substring(2, 3), vTexto.Substring(5, 3), vTexto.Substring(8, 4), vTexto.Substring(12, 2))
-                PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2 + EmailEmitenteNFE, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "CNPJ: " & vTexto & " - IE: " & fDS.Tables("emit").Rows(0)("IE"))
+                PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2 + EmailEmitenteNFE, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "CNPJ: " & vTexto & " - IE: " & fDS.Tables("emit").Rows(0)("IE"))
                 vTexto = ""
             End If
-            If fEmailEmitente <> "" And EmailEmitenteNFE > 1 Then PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, fEmailEmitente)
+            If fEmailEmitente <> "" And EmailEmitenteNFE > 1 Then PDFTexto(fX + 10 + vXLogo, fY + vYLinhas2 + 2, iTextSharp.text.FontFactory.HELVETICA, vNomeFilialEmitente - 1, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, fEmailEmitente)
 
         End If
 
@@ -1006,18 +1006,18 @@ Public Class PDFCTe
         ' case-insensitively. Anything else prints ESPELHO.
         If fDS.Tables("ide").Rows(0)("tpAmb") = 1 Then
             If byStatusCancelar = 3 Or byStatusCancelar = 4 Then
-                PDFTexto(fX + 248 + (219 / 2), fY + 5, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 20, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "CANCELADO")
+                PDFTexto(fX + 248 + (219 / 2), fY + 5, iTextSharp.text.FontFactory.HELVETICA, 20, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "CANCELADO")
             Else
                 PDFImagem(fX + 248, fY - 9, fBarra, 70)
             End If
         ElseIf fDS.Tables("ide").Rows(0)("tpAmb") = 2 And fDS.Tables("dest").Rows(0)("xNOME") = "CT-E EMITIDO EM AMBIENTE DE HOMOLOGACAO - SEM VALOR FISCAL" Then
             If byStatusCancelar = 3 Or byStatusCancelar = 4 Then
-                PDFTexto(fX + 248 + (219 / 2), fY + 5, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 20, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "CANCELADO")
+                PDFTexto(fX + 248 + (219 / 2), fY + 5, iTextSharp.text.FontFactory.HELVETICA, 20, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "CANCELADO")
             Else
-                PDFTexto(fX + 248 + (219 / 2), fY + 5, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 20, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "HOMOLOGAÇÃO")
+                PDFTexto(fX + 248 + (219 / 2), fY + 5, iTextSharp.text.FontFactory.HELVETICA, 20, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "HOMOLOGAÇÃO")
             End If
         Else
-            PDFTexto(fX + 248 + (219 / 2), fY + 5, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 20, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "ESPELHO")
+            PDFTexto(fX + 248 + (219 / 2), fY + 5, iTextSharp.text.FontFactory.HELVETICA, 20, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "ESPELHO")
         End If
 
         PDFRetangulo(fX + 248, fY, 219, 24)
@@ -1031,16 +1031,16 @@ Public Class PDFCTe
         ' These boxes sit above fY, inside the 78-point issuer band, which is why they use fY + 24
         ' and fY + 49.
         PDFRetangulo(fX + 248, fY + 49, 120, 29)
-        PDFTexto(fX + 248 + 60, fY + 49 + 20, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "DACTE")
-        PDFTexto(fX + 248 + 60, fY + 49 + 12, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "Documento Auxiliar do Conhecimento")
-        PDFTexto(fX + 248 + 60, fY + 49 + 4, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "de Transporte Eletrônico")
+        PDFTexto(fX + 248 + 60, fY + 49 + 20, iTextSharp.text.FontFactory.HELVETICA, 7, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "DACTE")
+        PDFTexto(fX + 248 + 60, fY + 49 + 12, iTextSharp.text.FontFactory.HELVETICA, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "Documento Auxiliar do Conhecimento")
+        PDFTexto(fX + 248 + 60, fY + 49 + 4, iTextSharp.text.FontFactory.HELVETICA, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "de Transporte Eletrônico")
 
         PDFRetangulo(fX + 368, fY + 49, 70, 29)
-        PDFTexto(fX + 368 + 35, fY + 72, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "MODAL")
-        PDFTexto(fX + 368 + 35, fY + 72 - 14, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "RODOVIÁRIO")
+        PDFTexto(fX + 368 + 35, fY + 72, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "MODAL")
+        PDFTexto(fX + 368 + 35, fY + 72 - 14, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "RODOVIÁRIO")
 
         PDFRetangulo(fX + 438, fY + 49, 29, 29)
-        PDFTexto(fX + 438 + 2, fY + 72, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "FL")
+        PDFTexto(fX + 438 + 2, fY + 72, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "FL")
 
         ' Center of the FL box, stored so the page numbers can be stamped after the document is
         ' closed. The last Remetente call of the run sets it.
@@ -1048,29 +1048,29 @@ Public Class PDFCTe
         fXFolhas = fX + 438 + 14.5
 
         PDFRetangulo(fX + 248, fY + 24, 22, 25)
-        PDFTexto(fX + 248 + 2, fY + 49 - 6, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "MODELO")
-        PDFTexto(fX + 248 + 12, fY + 39 - 9, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, fDS.Tables("ide").Rows(0)("mod"))
+        PDFTexto(fX + 248 + 2, fY + 49 - 6, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "MODELO")
+        PDFTexto(fX + 248 + 12, fY + 39 - 9, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, fDS.Tables("ide").Rows(0)("mod"))
         PDFRetangulo(fX + 270, fY + 24, 20, 25)
-        PDFTexto(fX + 270 + 2, fY + 49 - 7, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "SÉRIE")
-        PDFTexto(fX + 270 + 11, fY + 39 - 9, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, fDS.Tables("ide").Rows(0)("serie"))
+        PDFTexto(fX + 270 + 2, fY + 49 - 7, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "SÉRIE")
+        PDFTexto(fX + 270 + 11, fY + 39 - 9, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, fDS.Tables("ide").Rows(0)("serie"))
         PDFRetangulo(fX + 290, fY + 24, 40, 25)
-        PDFTexto(fX + 290 + 2, fY + 49 - 6, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "NÚMERO")
-        PDFTexto(fX + 290 + 20, fY + 39 - 9, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, fDS.Tables("ide").Rows(0)("nCT"))
+        PDFTexto(fX + 290 + 2, fY + 49 - 6, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "NÚMERO")
+        PDFTexto(fX + 290 + 20, fY + 39 - 9, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, fDS.Tables("ide").Rows(0)("nCT"))
         PDFRetangulo(fX + 330, fY + 24, 57, 25)
-        PDFTexto(fX + 330 + 2, fY + 49 - 6, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "DATA E HORA DE EMISSÃO")
-        PDFTexto(fX + 330 + 30, fY + 39 - 5, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, Format(CDate(fDS.Tables("ide").Rows(0)("dhEmi")), "dd/MM/yyyy"))
-        PDFTexto(fX + 330 + 30, fY + 39 - 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, Format(CDate(fDS.Tables("ide").Rows(0)("dhEmi")), "HH:mm"))
+        PDFTexto(fX + 330 + 2, fY + 49 - 6, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "DATA E HORA DE EMISSÃO")
+        PDFTexto(fX + 330 + 30, fY + 39 - 5, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, Format(CDate(fDS.Tables("ide").Rows(0)("dhEmi")), "dd/MM/yyyy"))
+        PDFTexto(fX + 330 + 30, fY + 39 - 13, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, Format(CDate(fDS.Tables("ide").Rows(0)("dhEmi")), "HH:mm"))
 
         'Segundo quadro (sem parâmetro)
         fY = fY
         PDFRetangulo(fX + 387, fY + 24, 80, 25)
-        PDFTexto(fX + 387 + 2, fY + 49 - 6, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "INSC. SUFRAMA DESTINATÁRIO")
+        PDFTexto(fX + 387 + 2, fY + 49 - 6, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "INSC. SUFRAMA DESTINATÁRIO")
 
         vTexto = " "
         If fDS.Tables("dest").Rows.Count > 0 Then
             vTexto = fCommander.ValNull(fDS.Tables("dest").Rows(0)("ISUF"), "")
         End If
-        PDFTexto(fX + 387 + (80 / 2), fY + 39 - 9, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, vTexto)
+        PDFTexto(fX + 387 + (80 / 2), fY + 39 - 9, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, vTexto)
 
         'FINAL DO CANHOTO E PRIMEIRA LINHA
 
@@ -1090,8 +1090,8 @@ Public Class PDFCTe
 
         fY = fY - 18
         PDFRetangulo(fX + 10, fY, 121, 18)
-        PDFTexto(fX + 12, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "TIPO DO CT-E")
-        PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto)
+        PDFTexto(fX + 12, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "TIPO DO CT-E")
+        PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto)
 
         'Quarto quadro
         Select Case fDS.Tables("ide").Rows(0)("tpServ")
@@ -1111,13 +1111,13 @@ Public Class PDFCTe
 
         fY = fY
         PDFRetangulo(fX + 131, fY, 117, 18)
-        PDFTexto(fX + 133, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "TIPO DO SERVIÇO")
-        PDFTexto(fX + 133, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto)
+        PDFTexto(fX + 133, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "TIPO DO SERVIÇO")
+        PDFTexto(fX + 133, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto)
 
         'Quinto quadro
         fY = fY
         PDFRetangulo(fX + 248, fY, 219, 18)
-        PDFTexto(fX + 250, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CHAVE DE ACESSO")
+        PDFTexto(fX + 250, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CHAVE DE ACESSO")
 
         vTexto = " "
         If fDS.Tables("dest").Rows.Count > 0 Then
@@ -1125,7 +1125,7 @@ Public Class PDFCTe
         End If
         ' The key is hidden only for tpAmb 2 when the recipient name is not the fixed test text.
         If Not (fDS.Tables("ide").Rows(0)("tpAmb") = 2 And vTexto <> "CT-E EMITIDO EM AMBIENTE DE HOMOLOGACAO - SEM VALOR FISCAL") Then
-            PDFTexto(fX + 248 + (219 / 2), fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, Mid(fDS.Tables("infCTE").Rows(0)("Id"), 4, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 8, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 12, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 16, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 20, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 24, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 28, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 32, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 36, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 40, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 44, 4))
+            PDFTexto(fX + 248 + (219 / 2), fY + 3, iTextSharp.text.FontFactory.HELVETICA, 7, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, Mid(fDS.Tables("infCTE").Rows(0)("Id"), 4, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 8, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 12, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 16, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 20, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 24, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 28, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 32, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 36, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 40, 4) & " " & Mid(fDS.Tables("infCTE").Rows(0)("Id"), 44, 4))
         End If
 
         'FINAL DO PRIMEIRO E SEGUNDO QUADRO
@@ -1136,30 +1136,30 @@ Public Class PDFCTe
         'Primeiro quadro
         fY = fY - 18
         PDFRetangulo(fX + 10, fY, 121, 18)
-        PDFTexto(fX + 12, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "INDICADOR DO CT-E GLOBALIZADO")
+        PDFTexto(fX + 12, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "INDICADOR DO CT-E GLOBALIZADO")
         PDFRetangulo(fX + 35, fY + 2, 7, 8)
-        PDFTexto(fX + 35 + 9, fY + 2 + 1, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "SIM")
+        PDFTexto(fX + 35 + 9, fY + 2 + 1, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "SIM")
         PDFRetangulo(fX + 35 + 48, fY + 2, 7, 8)
-        PDFTexto(fX + 35 + 57, fY + 2 + 1, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "NÃO")
+        PDFTexto(fX + 35 + 57, fY + 2 + 1, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "NÃO")
 
         ' Any value other than 1, including a missing one, marks NÃO.
         If fCommander.ValNull(fDS.Tables("ide").Rows(0)("indGlobalizado"), "**") = 1 Then
-            PDFTexto(fX + 35 + 1, fY + 2 + 1, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "X")
+            PDFTexto(fX + 35 + 1, fY + 2 + 1, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "X")
         Else
-            PDFTexto(fX + 35 + 49, fY + 2 + 1, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "X")
+            PDFTexto(fX + 35 + 49, fY + 2 + 1, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "X")
         End If
 
         'Segundo quadro
         fY = fY
         PDFRetangulo(fX + 131, fY, 117, 18)
-        PDFTexto(fX + 133, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "INFORMAÇÕES DO CT-E GLOBALIZADO")
+        PDFTexto(fX + 133, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "INFORMAÇÕES DO CT-E GLOBALIZADO")
 
         'Terceiro quadro
         fY = fY
         PDFRetangulo(fX + 248, fY, 219, 18)
 
-        PDFTexto(fX + 248 + (219 / 2), fY + 10, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "Consulta de autenticidade no portal nacional do CT-e, no site da")
-        PDFTexto(fX + 248 + (219 / 2), fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "Sefaz Autorizadora, ou em http://www.cte.fazenda.gov.br/portal")
+        PDFTexto(fX + 248 + (219 / 2), fY + 10, iTextSharp.text.FontFactory.HELVETICA, 7, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "Consulta de autenticidade no portal nacional do CT-e, no site da")
+        PDFTexto(fX + 248 + (219 / 2), fY + 3, iTextSharp.text.FontFactory.HELVETICA, 7, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "Sefaz Autorizadora, ou em http://www.cte.fazenda.gov.br/portal")
 
 
         'FINAL DA SEGUNDA LINHA
@@ -1168,14 +1168,14 @@ Public Class PDFCTe
 
         fY = fY - 18
         PDFRetangulo(fX + 10, fY, 238, 18)
-        PDFTexto(fX + 12, fY + 14 - 1, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CÓDIGO FISCAL DE OPERAÇÕES E PRESTAÇÕES - NATUREZA DA OPERAÇÃO")
+        PDFTexto(fX + 12, fY + 14 - 1, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CÓDIGO FISCAL DE OPERAÇÕES E PRESTAÇÕES - NATUREZA DA OPERAÇÃO")
         ' Limited to 50 characters to stay inside the 238-point box.
-        PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Left(fCommander.ValNull(fDS.Tables("ide").Rows(0)("CFOP"), "") & " - " & fCommander.ValNull(fDS.Tables("ide").Rows(0)("natOp"), ""), 50))
+        PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Left(fCommander.ValNull(fDS.Tables("ide").Rows(0)("CFOP"), "") & " - " & fCommander.ValNull(fDS.Tables("ide").Rows(0)("natOp"), ""), 50))
         fY = fY
         PDFRetangulo(fX + 248, fY, 219, 18)
-        PDFTexto(fX + 248 + 2, fY + 14 - 1, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PROTOCOLO DE AUTORIZAÇÃO DE USO")
+        PDFTexto(fX + 248 + 2, fY + 14 - 1, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PROTOCOLO DE AUTORIZAÇÃO DE USO")
         ' Blank when no protocol row matched the key.
-        PDFTexto(fX + 248 + (219 / 2), fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, fProtocolo & "   " & fdhProtocolo)
+        PDFTexto(fX + 248 + (219 / 2), fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, fProtocolo & "   " & fdhProtocolo)
 
         'FINAL DA TERCEIRA LINHA
 
@@ -1220,14 +1220,14 @@ Public Class PDFCTe
         'Primeiro quadro
         fY = fY - 18
         PDFRetangulo(fX + 10, fY, 279, 18)
-        PDFTexto(fX + 12, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "INÍCIO DA PRESTAÇÃO")
-        PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables("ide").Rows(0)("UFIni"), "") & " - " & fCommander.ValNull(fDS.Tables("ide").Rows(0)("xMunIni"), ""))
+        PDFTexto(fX + 12, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "INÍCIO DA PRESTAÇÃO")
+        PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables("ide").Rows(0)("UFIni"), "") & " - " & fCommander.ValNull(fDS.Tables("ide").Rows(0)("xMunIni"), ""))
 
         'Segundo quadro
         fY = fY
         PDFRetangulo(fX + 289, fY, 279, 18)
-        PDFTexto(fX + 291, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "TÉRMINO DA PRESTAÇÃO")
-        PDFTexto(fX + 291, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables("ide").Rows(0)("UFFim"), "") & " - " & fCommander.ValNull(fDS.Tables("ide").Rows(0)("xMunFim"), ""))
+        PDFTexto(fX + 291, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "TÉRMINO DA PRESTAÇÃO")
+        PDFTexto(fX + 291, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables("ide").Rows(0)("UFFim"), "") & " - " & fCommander.ValNull(fDS.Tables("ide").Rows(0)("xMunFim"), ""))
 
         ' Each half box is 279 wide. fX is shifted for the right half and restored, so later
         ' sections keep the left margin.
@@ -1277,17 +1277,17 @@ Public Class PDFCTe
         'PRIMEIRO LINHA
 
         PDFRetangulo(fX + 10, fY, 279, 50)
-        PDFTexto(fX + 12, fY + 50 - 7, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, Trim(byDescricao) & ":")
+        PDFTexto(fX + 12, fY + 50 - 7, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, Trim(byDescricao) & ":")
         If byTag = "dest" Then
             vTexto = " "
             If fDS.Tables(byTag).Rows.Count > 0 Then
                 vTexto = fDS.Tables(byTag).Rows(0)("xNome")
             End If
             ' An empty recipient table prints a blank name, so the box keeps its layout.
-            PDFParagrafo(fX + 45, fY + 50 - 8, 279 - 35, 8, 0, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto, 0.9, True)
+            PDFParagrafo(fX + 45, fY + 50 - 8, 279 - 35, 8, 0, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto, 0.9, True)
         Else
             If fDS.Tables(byTag).Rows.Count > 0 Then
-                PDFParagrafo(fX + 40, fY + 50 - 8, 279 - 30, 8, 0, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTag).Rows(0)("xNome"), ""), 0.9, True)
+                PDFParagrafo(fX + 40, fY + 50 - 8, 279 - 30, 8, 0, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTag).Rows(0)("xNome"), ""), 0.9, True)
             End If
         End If
 
@@ -1301,50 +1301,50 @@ Public Class PDFCTe
             vTexto = ""
         End If
 
-        PDFTexto(fX + 12, fY + 50 - 15, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "ENDEREÇO:")
-        PDFParagrafo(fX + 40, fY + 50 - 25, 279 - 30, 16, 0, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto, 0.9, True)
+        PDFTexto(fX + 12, fY + 50 - 15, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "ENDEREÇO:")
+        PDFParagrafo(fX + 40, fY + 50 - 25, 279 - 30, 16, 0, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto, 0.9, True)
 
-        PDFTexto(fX + 12, fY + 50 - 31, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "MUNICÍPIO:")
-        If fDS.Tables(byTagEndereco).Rows.Count > 0 Then PDFTexto(fX + 40, fY + 50 - 32, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("xMun"), ""))
+        PDFTexto(fX + 12, fY + 50 - 31, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "MUNICÍPIO:")
+        If fDS.Tables(byTagEndereco).Rows.Count > 0 Then PDFTexto(fX + 40, fY + 50 - 32, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("xMun"), ""))
 
-        PDFTexto(fX + 213, fY + 50 - 31, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CEP:")
+        PDFTexto(fX + 213, fY + 50 - 31, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CEP:")
         ' CEP prints as 5 + 3 digits, e.g. 1310100 becomes "01310-100".
-        If fDS.Tables(byTagEndereco).Rows.Count > 0 Then PDFTexto(fX + 225, fY + 50 - 32, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("CEP"), "**")), "00000\-000"))
+        If fDS.Tables(byTagEndereco).Rows.Count > 0 Then PDFTexto(fX + 225, fY + 50 - 32, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("CEP"), "**")), "00000\-000"))
 
         If fDS.Tables(byTag).Rows.Count > 0 Then
 
             ' Shows the CNPJ when present, otherwise the CPF with its 11-digit mask.
             If fCommander.ValNull(fDS.Tables(byTag).Rows(0)("CNPJ"), "") <> "" Then
-                PDFTexto(fX + 12, fY + 50 - 39, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CNPJ:")
+                PDFTexto(fX + 12, fY + 50 - 39, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CNPJ:")
                 vTexto = fDS.Tables(byTag).Rows(0)("CNPJ")
                 vTexto = String.Format("{0}.{1}.{2}/{3}-{4}", vTexto.Substring(0, 2), vTexto.Substring(2, 3), vTexto.Substring(5, 3), vTexto.Substring(8, 4), vTexto.Substring(12, 2))
-                PDFTexto(fX + 40, fY + 50 - 40, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto)
+                PDFTexto(fX + 40, fY + 50 - 40, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto)
                 vTexto = ""
             Else
-                PDFTexto(fX + 12, fY + 50 - 39, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CPF:")
-                PDFTexto(fX + 40, fY + 50 - 40, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
+                PDFTexto(fX + 12, fY + 50 - 39, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CPF:")
+                PDFTexto(fX + 40, fY + 50 - 40, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
             End If
         Else
-            PDFTexto(fX + 12, fY + 50 - 39, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CNPJ/CPF:")
+            PDFTexto(fX + 12, fY + 50 - 39, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CNPJ/CPF:")
         End If
 
-        PDFTexto(fX + 190, fY + 50 - 39, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "IE:")
-        If fDS.Tables(byTag).Rows.Count > 0 Then PDFTexto(fX + 198, fY + 50 - 40, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTag).Rows(0)("IE"), ""))
+        PDFTexto(fX + 190, fY + 50 - 39, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "IE:")
+        If fDS.Tables(byTag).Rows.Count > 0 Then PDFTexto(fX + 198, fY + 50 - 40, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTag).Rows(0)("IE"), ""))
 
-        PDFTexto(fX + 12, fY + 50 - 47, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "UF:")
-        If fDS.Tables(byTagEndereco).Rows.Count > 0 Then PDFTexto(fX + 40, fY + 50 - 48, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("UF"), ""))
+        PDFTexto(fX + 12, fY + 50 - 47, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "UF:")
+        If fDS.Tables(byTagEndereco).Rows.Count > 0 Then PDFTexto(fX + 40, fY + 50 - 48, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("UF"), ""))
 
-        PDFTexto(fX + 90, fY + 50 - 47, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PAÍS:")
-        If fDS.Tables(byTagEndereco).Rows.Count > 0 Then PDFTexto(fX + 103, fY + 50 - 48, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("xPais"), ""))
+        PDFTexto(fX + 90, fY + 50 - 47, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PAÍS:")
+        If fDS.Tables(byTagEndereco).Rows.Count > 0 Then PDFTexto(fX + 103, fY + 50 - 48, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("xPais"), ""))
 
-        PDFTexto(fX + 210, fY + 50 - 47, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "FONE:")
+        PDFTexto(fX + 210, fY + 50 - 47, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "FONE:")
         If fDS.Tables(byTag).Rows.Count > 0 Then
             ' Same phone masks as in the header: 10 digits get a 4-digit prefix, any other length
             ' a 5-digit one.
             If Len(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("Fone"), "")) = 10 Then
-                PDFTexto(fX + 210 + 15, fY + 50 - 48, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("Fone"), 0)), "(00) 0000-0000"))
+                PDFTexto(fX + 210 + 15, fY + 50 - 48, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("Fone"), 0)), "(00) 0000-0000"))
             Else
-                PDFTexto(fX + 210 + 15, fY + 50 - 48, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("Fone"), 0)), "(00) 00000-0000"))
+                PDFTexto(fX + 210 + 15, fY + 50 - 48, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("Fone"), 0)), "(00) 00000-0000"))
             End If
         End If
 
@@ -1362,43 +1362,43 @@ Public Class PDFCTe
 
         fY = fY - 26
         PDFRetangulo(fX + 10, fY, 558, 26)
-        PDFTexto(fX + 12, fY + 26 - 7, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, byDescricao & ":")
+        PDFTexto(fX + 12, fY + 26 - 7, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, byDescricao & ":")
         ' The name is cut to 47 characters and the address to 110 to stay inside their columns.
-        PDFTexto(fX + 62, fY + 26 - 8, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Left(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("xNome"), ""), 47))
-        PDFTexto(fX + 291, fY + 26 - 7, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "MUNICÍPIO:")
-        PDFTexto(fX + 315, fY + 26 - 8, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("xMun"), ""))
-        PDFTexto(fX + 492, fY + 26 - 7, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CEP:")
-        PDFTexto(fX + 504, fY + 26 - 8, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("CEP"), "**")), "00000\-000"))
+        PDFTexto(fX + 62, fY + 26 - 8, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Left(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("xNome"), ""), 47))
+        PDFTexto(fX + 291, fY + 26 - 7, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "MUNICÍPIO:")
+        PDFTexto(fX + 315, fY + 26 - 8, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("xMun"), ""))
+        PDFTexto(fX + 492, fY + 26 - 7, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CEP:")
+        PDFTexto(fX + 504, fY + 26 - 8, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("CEP"), "**")), "00000\-000"))
 
         vTexto = fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("xLgr"), "") & ", " & fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("nro"), "")
         If Trim(fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("xCpl"), "")) <> "" Then vTexto = vTexto & " - " & fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("xCpl"), "")
         vTexto = vTexto & " - " & fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("xBairro"), "")
 
-        PDFTexto(fX + 12, fY + 11, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "ENDEREÇO:")
-        PDFTexto(fX + 40, fY + 10, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Left(vTexto, 110))
+        PDFTexto(fX + 12, fY + 11, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "ENDEREÇO:")
+        PDFTexto(fX + 40, fY + 10, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Left(vTexto, 110))
 
         If fCommander.ValNull(fDS.Tables(byTag).Rows(0)("CNPJ"), "") <> "" Then
-            PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CNPJ:")
+            PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CNPJ:")
             vTexto = fDS.Tables(byTag).Rows(0)("CNPJ")
             vTexto = String.Format("{0}.{1}.{2}/{3}-{4}", vTexto.Substring(0, 2), vTexto.Substring(2, 3), vTexto.Substring(5, 3), vTexto.Substring(8, 4), vTexto.Substring(12, 2))
-            PDFTexto(fX + 40, fY + 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto)
+            PDFTexto(fX + 40, fY + 2, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto)
             vTexto = ""
         Else
-            PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CPF:")
-            PDFTexto(fX + 40, fY + 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
+            PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CPF:")
+            PDFTexto(fX + 40, fY + 2, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
         End If
 
-        PDFTexto(fX + 190, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "IE:")
-        PDFTexto(fX + 190 + 8, fY + 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTag).Rows(0)("IE"), ""))
-        PDFTexto(fX + 291, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "UF:")
-        PDFTexto(fX + 291 + 9, fY + 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("UF"), ""))
-        PDFTexto(fX + 369, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PAÍS:")
-        PDFTexto(fX + 369 + 13, fY + 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("xPais"), ""))
-        PDFTexto(fX + 489, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "FONE:")
+        PDFTexto(fX + 190, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "IE:")
+        PDFTexto(fX + 190 + 8, fY + 2, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTag).Rows(0)("IE"), ""))
+        PDFTexto(fX + 291, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "UF:")
+        PDFTexto(fX + 291 + 9, fY + 2, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("UF"), ""))
+        PDFTexto(fX + 369, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PAÍS:")
+        PDFTexto(fX + 369 + 13, fY + 2, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables(byTagEndereco).Rows(0)("xPais"), ""))
+        PDFTexto(fX + 489, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "FONE:")
         If Len(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("Fone"), "")) = 10 Then
-            PDFTexto(fX + 489 + 15, fY + 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("Fone"), 0)), "(00) 0000-0000"))
+            PDFTexto(fX + 489 + 15, fY + 2, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("Fone"), 0)), "(00) 0000-0000"))
         Else
-            PDFTexto(fX + 489 + 15, fY + 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("Fone"), 0)), "(00) 00000-0000"))
+            PDFTexto(fX + 489 + 15, fY + 2, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables(byTag).Rows(0)("Fone"), 0)), "(00) 00000-0000"))
         End If
 
     End Sub
@@ -1412,18 +1412,18 @@ Public Class PDFCTe
 
         fY = fY - 18
         PDFRetangulo(fX + 10, fY, 186, 18)
-        PDFTexto(fX + 12, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PRODUTO PREDOMINANTE")
-        If fDS.Tables("infCarga").Rows.Count > 0 Then PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Left(Trim(fCommander.ValNull(fDS.Tables("infCarga").Rows(0)("proPred"), "")), 31))
+        PDFTexto(fX + 12, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PRODUTO PREDOMINANTE")
+        If fDS.Tables("infCarga").Rows.Count > 0 Then PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Left(Trim(fCommander.ValNull(fDS.Tables("infCarga").Rows(0)("proPred"), "")), 31))
         fY = fY
         PDFRetangulo(fX + 196, fY, 186, 18)
-        PDFTexto(fX + 198, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "OUTRAS CARACTERÍSTICAS DA CARGA")
-        If fDS.Tables("infCarga").Rows.Count > 0 Then PDFTexto(fX + 198, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables("infCarga").Rows(0)("xOutCat"), ""))
+        PDFTexto(fX + 198, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "OUTRAS CARACTERÍSTICAS DA CARGA")
+        If fDS.Tables("infCarga").Rows.Count > 0 Then PDFTexto(fX + 198, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables("infCarga").Rows(0)("xOutCat"), ""))
         fY = fY
         PDFRetangulo(fX + 382, fY, 186, 18)
-        PDFTexto(fX + 384, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "VALOR TOTAL DA CARGA")
+        PDFTexto(fX + 384, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "VALOR TOTAL DA CARGA")
         ' Same comma-decimal conversion as the stub value. An empty infCarga table leaves the
         ' three cargo boxes blank.
-        If fDS.Tables("infCarga").Rows.Count > 0 Then PDFTexto(fX + 382 + 184, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("infCarga").Rows(0)("vCarga"), ".", ",")), "###,###,##0.00"))
+        If fDS.Tables("infCarga").Rows.Count > 0 Then PDFTexto(fX + 382 + 184, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("infCarga").Rows(0)("vCarga"), ".", ",")), "###,###,##0.00"))
 
         Dim vPesoBrutoKG As Double = 0
         Dim vPesoBaseCalculoKG As Double = 0
@@ -1491,36 +1491,36 @@ Public Class PDFCTe
 
         fY = fY - 18
         PDFRetangulo(fX + 10, fY, 18, 18)
-        PDFTexto(fX + 14, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "QTD")
-        PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CARGA")
+        PDFTexto(fX + 14, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "QTD")
+        PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CARGA")
 
         fY = fY
         PDFRetangulo(fX + 28, fY, 108, 18)
-        PDFTexto(fX + 30, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PESO BRUTO (KG)")
+        PDFTexto(fX + 30, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PESO BRUTO (KG)")
         ' Each total prints only when above zero, so a zero sum leaves its box empty.
-        If vPesoBrutoKG > 0 Then PDFTexto(fX + 132, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(vPesoBrutoKG, "###,###,##0.00"))
+        If vPesoBrutoKG > 0 Then PDFTexto(fX + 132, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(vPesoBrutoKG, "###,###,##0.00"))
         fY = fY
         PDFRetangulo(fX + 28 + 108, fY, 108, 18)
-        PDFTexto(fX + 30 + 108, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PESO BASE CÁLCULO (KG)")
-        If vPesoBaseCalculoKG > 0 Then PDFTexto(fX + 134 + 108, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(vPesoBaseCalculoKG, "###,###,##0.00"))
+        PDFTexto(fX + 30 + 108, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PESO BASE CÁLCULO (KG)")
+        If vPesoBaseCalculoKG > 0 Then PDFTexto(fX + 134 + 108, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(vPesoBaseCalculoKG, "###,###,##0.00"))
         fY = fY
         PDFRetangulo(fX + 28 + 216, fY, 108, 18)
-        PDFTexto(fX + 30 + 216, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PESO AFERIDO (KG)")
-        If vPesoAferido > 0 Then PDFTexto(fX + 134 + 216, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(vPesoAferido, "###,###,##0.00"))
+        PDFTexto(fX + 30 + 216, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "PESO AFERIDO (KG)")
+        If vPesoAferido > 0 Then PDFTexto(fX + 134 + 216, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(vPesoAferido, "###,###,##0.00"))
 
         fY = fY
         PDFRetangulo(fX + 28 + 324, fY, 108, 18)
-        PDFTexto(fX + 30 + 324, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CUBAGEM (M³)")
-        If vPesoCubagem > 0 Then PDFTexto(fX + 134 + 324, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(vPesoCubagem, "###,###,##0.00"))
+        PDFTexto(fX + 30 + 324, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CUBAGEM (M³)")
+        If vPesoCubagem > 0 Then PDFTexto(fX + 134 + 324, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(vPesoCubagem, "###,###,##0.00"))
 
         fY = fY
         PDFRetangulo(fX + 28 + 432, fY, 108, 18)
-        PDFTexto(fX + 30 + 432, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "QUANTIDADE DE VOLUMES (UND)")
-        If vQuantidadeVolumes > 0 Then PDFTexto(fX + 134 + 432, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(vQuantidadeVolumes, "###,###,##0.00"))
+        PDFTexto(fX + 30 + 432, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "QUANTIDADE DE VOLUMES (UND)")
+        If vQuantidadeVolumes > 0 Then PDFTexto(fX + 134 + 432, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(vQuantidadeVolumes, "###,###,##0.00"))
 
         fY = fY - 9
         PDFRetangulo(fX + 10, fY, 558, 9)
-        PDFTexto(fX + 289, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "COMPONENTES DO VALOR DA PRESTAÇÃO DE SERVIÇO")
+        PDFTexto(fX + 289, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "COMPONENTES DO VALOR DA PRESTAÇÃO DE SERVIÇO")
 
         '30 DE ALTURA (POR LINHA) E DE LARGURA 292 (2 COLS) E 187.2 (3 COLS)
         'VARIÁVEL: X TAMANHO DO QUADRADO VALOR, Y TOTAL DE LINHAS
@@ -1534,12 +1534,12 @@ Public Class PDFCTe
 
         fY = fY - 38
         fYAnterior = fY
-        PDFTexto(fX + 12, fY + 30 + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "NOME")
-        PDFTexto(fX + 12 + 144.8, fY + 30 + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.NORMAL, "VALOR")
-        PDFTexto(fX + 12 + 148.8, fY + 30 + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "NOME")
-        PDFTexto(fX + 12 + 293.6, fY + 30 + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.NORMAL, "VALOR")
-        PDFTexto(fX + 12 + 297.6, fY + 30 + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "NOME")
-        PDFTexto(fX + 12 + 442.4, fY + 30 + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.NORMAL, "VALOR")
+        PDFTexto(fX + 12, fY + 30 + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "NOME")
+        PDFTexto(fX + 12 + 144.8, fY + 30 + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.NORMAL, "VALOR")
+        PDFTexto(fX + 12 + 148.8, fY + 30 + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "NOME")
+        PDFTexto(fX + 12 + 293.6, fY + 30 + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.NORMAL, "VALOR")
+        PDFTexto(fX + 12 + 297.6, fY + 30 + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "NOME")
+        PDFTexto(fX + 12 + 442.4, fY + 30 + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.NORMAL, "VALOR")
 
         Dim vColuna As Integer = 0
         Dim vLoopX As Double = 12 + fX
@@ -1559,8 +1559,8 @@ Public Class PDFCTe
                 vColuna = 0
             End If
 
-            PDFTexto(vLoopX, vLoopY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fDS.Tables("Comp").Rows(I)("xNome"))
-            PDFTexto(vLoopX2, vLoopY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("Comp").Rows(I)("vComp"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(vLoopX, vLoopY, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fDS.Tables("Comp").Rows(I)("xNome"))
+            PDFTexto(vLoopX2, vLoopY, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("Comp").Rows(I)("vComp"), ".", ",")), "###,###,##0.00"))
 
             vLoopY = vLoopY - 10
             vColuna = vColuna + 1
@@ -1586,12 +1586,12 @@ Public Class PDFCTe
         ' Total in the upper half and amount receivable in the lower half of the grid height, 19
         ' points each with up to 9 components.
         PDFRetangulo(fX + 456.4, vLoopY2 + (vYTamanho / 2), 111.6, (vYTamanho / 2))
-        PDFTexto(fX + 456.4 + 2, fY + 30 + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "VALOR TOTAL DA PRESTAÇÃO DO SERVIÇO")
-        PDFTexto(fX + 566, fY + 30 - 7, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("vPrest").Rows(0)("vTPrest"), ".", ",")), "###,###,##0.00"))
+        PDFTexto(fX + 456.4 + 2, fY + 30 + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "VALOR TOTAL DA PRESTAÇÃO DO SERVIÇO")
+        PDFTexto(fX + 566, fY + 30 - 7, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("vPrest").Rows(0)("vTPrest"), ".", ",")), "###,###,##0.00"))
 
         PDFRetangulo(fX + 456.4, vLoopY2, 111.6, (vYTamanho / 2))
-        PDFTexto(fX + 456.4 + 2, vLoopY2 + (vYTamanho / 2) - 5, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "VALOR A RECEBER")
-        PDFTexto(fX + 566, vLoopY2 + (vYTamanho / 2) - 15, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("vPrest").Rows(0)("vRec"), ".", ",")), "###,###,##0.00"))
+        PDFTexto(fX + 456.4 + 2, vLoopY2 + (vYTamanho / 2) - 5, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "VALOR A RECEBER")
+        PDFTexto(fX + 566, vLoopY2 + (vYTamanho / 2) - 15, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("vPrest").Rows(0)("vRec"), ".", ",")), "###,###,##0.00"))
 
         ' Extra grid height: 0 with up to 9 components, and 10k − 23 with k rows, e.g. 17 for 4
         ' rows.
@@ -1601,84 +1601,84 @@ Public Class PDFCTe
 
         fY = fY - 9
         PDFRetangulo(fX + 10, fY, 558, 9)
-        PDFTexto(fX + 289, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "INFORMAÇÕES RELATIVAS AO IMPOSTO")
+        PDFTexto(fX + 289, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "INFORMAÇÕES RELATIVAS AO IMPOSTO")
 
         fY = fY - 18
         PDFRetangulo(fX + 10, fY, 279, 18)
-        PDFTexto(fX + 12, fY + 14 - 1, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CLASSIFICAÇÃO TRIBUTÁRIA DO SERVIÇO")
+        PDFTexto(fX + 12, fY + 14 - 1, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CLASSIFICAÇÃO TRIBUTÁRIA DO SERVIÇO")
         PDFRetangulo(fX + 289, fY, 70, 18)
-        PDFTexto(fX + 289 + 2, fY + 14 - 1, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "BASE DE CALCULO")
+        PDFTexto(fX + 289 + 2, fY + 14 - 1, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "BASE DE CALCULO")
         PDFRetangulo(fX + 289 + 70, fY, 70, 18)
-        PDFTexto(fX + 289 + 70 + 2, fY + 14 - 1, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "ALÍQUOTA ICMS")
+        PDFTexto(fX + 289 + 70 + 2, fY + 14 - 1, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "ALÍQUOTA ICMS")
         PDFRetangulo(fX + 289 + 70 + 70, fY, 70, 18)
-        PDFTexto(fX + 289 + 70 + 70 + 2, fY + 14 - 1, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "VALOR DO ICMS")
+        PDFTexto(fX + 289 + 70 + 70 + 2, fY + 14 - 1, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "VALOR DO ICMS")
         PDFRetangulo(fX + 289 + 70 + 70 + 70, fY, 69, 18)
-        PDFTexto(fX + 289 + 70 + 70 + 70 + 2, fY + 14 - 1, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "% RED.BC.CALC.")
+        PDFTexto(fX + 289 + 70 + 70 + 70 + 2, fY + 14 - 1, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "% RED.BC.CALC.")
 
         'TRIBUTAÇÃO NORMAL ICMS
         If fDS.Tables("ICMS00").Rows.Count > 0 Then
-            PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "00 - TRIBUTAÇÃO NORMAL ICMS")
-            PDFTexto(fX + 289 + 70 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS00").Rows(0)("vBC"), ".", ",")), "###,###,##0.00"))
-            PDFTexto(fX + 289 + 70 + 70 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS00").Rows(0)("pICMS"), ".", ",")), "###,###,##0.00"))
-            PDFTexto(fX + 289 + 70 + 70 + 70 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS00").Rows(0)("vICMS"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "00 - TRIBUTAÇÃO NORMAL ICMS")
+            PDFTexto(fX + 289 + 70 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS00").Rows(0)("vBC"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 289 + 70 + 70 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS00").Rows(0)("pICMS"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 289 + 70 + 70 + 70 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS00").Rows(0)("vICMS"), ".", ",")), "###,###,##0.00"))
         End If
 
         'TRIBUTAÇÃO COM BC REDUZIDA DO ICMS
         If fDS.Tables("ICMS20").Rows.Count > 0 Then
-            PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "20 - TRIBUTAÇÃO COM BC REDUZIDA DO ICMS")
-            PDFTexto(fX + 289 + 70 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS20").Rows(0)("vBC"), ".", ",")), "###,###,##0.00"))
-            PDFTexto(fX + 289 + 70 + 70 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS20").Rows(0)("pICMS"), ".", ",")), "###,###,##0.00"))
-            PDFTexto(fX + 289 + 70 + 70 + 70 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS20").Rows(0)("vICMS"), ".", ",")), "###,###,##0.00"))
-            PDFTexto(fX + 289 + 70 + 70 + 70 + 69 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS20").Rows(0)("pRedBC"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "20 - TRIBUTAÇÃO COM BC REDUZIDA DO ICMS")
+            PDFTexto(fX + 289 + 70 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS20").Rows(0)("vBC"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 289 + 70 + 70 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS20").Rows(0)("pICMS"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 289 + 70 + 70 + 70 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS20").Rows(0)("vICMS"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 289 + 70 + 70 + 70 + 69 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS20").Rows(0)("pRedBC"), ".", ",")), "###,###,##0.00"))
         End If
 
         If fDS.Tables("ICMS45").Rows.Count > 0 Then
 
             ' CST is compared as a number, and only 40, 41 and 51 get a label.
             If fDS.Tables("ICMS45").Rows(0)("CST") = 40 Then
-                PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "40 - ICMS ISENÇÃO")
+                PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "40 - ICMS ISENÇÃO")
             End If
 
             If fDS.Tables("ICMS45").Rows(0)("CST") = 41 Then
-                PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "41 - ICMS NÃO TRIBUTADA")
+                PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "41 - ICMS NÃO TRIBUTADA")
             End If
 
             If fDS.Tables("ICMS45").Rows(0)("CST") = 51 Then
-                PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "51 - ICMS DIFERIDO")
+                PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "51 - ICMS DIFERIDO")
             End If
 
         End If
 
         'ICMS COBRADO POR SUBSITUIÇÃO TRIBUTÁRIA
         If fDS.Tables("ICMS60").Rows.Count > 0 Then
-            PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "60 - ICMS COBRADO POR SUBSITUIÇÃO TRIBUTÁRIA")
-            PDFTexto(fX + 289 + 70 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS60").Rows(0)("vBCSTRet"), ".", ",")), "###,###,##0.00"))
-            PDFTexto(fX + 289 + 70 + 70 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS60").Rows(0)("pICMSSTRet"), ".", ",")), "###,###,##0.00"))
-            PDFTexto(fX + 289 + 70 + 70 + 70 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS60").Rows(0)("vICMSSTRet"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "60 - ICMS COBRADO POR SUBSITUIÇÃO TRIBUTÁRIA")
+            PDFTexto(fX + 289 + 70 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS60").Rows(0)("vBCSTRet"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 289 + 70 + 70 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS60").Rows(0)("pICMSSTRet"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 289 + 70 + 70 + 70 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS60").Rows(0)("vICMSSTRet"), ".", ",")), "###,###,##0.00"))
         End If
 
         'ICMS OUTROS
         If fDS.Tables("ICMS90").Rows.Count > 0 Then
-            PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "90 - ICMS OUTROS")
-            PDFTexto(fX + 289 + 70 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS90").Rows(0)("vBC"), ".", ",")), "###,###,##0.00"))
-            PDFTexto(fX + 289 + 70 + 70 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS90").Rows(0)("pICMS"), ".", ",")), "###,###,##0.00"))
-            PDFTexto(fX + 289 + 70 + 70 + 70 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS90").Rows(0)("vICMS"), ".", ",")), "###,###,##0.00"))
-            PDFTexto(fX + 289 + 70 + 70 + 70 + 69 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fCommander.ValNull(fDS.Tables("ICMS90").Rows(0)("pRedBC"), "**"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "90 - ICMS OUTROS")
+            PDFTexto(fX + 289 + 70 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS90").Rows(0)("vBC"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 289 + 70 + 70 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS90").Rows(0)("pICMS"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 289 + 70 + 70 + 70 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMS90").Rows(0)("vICMS"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 289 + 70 + 70 + 70 + 69 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fCommander.ValNull(fDS.Tables("ICMS90").Rows(0)("pRedBC"), "**"), ".", ",")), "###,###,##0.00"))
         End If
 
         'ICMS Simples Nacional
         If fDS.Tables("ICMSSN").Rows.Count > 0 Then
-            PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "90 - ICMS SIMPLES NACIONAL")
+            PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "90 - ICMS SIMPLES NACIONAL")
 
         End If
 
         'ICMS OUTROS
         If fDS.Tables("ICMSOutraUF").Rows.Count > 0 Then
-            PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "90 - ICMS OUTRA UF")
-            PDFTexto(fX + 289 + 70 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMSOutraUF").Rows(0)("vBCOutraUF"), ".", ",")), "###,###,##0.00"))
-            PDFTexto(fX + 289 + 70 + 70 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMSOutraUF").Rows(0)("pICMSOutraUF"), ".", ",")), "###,###,##0.00"))
-            PDFTexto(fX + 289 + 70 + 70 + 70 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMSOutraUF").Rows(0)("vICMSOutraUF"), ".", ",")), "###,###,##0.00"))
-            PDFTexto(fX + 289 + 70 + 70 + 70 + 69 - 2, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fCommander.ValNull(fDS.Tables("ICMSOutraUF").Rows(0)("pRedBCOutraUF"), "**"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "90 - ICMS OUTRA UF")
+            PDFTexto(fX + 289 + 70 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMSOutraUF").Rows(0)("vBCOutraUF"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 289 + 70 + 70 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMSOutraUF").Rows(0)("pICMSOutraUF"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 289 + 70 + 70 + 70 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("ICMSOutraUF").Rows(0)("vICMSOutraUF"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 289 + 70 + 70 + 70 + 69 - 2, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fCommander.ValNull(fDS.Tables("ICMSOutraUF").Rows(0)("pRedBCOutraUF"), "**"), ".", ",")), "###,###,##0.00"))
         End If
 
     End Sub
@@ -1691,25 +1691,25 @@ Public Class PDFCTe
         fY = fY - 9
         PDFRetangulo(fX + 10, fY, 558, 9)
         If fDS.Tables("ide").Rows(0)("tpCTe") = 0 Then
-            PDFTexto(fX + 289, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "DOCUMENTOS ORIGINÁRIOS")
+            PDFTexto(fX + 289, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "DOCUMENTOS ORIGINÁRIOS")
 
         Else
-            PDFTexto(fX + 289, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "DETALHAMENTO DO CT-E COMPLEMENTADO")
+            PDFTexto(fX + 289, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "DETALHAMENTO DO CT-E COMPLEMENTADO")
         End If
         fYAnterior = fY
 
         fY = fY - 8
         If fDS.Tables("ide").Rows(0)("tpCTe") = 0 Then
-            PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "TP DOC.")
-            PDFTexto(fX + 65, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CNPJ/CPF EMITENTE")
-            PDFTexto(fX + 145, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "SÉRIE/Nº DOCUMENTO")
+            PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "TP DOC.")
+            PDFTexto(fX + 65, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CNPJ/CPF EMITENTE")
+            PDFTexto(fX + 145, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "SÉRIE/Nº DOCUMENTO")
 
-            PDFTexto(fX + 12 + 279, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "TP DOC.")
-            PDFTexto(fX + 65 + 279, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CNPJ/CPF EMITENTE")
-            PDFTexto(fX + 145 + 279, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "SÉRIE/Nº DOCUMENTO")
+            PDFTexto(fX + 12 + 279, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "TP DOC.")
+            PDFTexto(fX + 65 + 279, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CNPJ/CPF EMITENTE")
+            PDFTexto(fX + 145 + 279, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "SÉRIE/Nº DOCUMENTO")
         Else
-            PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CHAVE DO CT-E COMPLEMENTADO")
-            PDFTexto(fX + 501, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "VALOR COMPLEMENTADO")
+            PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CHAVE DO CT-E COMPLEMENTADO")
+            PDFTexto(fX + 501, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "VALOR COMPLEMENTADO")
         End If
 
         Dim vCNPJ As String
@@ -1720,7 +1720,7 @@ Public Class PDFCTe
 
                 If (fQuantidadeDocumentosImpressos + 1) Mod 2 <> 0 Then
                     If fTamanhoDocumento < (fYAnterior - fY) + 9 And fpaginas = 1 Then
-                        PDFTexto(fX + 566, fY + 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
+                        PDFTexto(fX + 566, fY + 2, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
                         Exit For
                     Else
                         fY = fY - 9
@@ -1731,16 +1731,16 @@ Public Class PDFCTe
 
                 fQuantidadeDocumentosImpressos = fQuantidadeDocumentosImpressos + 1
 
-                PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "NF")
+                PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "NF")
                 If fCommander.ValNull(fDS.Tables("rem").Rows(0)("CNPJ"), "") <> "" Then
                     vCNPJ = fDS.Tables("rem").Rows(0)("CNPJ")
                     vCNPJ = String.Format("{0}.{1}.{2}/{3}-{4}", vCNPJ.Substring(0, 2), vCNPJ.Substring(2, 3), vCNPJ.Substring(5, 3), vCNPJ.Substring(8, 4), vCNPJ.Substring(12, 2))
-                    PDFTexto(fX + 65, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vCNPJ)
+                    PDFTexto(fX + 65, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vCNPJ)
                     vCNPJ = ""
                 Else
-                    PDFTexto(fX + 65, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables("rem").Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
+                    PDFTexto(fX + 65, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables("rem").Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
                 End If
-                PDFTexto(fX + 145, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fDS.Tables("infNF").Rows(I)("serie") & "/" & fDS.Tables("infNF").Rows(I)("nDoc"))
+                PDFTexto(fX + 145, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fDS.Tables("infNF").Rows(I)("serie") & "/" & fDS.Tables("infNF").Rows(I)("nDoc"))
 
                 If fQuantidadeDocumentosImpressos Mod 2 = 0 Then
                     fX -= 279
@@ -1756,7 +1756,7 @@ Public Class PDFCTe
 
                 If (fQuantidadeDocumentosImpressos + 1) Mod 2 <> 0 Then
                     If fTamanhoDocumento < (fYAnterior - fY) + 9 And fpaginas = 1 Then
-                        PDFTexto(fX + 566, fY + 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
+                        PDFTexto(fX + 566, fY + 2, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
                         Exit For
                     Else
                         fY = fY - 9
@@ -1767,16 +1767,16 @@ Public Class PDFCTe
 
                 fQuantidadeDocumentosImpressos = fQuantidadeDocumentosImpressos + 1
 
-                PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "NF-E")
+                PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "NF-E")
                 If fCommander.ValNull(fDS.Tables("rem").Rows(0)("CNPJ"), "") <> "" Then
                     vCNPJ = fDS.Tables("rem").Rows(0)("CNPJ")
                     vCNPJ = String.Format("{0}.{1}.{2}/{3}-{4}", vCNPJ.Substring(0, 2), vCNPJ.Substring(2, 3), vCNPJ.Substring(5, 3), vCNPJ.Substring(8, 4), vCNPJ.Substring(12, 2))
-                    PDFTexto(fX + 65, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vCNPJ)
+                    PDFTexto(fX + 65, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vCNPJ)
                     vCNPJ = ""
                 Else
-                    PDFTexto(fX + 65, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables("rem").Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
+                    PDFTexto(fX + 65, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables("rem").Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
                 End If
-                PDFTexto(fX + 145, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, CInt(Mid(fDS.Tables("infNFe").Rows(I)("chave"), 23, 3)) & "/" & CInt(Mid(fDS.Tables("infNFe").Rows(I)("chave"), 26, 9)))
+                PDFTexto(fX + 145, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, CInt(Mid(fDS.Tables("infNFe").Rows(I)("chave"), 23, 3)) & "/" & CInt(Mid(fDS.Tables("infNFe").Rows(I)("chave"), 26, 9)))
 
                 If fQuantidadeDocumentosImpressos Mod 2 = 0 Then
                     fX -= 279
@@ -1793,7 +1793,7 @@ Public Class PDFCTe
 
                 If (fQuantidadeDocumentosImpressos + 1) Mod 2 <> 0 Then
                     If fTamanhoDocumento < (fYAnterior - fY) + 9 And fpaginas = 1 Then
-                        PDFTexto(fX + 566, fY + 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
+                        PDFTexto(fX + 566, fY + 2, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
                         Exit For
                     Else
                         fY = fY - 9
@@ -1818,17 +1818,17 @@ Public Class PDFCTe
                         vTexto = "OUTROS"
                 End Select
 
-                PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto)
+                PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto)
                 If fCommander.ValNull(fDS.Tables("rem").Rows(0)("CNPJ"), "") <> "" Then
                     vCNPJ = fDS.Tables("rem").Rows(0)("CNPJ")
                     vCNPJ = String.Format("{0}.{1}.{2}/{3}-{4}", vCNPJ.Substring(0, 2), vCNPJ.Substring(2, 3), vCNPJ.Substring(5, 3), vCNPJ.Substring(8, 4), vCNPJ.Substring(12, 2))
-                    PDFTexto(fX + 65, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vCNPJ)
+                    PDFTexto(fX + 65, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vCNPJ)
                     vCNPJ = ""
                 Else
-                    PDFTexto(fX + 65, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables("rem").Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
+                    PDFTexto(fX + 65, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables("rem").Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
                 End If
                 Try
-                    PDFTexto(fX + 145, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fDS.Tables("infOutros").Rows(I)("nDoc"))
+                    PDFTexto(fX + 145, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fDS.Tables("infOutros").Rows(I)("nDoc"))
                 Catch ex As Exception
                 End Try
 
@@ -1869,24 +1869,24 @@ Public Class PDFCTe
         fY = fY - 9
         PDFRetangulo(fX + 10, fY, 558, 9)
         If fDS.Tables("ide").Rows(0)("tpCTe") <> 1 Then
-            PDFTexto(fX + 289, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "DOCUMENTOS ORIGINÁRIOS")
+            PDFTexto(fX + 289, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "DOCUMENTOS ORIGINÁRIOS")
 
         Else
-            PDFTexto(fX + 289, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "DETALHAMENTO DO CT-E COMPLEMENTADO")
+            PDFTexto(fX + 289, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "DETALHAMENTO DO CT-E COMPLEMENTADO")
 
         End If
         fYAnterior = fY
 
         fY = fY - 8
         If fDS.Tables("ide").Rows(0)("tpCTe") <> 1 Then
-            PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "TP DOC.")
-            PDFTexto(fX + 65, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CNPJ/CPF EMITENTE")
-            PDFTexto(fX + 145, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "SÉRIE/Nº DOCUMENTO")
+            PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "TP DOC.")
+            PDFTexto(fX + 65, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CNPJ/CPF EMITENTE")
+            PDFTexto(fX + 145, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "SÉRIE/Nº DOCUMENTO")
 
-            PDFTexto(fX + 12 + 279, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CHAVE")
+            PDFTexto(fX + 12 + 279, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CHAVE")
         Else
-            PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CHAVE DO CT-E COMPLEMENTADO")
-            PDFTexto(fX + 501, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "VALOR COMPLEMENTADO")
+            PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "CHAVE DO CT-E COMPLEMENTADO")
+            PDFTexto(fX + 501, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "VALOR COMPLEMENTADO")
         End If
 
         Dim vCNPJ As String
@@ -1903,30 +1903,30 @@ Public Class PDFCTe
                     ' 8 + 9n + 9 ≤ 279 for the n rows already listed, so 30 rows fit. Exit For
                     ' ends only this list; the next list repeats the check and stops at once.
                     If fTamanhoDocumento < (fYAnterior - fY) + 9 + fValorRedQuadroNFE And fpaginas = 1 Then
-                        PDFTexto(fX + 566, fY - 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
+                        PDFTexto(fX + 566, fY - 2, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
                         Exit For
                     Else
                         fY = fY - 9
                         fQuantidadeDocumentosImpressos = fQuantidadeDocumentosImpressos + 1
 
-                        PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "NF")
+                        PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "NF")
                         If fCommander.ValNull(fDS.Tables("rem").Rows(0)("CNPJ"), "") <> "" Then
                             vCNPJ = fDS.Tables("rem").Rows(0)("CNPJ")
                             vCNPJ = String.Format("{0}.{1}.{2}/{3}-{4}", vCNPJ.Substring(0, 2), vCNPJ.Substring(2, 3), vCNPJ.Substring(5, 3), vCNPJ.Substring(8, 4), vCNPJ.Substring(12, 2))
-                            PDFTexto(fX + 65, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vCNPJ)
+                            PDFTexto(fX + 65, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vCNPJ)
                             vCNPJ = ""
                         Else
-                            PDFTexto(fX + 65, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables("rem").Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
+                            PDFTexto(fX + 65, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables("rem").Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
                         End If
-                        PDFTexto(fX + 145, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fDS.Tables("infNF").Rows(I)("serie") & " / " & fDS.Tables("infNF").Rows(I)("nDoc"))
+                        PDFTexto(fX + 145, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fDS.Tables("infNF").Rows(I)("serie") & " / " & fDS.Tables("infNF").Rows(I)("nDoc"))
                     End If
 
                 End If
             Next
         Else
             fY = fY - 9
-            PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fDS.Tables("infCteComp").Rows(0)("chCTe"))
-            PDFTexto(fX + 501, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("vPrest").Rows(0)("vTPrest"), ".", ",")), "###,###,##0.00"))
+            PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fDS.Tables("infCteComp").Rows(0)("chCTe"))
+            PDFTexto(fX + 501, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(Replace(fDS.Tables("vPrest").Rows(0)("vTPrest"), ".", ",")), "###,###,##0.00"))
         End If
 
         For I As Integer = 0 To fDS.Tables("infNFe").Rows.Count - 1
@@ -1935,20 +1935,20 @@ Public Class PDFCTe
             If vContadorTotal > fQuantidadeDocumentosImpressos Then
 
                 If fTamanhoDocumento < (fYAnterior - fY) + 9 + fValorRedQuadroNFE And fpaginas = 1 Then
-                    PDFTexto(fX + 566, fY - 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
+                    PDFTexto(fX + 566, fY - 2, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
                     Exit For
                 Else
                     fY = fY - 9
                     fQuantidadeDocumentosImpressos = fQuantidadeDocumentosImpressos + 1
 
-                    PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "NF-E")
+                    PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, "NF-E")
                     ' Taken from the 44-digit NF-e key: characters 7–20 as the issuer, 23–25 as
                     ' the series and 26–34 as the number. CInt drops leading zeros, e.g. "001"
                     ' becomes 1.
-                    PDFTexto(fX + 65, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Mid(fDS.Tables("infNFe").Rows(I)("chave"), 7, 14))
-                    PDFTexto(fX + 145, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, CInt(Mid(fDS.Tables("infNFe").Rows(I)("chave"), 23, 3)) & " / " & CInt(Mid(fDS.Tables("infNFe").Rows(I)("chave"), 26, 9)))
+                    PDFTexto(fX + 65, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Mid(fDS.Tables("infNFe").Rows(I)("chave"), 7, 14))
+                    PDFTexto(fX + 145, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, CInt(Mid(fDS.Tables("infNFe").Rows(I)("chave"), 23, 3)) & " / " & CInt(Mid(fDS.Tables("infNFe").Rows(I)("chave"), 26, 9)))
                     ' The key prints in 11 groups of 4.
-                    PDFTexto(fX + 145 + 146, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Mid(fDS.Tables("infNFe").Rows(I)("chave"), 1, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 5, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 9, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 13, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 17, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 21, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 25, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 29, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 33, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 37, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 41, 4))
+                    PDFTexto(fX + 145 + 146, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Mid(fDS.Tables("infNFe").Rows(I)("chave"), 1, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 5, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 9, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 13, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 17, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 21, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 25, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 29, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 33, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 37, 4) & " " & Mid(fDS.Tables("infNFe").Rows(I)("chave"), 41, 4))
                 End If
 
             End If
@@ -1961,7 +1961,7 @@ Public Class PDFCTe
             If vContadorTotal > fQuantidadeDocumentosImpressos Then
 
                 If fTamanhoDocumento < (fYAnterior - fY) + 9 + fValorRedQuadroNFE And fpaginas = 1 Then
-                    PDFTexto(fX + 566, fY - 2, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
+                    PDFTexto(fX + 566, fY - 2, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
                     Exit For
                 Else
                     fY = fY - 9
@@ -1981,17 +1981,17 @@ Public Class PDFCTe
                             vTexto = "OUTROS"
                     End Select
 
-                    PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto)
+                    PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto)
                     If fCommander.ValNull(fDS.Tables("rem").Rows(0)("CNPJ"), "") <> "" Then
                         vCNPJ = fDS.Tables("rem").Rows(0)("CNPJ")
                         vCNPJ = String.Format("{0}.{1}.{2}/{3}-{4}", vCNPJ.Substring(0, 2), vCNPJ.Substring(2, 3), vCNPJ.Substring(5, 3), vCNPJ.Substring(8, 4), vCNPJ.Substring(12, 2))
-                        PDFTexto(fX + 65, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vCNPJ)
+                        PDFTexto(fX + 65, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vCNPJ)
                         vCNPJ = ""
                     Else
-                        PDFTexto(fX + 65, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables("rem").Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
+                        PDFTexto(fX + 65, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Format(CDbl(fCommander.ValNull(fDS.Tables("rem").Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
                     End If
                     Try
-                        PDFTexto(fX + 145, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fDS.Tables("infOutros").Rows(I)("nDoc"))
+                        PDFTexto(fX + 145, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fDS.Tables("infOutros").Rows(I)("nDoc"))
                     Catch ex As Exception
                     End Try
                 End If
@@ -2061,7 +2061,7 @@ Public Class PDFCTe
 
             fY = fY - 9
             PDFRetangulo(fX + 10, fY, 558, 9)
-            PDFTexto(fX + 289, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "OBSERVAÇÕES GERAIS")
+            PDFTexto(fX + 289, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "OBSERVAÇÕES GERAIS")
 
             fYAnterior = fY
             If Len(vTexto) > 0 Then
@@ -2073,14 +2073,14 @@ Public Class PDFCTe
                 Do
                     r = r + 1
                     fY = fY - vAlturaTexto
-                    PDFTexto(fX + 12, fY, iTextSharp.text.Font.FontFamily.COURIER.ToString, fObservacoesFonte, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Mid(vTexto, I, S))
+                    PDFTexto(fX + 12, fY, iTextSharp.text.FontFactory.COURIER, fObservacoesFonte, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, Mid(vTexto, I, S))
                     I = I + S
 
                     If Len(Trim(vTexto)) > I - 1 Then
 
                         If r >= vLinhas And fpaginas = 1 Then
                             fY = fY - vAlturaTexto
-                            PDFTexto(fX + 566, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
+                            PDFTexto(fX + 566, fY, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
                             fPaginaAdicionalTexto = True
                         Else
                             Continue Do
@@ -2109,13 +2109,13 @@ Public Class PDFCTe
 
         fY = fY - 9
         PDFRetangulo(fX + 10, fY, 558, 9)
-        PDFTexto(fX + 289, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "INFORMAÇÕES ESPECÍFICAS DO MODAL RODOVIÁRIO")
+        PDFTexto(fX + 289, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "INFORMAÇÕES ESPECÍFICAS DO MODAL RODOVIÁRIO")
 
         fY = fY - 18
         PDFRetangulo(fX + 10, fY, 558, 18)
-        PDFTexto(fX + 12, fY + 13, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "RNTRC DA EMPRESA")
+        PDFTexto(fX + 12, fY + 13, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "RNTRC DA EMPRESA")
         If fDS.Tables("rodo").Rows.Count > 0 Then
-            PDFTexto(fX + 12, fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables("rodo").Rows(0)("RNTRC"), ""))
+            PDFTexto(fX + 12, fY + 3, iTextSharp.text.FontFactory.HELVETICA, 8, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, fCommander.ValNull(fDS.Tables("rodo").Rows(0)("RNTRC"), ""))
         End If
 
     End Sub
@@ -2167,8 +2167,8 @@ Public Class PDFCTe
             fY = fY - 9
             PDFRetangulo(fX + 10, fY, 558 / 3 * 2, 9)
             PDFRetangulo(fX + 382, fY, 558 / 3, 9)
-            PDFTexto(fX + 10 + (558 / 3), fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "USO EXCLUSIVO DO EMISSOR DO CT-E")
-            PDFTexto(fX + 382 + (186 / 2), fY + 3, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "RESERVADO AO FISCO")
+            PDFTexto(fX + 10 + (558 / 3), fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "USO EXCLUSIVO DO EMISSOR DO CT-E")
+            PDFTexto(fX + 382 + (186 / 2), fY + 3, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.NORMAL, "RESERVADO AO FISCO")
 
             fYAnterior = fY
 
@@ -2178,15 +2178,15 @@ Public Class PDFCTe
                 Do
                     r = r + 1
                     fY = fY - vAlturaTexto
-                    PDFTexto(fX + 12, fY, iTextSharp.text.Font.FontFamily.COURIER.ToString, fObservacoesFonte, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto2)
-                    PDFTexto(fX + 12, fY, iTextSharp.text.Font.FontFamily.COURIER.ToString, fObservacoesFonte, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, Mid(vTexto, I, S))
+                    PDFTexto(fX + 12, fY, iTextSharp.text.FontFactory.COURIER, fObservacoesFonte, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.BOLD, vTexto2)
+                    PDFTexto(fX + 12, fY, iTextSharp.text.FontFactory.COURIER, fObservacoesFonte, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, Mid(vTexto, I, S))
                     I = I + S
 
                     If Len(Trim(vTexto)) > I - 1 Then
 
                         If r >= vLinhas And fpaginas = 1 Then
                             fY = fY - vAlturaTexto
-                            PDFTexto(fX + 380, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
+                            PDFTexto(fX + 380, fY, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.BOLD, "(CONTINUA NA ÚLTIMA PÁGINA)")
                             fPaginaAdicionalTexto = True
                         Else
                             Continue Do
@@ -2219,8 +2219,8 @@ Public Class PDFCTe
         fY = fY - 6
 
         'Texto de desenvolvimento
-        PDFTexto(fX + 10, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "Desenvolvido por Fornecedor Exemplo (00) 0000-0000")
-        PDFTexto(fX + 568, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.NORMAL, "v" & fVersao)
+        PDFTexto(fX + 10, fY, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "Desenvolvido por Fornecedor Exemplo (00) 0000-0000")
+        PDFTexto(fX + 568, fY, iTextSharp.text.FontFactory.HELVETICA, 5, iTextSharp.text.pdf.PdfContentByte.ALIGN_RIGHT, iTextSharp.text.Font.NORMAL, "v" & fVersao)
 
         If fCanhotoParteInferior = 1 Then
             Canhoto()
@@ -2281,7 +2281,7 @@ Public Class PDFCTe
         vParagrafo.Alignment = byAlinhamento
         vParagrafo.Leading = 0
         vParagrafo.MultipliedLeading = byEspacoEntreLinhas
-        colunaTexto.SetIndent(byIndentar, True)
+        colunaTexto.Indent = byIndentar
         If byMultiline Then
             colunaTexto.AddElement(vParagrafo)
         Else
@@ -2297,7 +2297,7 @@ Public Class PDFCTe
     Public Sub PDFImagem(ByVal x As Single, ByVal y As Single, ByVal byImagem As System.Drawing.Image, Optional ByVal byScala As Integer = 100)
         Dim vPDF = fPDFWriter.DirectContent
 
-        Dim ximage As iTextSharp.text.Image = iTextSharp.text.Image.GetInstance(byImagem, System.Drawing.Imaging.ImageFormat.Png)
+        Dim ximage As iTextSharp.text.Image = iTextSharp.text.Image.GetInstance(ImagemBytes(byImagem, System.Drawing.Imaging.ImageFormat.Png))
         If fMeiaFolha Then
             x *= fPercMeiaFolha
             y *= fPercMeiaFolha
@@ -2504,10 +2504,10 @@ Public Class PDFCTe
     Public Sub site(ByVal byFilial As Integer)
 
         If fCommander.BuscaEntradaPadrao(Format(byFilial, "0000000") & "NFENormalTexto", fDb) <> "" Then
-            QuebraLinha(fX + 456.5, fY + 13, iTextSharp.text.Font.FontFamily.COURIER.ToString, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, fCommander.BuscaEntradaPadrao(Format(byFilial, "0000000") & "NFENormalTexto", fDb), 65, 9)
+            QuebraLinha(fX + 456.5, fY + 13, iTextSharp.text.FontFactory.COURIER, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, fCommander.BuscaEntradaPadrao(Format(byFilial, "0000000") & "NFENormalTexto", fDb), 65, 9)
         Else
-            PDFTexto(fX + 456.5, fY + 13, iTextSharp.text.Font.FontFamily.COURIER.ToString, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "Consulta de autenticidade no portal nacional da NF-e")
-            PDFTexto(fX + 456.5, fY + 4, iTextSharp.text.Font.FontFamily.COURIER.ToString, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "www.fazenda.gov.br/portal ou no site da Sefaz Autorizadora")
+            PDFTexto(fX + 456.5, fY + 13, iTextSharp.text.FontFactory.COURIER, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "Consulta de autenticidade no portal nacional da NF-e")
+            PDFTexto(fX + 456.5, fY + 4, iTextSharp.text.FontFactory.COURIER, 6, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "www.fazenda.gov.br/portal ou no site da Sefaz Autorizadora")
         End If
 
     End Sub

@@ -178,14 +178,14 @@ Public Class PDFMDFe
 
         Cabecalho()
 
-        PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Veículo")
-        PDFTexto(fX + 251, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Condutor")
+        PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Veículo")
+        PDFTexto(fX + 251, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Condutor")
         fY -= 8
-        PDFTexto(fX + 2, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Placa")
-        PDFTexto(fX + 64, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "RNTRC")
-        PDFTexto(fX + 126, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "RENAVAM")
-        PDFTexto(fX + 251, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "CPF")
-        PDFTexto(fX + 331, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Nome")
+        PDFTexto(fX + 2, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Placa")
+        PDFTexto(fX + 64, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "RNTRC")
+        PDFTexto(fX + 126, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "RENAVAM")
+        PDFTexto(fX + 251, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "CPF")
+        PDFTexto(fX + 331, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Nome")
         fY -= 2
         ' xTo is absolute. fLargura - 2 * 20 = 555 for A4, the right edge used by all
         ' full-width rules.
@@ -216,10 +216,10 @@ Public Class PDFMDFe
         End If
 
         fY -= 8
-        PDFTexto(fX + 2, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("veicTracao").Rows(0)("placa"))
-        PDFTexto(fX + 64, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, rntrc)
+        PDFTexto(fX + 2, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("veicTracao").Rows(0)("placa"))
+        PDFTexto(fX + 64, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, rntrc)
         If Not IsDBNull(fDS.Tables("veicTracao").Rows(0)("Renavam")) Then
-            PDFTexto(fX + 126, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("veicTracao").Rows(0)("Renavam"))
+            PDFTexto(fX + 126, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("veicTracao").Rows(0)("Renavam"))
         End If
 
         fY -= 2
@@ -239,10 +239,10 @@ Public Class PDFMDFe
             End If
 
             fY -= 8
-            PDFTexto(fX + 2, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("veicReboque").Rows(mvarIndice)("placa"))
-            PDFTexto(fX + 64, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, rntrc)
+            PDFTexto(fX + 2, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("veicReboque").Rows(mvarIndice)("placa"))
+            PDFTexto(fX + 64, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, rntrc)
             If Not IsDBNull(fDS.Tables("veicReboque").Rows(mvarIndice)("Renavam")) Then
-                PDFTexto(fX + 126, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("veicReboque").Rows(mvarIndice)("Renavam"))
+                PDFTexto(fX + 126, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("veicReboque").Rows(mvarIndice)("Renavam"))
             End If
 
             fY -= 2
@@ -253,10 +253,10 @@ Public Class PDFMDFe
             fYCondutor -= 8
             ' The numeric mask puts back leading zeros. For example "01234567890" becomes
             ' 1234567890 and then "012.345.678-90". A missing CPF prints as "000.000.000-00".
-            PDFTexto(fX + 251, fYCondutor, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, Format(CDbl(fCommander.ValNull(fDS.Tables("condutor").Rows(mvarIndice)("CPF"), 0)), "000\.000\.000\-00"))
+            PDFTexto(fX + 251, fYCondutor, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, Format(CDbl(fCommander.ValNull(fDS.Tables("condutor").Rows(mvarIndice)("CPF"), 0)), "000\.000\.000\-00"))
             ' QuebraLinha takes Integer ByRef, so fYCondutor is converted in and copied back
             ' rounded. It comes back lowered by 8 for every printed line of the name.
-            QuebraLinha(fX + 331, fYCondutor, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("condutor").Rows(mvarIndice)("xNome"), 35, 8)
+            QuebraLinha(fX + 331, fYCondutor, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("condutor").Rows(mvarIndice)("xNome"), 35, 8)
             fYCondutor -= 2
             ' fY drops 10 for every driver as well as 10 for every vehicle row. The space used
             ' below is the sum of both lists, not the taller column.
@@ -272,7 +272,7 @@ Public Class PDFMDFe
 
         'ValePedgio
         If fDS.Tables("disp").Rows.Count > 0 Then
-            PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Vale Pedágio")
+            PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Vale Pedágio")
             fY -= 10
             CabecalhoValePedagio(True)
             For mvarIndice = 0 To fDS.Tables("disp").Rows.Count - 1
@@ -286,29 +286,29 @@ Public Class PDFMDFe
                     ' "1234567000189" becomes "01234567000189" and then "01.234.567/0001-89".
                     fCNPJForn = fDS.Tables("disp").Rows(mvarIndice)("CNPJPg").ToString.PadLeft(14, "0")
                     fCNPJForn = String.Format("{0}.{1}.{2}/{3}-{4}", fCNPJForn.Substring(0, 2), fCNPJForn.Substring(2, 3), fCNPJForn.Substring(5, 3), fCNPJForn.Substring(8, 4), fCNPJForn.Substring(12, 2))
-                    PDFTexto(fX + 2, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCNPJForn)
+                    PDFTexto(fX + 2, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCNPJForn)
                     fCNPJForn = ""
                 Else
-                    PDFTexto(fX + 2, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, Format(CDbl(fCommander.ValNull(fDS.Tables("disp").Rows(mvarIndice)("CPFPg"), 0)), "000\.000\.000\-00"))
+                    PDFTexto(fX + 2, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, Format(CDbl(fCommander.ValNull(fDS.Tables("disp").Rows(mvarIndice)("CPFPg"), 0)), "000\.000\.000\-00"))
                 End If
 
                 fCNPJForn = fDS.Tables("disp").Rows(mvarIndice)("CNPJForn").ToString.PadLeft(14, "0")
                 fCNPJForn = String.Format("{0}.{1}.{2}/{3}-{4}", fCNPJForn.Substring(0, 2), fCNPJForn.Substring(2, 3), fCNPJForn.Substring(5, 3), fCNPJForn.Substring(8, 4), fCNPJForn.Substring(12, 2))
 
-                PDFTexto(fX + 80, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCNPJForn)
+                PDFTexto(fX + 80, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCNPJForn)
                 fCNPJForn = ""
 
-                PDFTexto(fX + 153, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("disp").Rows(mvarIndice)("nCompra"))
+                PDFTexto(fX + 153, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("disp").Rows(mvarIndice)("nCompra"))
                 fY -= 2
 
                 ' The setting is read inside the loop, once per voucher. When it is 1, a value
                 ' line is added and the separator moves 8 points lower.
                 If fCommander.ValNull(fCommander.BuscaEntradaPadrao("MDFeImpressaoImprimirValorPedagio", fDb), 0) = 1 Then
-                    PDFTexto(fX + 2, fY - 6, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Valor")
+                    PDFTexto(fX + 2, fY - 6, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Valor")
                     ' The "." to "," swap makes CDbl read the XML decimal under a
                     ' comma-decimal culture. For example "150.75" becomes 150,75 and prints
                     ' "150,75".
-                    PDFTexto(fX + 25, fY - 6, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, Format(CDbl(Replace(fDS.Tables("disp").Rows(mvarIndice)("vValePed"), ".", ",")), "###,###,##0.00"))
+                    PDFTexto(fX + 25, fY - 6, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, Format(CDbl(Replace(fDS.Tables("disp").Rows(mvarIndice)("vValePed"), ".", ",")), "###,###,##0.00"))
                     PDFLinha(fX, fY - 8, fX + 224, fY - 8, True)
                 Else
                     PDFLinha(fX, fY, fX + 224, fY, True)
@@ -319,7 +319,7 @@ Public Class PDFMDFe
 
         'Seguro
         If fDS.Tables("seg").Rows.Count > 0 Then
-            PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Informações de Seguro da Carga")
+            PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Informações de Seguro da Carga")
             fY -= 10
             CabecalhoSeguro(True)
             PDFLinha(fX, fY - 2, fLargura - 40, fY - 2, False)
@@ -335,15 +335,15 @@ Public Class PDFMDFe
                 fCNPJForn = fDS.Tables("infSeg").Rows(mvarIndice)("CNPJ").ToString.PadLeft(14, "0")
                 fCNPJForn = String.Format("{0}.{1}.{2}/{3}-{4}", fCNPJForn.Substring(0, 2), fCNPJForn.Substring(2, 3), fCNPJForn.Substring(5, 3), fCNPJForn.Substring(8, 4), fCNPJForn.Substring(12, 2))
 
-                PDFTexto(fX + 2, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCNPJForn)
+                PDFTexto(fX + 2, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCNPJForn)
                 fCNPJForn = ""
 
-                PDFTexto(fX + 85, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCommander.ValNull(fDS.Tables("infSeg").Rows(mvarIndice)("xSeg"), ""))
+                PDFTexto(fX + 85, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCommander.ValNull(fDS.Tables("infSeg").Rows(mvarIndice)("xSeg"), ""))
 
-                PDFTexto(fX + 225, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCommander.ValNull(fDS.Tables("seg").Rows(mvarIndice)("nApol"), ""))
+                PDFTexto(fX + 225, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCommander.ValNull(fDS.Tables("seg").Rows(mvarIndice)("nApol"), ""))
 
                 If fCommander.ValNull(fDS.Tables("seg").Rows(mvarIndice)("nAver"), "") <> "" Then
-                    PDFTexto(fX + 320, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("seg").Rows(mvarIndice)("nAver"))
+                    PDFTexto(fX + 320, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("seg").Rows(mvarIndice)("nAver"))
                 End If
 
                 fY -= 2
@@ -356,7 +356,7 @@ Public Class PDFMDFe
         FimDaFolha()
 
         'Informações da Composição da Carga
-        PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Informações da Composição da Carga")
+        PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Informações da Composição da Carga")
         PDFLinha(fX, fY - 3, fLargura - 40, fY - 3, False)
         fY -= 11
         CabecalhoDocumentos(True)
@@ -367,11 +367,11 @@ Public Class PDFMDFe
             fY -= 10
             CabecalhoDocumentos()
 
-            PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "CTe - ")
+            PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "CTe - ")
             ' In the 44-digit CT-e/NF-e access key, positions 26-34 hold the 9-digit document
             ' number. For example "000001234" prints as "1234".
-            PDFTexto(fX + 20, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, Mid(fCommander.ValNull(fDS.Tables("InfCTE").Rows(mvarIndice)("chCTe"), 0), 26, 9).TrimStart("0"))
-            PDFTexto(fX + 68, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("InfCTE").Rows(mvarIndice)("chCTe"))
+            PDFTexto(fX + 20, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, Mid(fCommander.ValNull(fDS.Tables("InfCTE").Rows(mvarIndice)("chCTe"), 0), 26, 9).TrimStart("0"))
+            PDFTexto(fX + 68, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("InfCTE").Rows(mvarIndice)("chCTe"))
 
             ' The index is the n-th infCTe element in the whole XML, matching row n of the
             ' InfCTE table. A document without unit data yields "" and prints nothing.
@@ -383,7 +383,7 @@ Public Class PDFMDFe
             Else
                 tpUnidTransp = ""
             End If
-            PDFTexto(fX + 280, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, tpUnidTransp)
+            PDFTexto(fX + 280, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, tpUnidTransp)
 
             ' GetElementsByTagName searches descendants at any depth. This path therefore also
             ' finds an infUnidCarga nested inside infUnidTransp, and it takes the first one.
@@ -399,7 +399,7 @@ Public Class PDFMDFe
             Else
                 tpUnidTransp = ""
             End If
-            PDFTexto(fX + 420, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, tpUnidTransp)
+            PDFTexto(fX + 420, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, tpUnidTransp)
 
             fY -= 2
             PDFLinha(fX, fY - 2, fLargura - 40, fY - 2, True)
@@ -411,9 +411,9 @@ Public Class PDFMDFe
 
             CabecalhoDocumentos()
 
-            PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "NFe - ")
-            PDFTexto(fX + 20, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, Mid(fCommander.ValNull(fDS.Tables("InfNFe").Rows(mvarIndice)("chNFe"), 0), 26, 9).TrimStart("0"))
-            PDFTexto(fX + 68, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("InfNFe").Rows(mvarIndice)("chNFe"))
+            PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "NFe - ")
+            PDFTexto(fX + 20, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, Mid(fCommander.ValNull(fDS.Tables("InfNFe").Rows(mvarIndice)("chNFe"), 0), 26, 9).TrimStart("0"))
+            PDFTexto(fX + 68, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("InfNFe").Rows(mvarIndice)("chNFe"))
 
             tpUnidTransp = BuscaDadoByTag(fXml, "infNFe/infUnidTransp", "tpUnidTransp", mvarIndice)
             If tpUnidTransp = "1" Then
@@ -423,7 +423,7 @@ Public Class PDFMDFe
             Else
                 tpUnidTransp = ""
             End If
-            PDFTexto(fX + 280, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, tpUnidTransp)
+            PDFTexto(fX + 280, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, tpUnidTransp)
 
             tpUnidTransp = BuscaDadoByTag(fXml, "infNFe/infUnidTransp/infUnidCarga", "tpUnidCarga", mvarIndice)
             If tpUnidTransp = "1" Then
@@ -437,7 +437,7 @@ Public Class PDFMDFe
             Else
                 tpUnidTransp = ""
             End If
-            PDFTexto(fX + 420, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, tpUnidTransp)
+            PDFTexto(fX + 420, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, tpUnidTransp)
 
             fY -= 2
             PDFLinha(fX, fY - 2, fLargura - 40, fY - 2, True)
@@ -494,7 +494,7 @@ Public Class PDFMDFe
         fY -= 28
         FimDaFolha()
 
-        PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Observações")
+        PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Observações")
         PDFLinha(fX, fY - 2, fLargura - 40, fY - 2, False)
         ' Do...Loop While runs at least once, so the Observações block always prints one line
         ' even when fInfAdFisco is empty. Each pass removes up to 111 characters from
@@ -503,14 +503,14 @@ Public Class PDFMDFe
             fY -= 10
 
             If FimDaFolha() Then
-                PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Observações")
+                PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Observações")
                 PDFLinha(fX, fY - 2, fLargura - 40, fY - 2, False)
                 fY -= 10
             End If
 
             ' Courier is monospaced at 0.6 em per glyph. At 8 pt that is 4.8 points per
             ' character, so 111 characters take 532.8 points, which fits between x 20 and 555.
-            PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.COURIER.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, ProcuraBrancoTexto(fInfAdFisco, 111))
+            PDFTexto(fX, fY, iTextSharp.text.FontFactory.COURIER, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, ProcuraBrancoTexto(fInfAdFisco, 111))
 
         Loop While Trim(fInfAdFisco) <> ""
 
@@ -529,7 +529,7 @@ Public Class PDFMDFe
                 Dim i As Integer
 
                 For i = 1 To totalPaginas
-                    Dim f_10 As iTextSharp.text.Font = FontFactory.GetFont(iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Tipo.Normal)
+                    Dim f_10 As iTextSharp.text.Font = FontFactory.GetFont(iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Tipo.Normal)
                     ColumnText.ShowTextAligned(stamper.GetOverContent(i), PDF_Alinhamento.Centro, New Phrase(String.Format("{0}/{1}", i, totalPaginas), f_10), 150, mFYnumeroFolhas - 10, 0)
                 Next i
             End Using
@@ -583,14 +583,14 @@ Public Class PDFMDFe
         ' reset to the margin at the end, since the body is positioned from fX.
         fX = fX + 70 + 5
         fY -= 8
-        PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("emit").Rows(0)("xNOME"))
+        PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("emit").Rows(0)("xNOME"))
         fY -= 8
 
-        PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("enderemit").Rows(0)("xLGR") & ", " & fDS.Tables("enderemit").Rows(0)("NRO") & " - " & fDS.Tables("enderemit").Rows(0)("xbairro"))
+        PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("enderemit").Rows(0)("xLGR") & ", " & fDS.Tables("enderemit").Rows(0)("NRO") & " - " & fDS.Tables("enderemit").Rows(0)("xbairro"))
 
         fY -= 8
         ' For example "01310100" becomes 1310100 and then "01.310-100".
-        PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, Format(CDbl(fDS.Tables("enderemit").Rows(0)("cep")), "00\.000\-000") & " - " & fDS.Tables("enderemit").Rows(0)("xmun") & " - " & fDS.Tables("enderemit").Rows(0)("UF"))
+        PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, Format(CDbl(fDS.Tables("enderemit").Rows(0)("cep")), "00\.000\-000") & " - " & fDS.Tables("enderemit").Rows(0)("xmun") & " - " & fDS.Tables("enderemit").Rows(0)("UF"))
 
 
         ' A 10-digit phone uses the 4+4 mask, for example "1133334444" becomes "(11)
@@ -598,83 +598,83 @@ Public Class PDFMDFe
         ' "(11) 99999-8888".
         If Len(fDS.Tables("enderemit").Rows(0)("fone")) = 10 Then
             fY -= 8
-            PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Fone: " & Format(CDbl(fCommander.ValNull(fDS.Tables("enderemit").Rows(0)("fone"), 0)), "\(00\) 0000\-0000"))
+            PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Fone: " & Format(CDbl(fCommander.ValNull(fDS.Tables("enderemit").Rows(0)("fone"), 0)), "\(00\) 0000\-0000"))
         Else
             fY -= 8
-            PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Fone: " & Format(CDbl(fCommander.ValNull(fDS.Tables("enderemit").Rows(0)("fone"), 0)), "\(00\) 00000\-0000"))
+            PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Fone: " & Format(CDbl(fCommander.ValNull(fDS.Tables("enderemit").Rows(0)("fone"), 0)), "\(00\) 00000\-0000"))
         End If
 
         fY -= 8
 
         ' A CNPJ greater than zero is printed. Otherwise the CPF field is used.
         If CDbl(fCommander.ValNull(fDS.Tables("emit").Rows(0)("CNPJ"), 0)) > 0 Then
-            PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "CNPJ:")
+            PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "CNPJ:")
             fCNPJForn = fDS.Tables("emit").Rows(0)("CNPJ").ToString.PadLeft(14, "0")
             fCNPJForn = String.Format("{0}.{1}.{2}/{3}-{4}", fCNPJForn.Substring(0, 2), fCNPJForn.Substring(2, 3), fCNPJForn.Substring(5, 3), fCNPJForn.Substring(8, 4), fCNPJForn.Substring(12, 2))
-            PDFTexto(fX + 22, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCNPJForn)
+            PDFTexto(fX + 22, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCNPJForn)
             fCNPJForn = ""
         Else
-            PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "CPF:")
-            PDFTexto(fX + 20, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, Format(CDbl(fCommander.ValNull(fDS.Tables("emit").Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
+            PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "CPF:")
+            PDFTexto(fX + 20, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, Format(CDbl(fCommander.ValNull(fDS.Tables("emit").Rows(0)("CPF"), 0)), "000\.000\.000\-00"))
         End If
 
-        PDFTexto(fX + 95, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "IE:")
-        PDFTexto(fX + 105, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("emit").Rows(0)("IE"))
+        PDFTexto(fX + 95, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "IE:")
+        PDFTexto(fX + 105, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("emit").Rows(0)("IE"))
 
-        PDFTexto(fX + 159, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "RNTRC:")
+        PDFTexto(fX + 159, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "RNTRC:")
         If fDS.Tables("infANTT").Rows.Count > 0 Then
-            PDFTexto(fX + 187, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCommander.ValNull(fDS.Tables("infANTT").Rows(0)("RNTRC"), ""))
+            PDFTexto(fX + 187, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCommander.ValNull(fDS.Tables("infANTT").Rows(0)("RNTRC"), ""))
         End If
 
         fY -= 20
         ' Restores the left margin that every section after the header depends on.
         fX = fMargemPadraoEsquerda
 
-        PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "DAMDFE")
-        PDFTexto(fX + 31, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "- Documento Auxiliar de Manifesto Eletrônico de Documentos Fiscais")
+        PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "DAMDFE")
+        PDFTexto(fX + 31, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "- Documento Auxiliar de Manifesto Eletrônico de Documentos Fiscais")
         fY -= 10
 
         ' Grey backgrounds are drawn before their labels so the text lands on top.
-        PDFRetanguloFundo(fX, fY - 20, 120, 20, BaseColor.LIGHT_GRAY)
-        PDFRetanguloFundo(fX + 122, fY - 20, 40, 20, BaseColor.LIGHT_GRAY)
-        PDFRetanguloFundo(fX + 164, fY - 20, 100, 20, BaseColor.LIGHT_GRAY)
-        PDFRetanguloFundo(fX + 266, fY - 20, 50, 20, BaseColor.LIGHT_GRAY)
-        PDFRetanguloFundo(fX + 318, fY - 20, 50, 20, BaseColor.LIGHT_GRAY)
+        PDFRetanguloFundo(fX, fY - 20, 120, 20, BaseColor.LightGray)
+        PDFRetanguloFundo(fX + 122, fY - 20, 40, 20, BaseColor.LightGray)
+        PDFRetanguloFundo(fX + 164, fY - 20, 100, 20, BaseColor.LightGray)
+        PDFRetanguloFundo(fX + 266, fY - 20, 50, 20, BaseColor.LightGray)
+        PDFRetanguloFundo(fX + 318, fY - 20, 50, 20, BaseColor.LightGray)
 
         fY -= 8
 
-        PDFTexto(fX + 2, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Modelo")
-        PDFTexto(fX + 42, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Série")
-        PDFTexto(fX + 82, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Número")
-        PDFTexto(fX + 124, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "FL")
+        PDFTexto(fX + 2, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Modelo")
+        PDFTexto(fX + 42, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Série")
+        PDFTexto(fX + 82, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Número")
+        PDFTexto(fX + 124, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "FL")
         mFYnumeroFolhas = fY
 
-        PDFTexto(fX + 166, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Data e hora de Emissão")
-        PDFTexto(fX + 268, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "UF Carreg.")
-        PDFTexto(fX + 320, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "UF Descarreg.")
+        PDFTexto(fX + 166, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Data e hora de Emissão")
+        PDFTexto(fX + 268, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "UF Carreg.")
+        PDFTexto(fX + 320, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "UF Descarreg.")
         fY -= 9
 
-        PDFTexto(fX + 2, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("ide").Rows(0)("mod"))
-        PDFTexto(fX + 42, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("ide").Rows(0)("serie"))
-        PDFTexto(fX + 82, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("ide").Rows(0)("nMDF"))
-        PDFTexto(fX + 166, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, Format(CDate(fDS.Tables("ide").Rows(0)("dhEmi")), "dd/MM/yyyy") & " " & Format(CDate(fDS.Tables("ide").Rows(0)("dhEmi")), "HH:mm:ss"))
-        PDFTexto(fX + 268, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("ide").Rows(0)("UFIni"))
-        PDFTexto(fX + 320, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("ide").Rows(0)("UFFim"))
+        PDFTexto(fX + 2, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("ide").Rows(0)("mod"))
+        PDFTexto(fX + 42, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("ide").Rows(0)("serie"))
+        PDFTexto(fX + 82, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fDS.Tables("ide").Rows(0)("nMDF"))
+        PDFTexto(fX + 166, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, Format(CDate(fDS.Tables("ide").Rows(0)("dhEmi")), "dd/MM/yyyy") & " " & Format(CDate(fDS.Tables("ide").Rows(0)("dhEmi")), "HH:mm:ss"))
+        PDFTexto(fX + 268, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("ide").Rows(0)("UFIni"))
+        PDFTexto(fX + 320, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fDS.Tables("ide").Rows(0)("UFFim"))
         fY -= 3
         fY -= 15
 
-        PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Modelo Rodoviário de Carga")
+        PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Modelo Rodoviário de Carga")
         fY -= 10
-        PDFRetanguloFundo(fX, fY - 20, 60, 20, BaseColor.LIGHT_GRAY)
-        PDFRetanguloFundo(fX + 62, fY - 20, 60, 20, BaseColor.LIGHT_GRAY)
-        PDFRetanguloFundo(fX + 124, fY - 20, 100, 20, BaseColor.LIGHT_GRAY)
+        PDFRetanguloFundo(fX, fY - 20, 60, 20, BaseColor.LightGray)
+        PDFRetanguloFundo(fX + 62, fY - 20, 60, 20, BaseColor.LightGray)
+        PDFRetanguloFundo(fX + 124, fY - 20, 100, 20, BaseColor.LightGray)
 
         ' Only when tpAmb is 1 does a non-cancelled document get the key barcode. Status 3 or
         ' 4 prints CANCELADO instead, and ESPELHO can appear only when tpAmb is not 1.
         If fDS.Tables("ide").Rows(0)("tpAmb") = 1 Then
 
             If mStatusCancelar = 3 Or mStatusCancelar = 4 Then
-                PDFTexto(fX + 251, fY - 15, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 20, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "CANCELADO")
+                PDFTexto(fX + 251, fY - 15, iTextSharp.text.FontFactory.HELVETICA, 20, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "CANCELADO")
 
             Else
                 PDFImagem(fBarra, fX + 230, fY - 44, 320, 60, False)
@@ -684,40 +684,40 @@ Public Class PDFMDFe
 
             If Not fEspelho Then
                 If mStatusCancelar = 3 Or mStatusCancelar = 4 Then
-                    PDFTexto(fX + 251, fY - 15, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 20, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "CANCELADO")
+                    PDFTexto(fX + 251, fY - 15, iTextSharp.text.FontFactory.HELVETICA, 20, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "CANCELADO")
                 Else
-                    PDFTexto(fX + 251, fY - 15, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 20, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "HOMOLOGAÇÃO")
+                    PDFTexto(fX + 251, fY - 15, iTextSharp.text.FontFactory.HELVETICA, 20, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "HOMOLOGAÇÃO")
                 End If
             Else
-                PDFTexto(fX + 251, fY - 15, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 20, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "ESPELHO")
+                PDFTexto(fX + 251, fY - 15, iTextSharp.text.FontFactory.HELVETICA, 20, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "ESPELHO")
             End If
         End If
-        PDFTexto(fX + 251, fY + 10, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 6, PDF_Alinhamento.Left, PDF_Tipo.Normal, "CONTROLE DO FISCO")
+        PDFTexto(fX + 251, fY + 10, iTextSharp.text.FontFactory.HELVETICA, 6, PDF_Alinhamento.Left, PDF_Tipo.Normal, "CONTROLE DO FISCO")
         fY -= 8
-        PDFTexto(fX + 2, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Qtd. CTe")
-        PDFTexto(fX + 64, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Qtd. NFe")
+        PDFTexto(fX + 2, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Qtd. CTe")
+        PDFTexto(fX + 64, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Qtd. NFe")
 
         If fCommander.ValNull(fDS.Tables("tot").Rows(0)("cUnid"), "**") = 1 Then
-            PDFTexto(fX + 126, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Peso Total (Kg)")
+            PDFTexto(fX + 126, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Peso Total (Kg)")
         End If
 
         If fCommander.ValNull(fDS.Tables("tot").Rows(0)("cUnid"), "**") = 2 Then
-            PDFTexto(fX + 126, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Peso Total (TON)")
+            PDFTexto(fX + 126, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Peso Total (TON)")
         End If
 
         fY -= 9
 
-        PDFTexto(fX + 2, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fCommander.ValNull(fDS.Tables("tot").Rows(0)("qCTe"), "**"))
-        PDFTexto(fX + 64, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fCommander.ValNull(fDS.Tables("tot").Rows(0)("qNFe"), "**"))
+        PDFTexto(fX + 2, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fCommander.ValNull(fDS.Tables("tot").Rows(0)("qCTe"), "**"))
+        PDFTexto(fX + 64, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, fCommander.ValNull(fDS.Tables("tot").Rows(0)("qNFe"), "**"))
         ' Same comma conversion. Up to 4 decimals are shown, so "1500.5" prints as "1.500,5"
         ' under a comma-decimal culture.
-        PDFTexto(fX + 126, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, Format(CDbl(Replace(fDS.Tables("tot").Rows(0)("qCarga"), ".", ",")), "##,###,##0.####"))
+        PDFTexto(fX + 126, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, Format(CDbl(Replace(fDS.Tables("tot").Rows(0)("qCarga"), ".", ",")), "##,###,##0.####"))
 
         fY -= 3
         fY -= 20
 
-        PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Protocolo de autorização")
-        PDFTexto(fX + 251, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Chave de acesso")
+        PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Protocolo de autorização")
+        PDFTexto(fX + 251, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Chave de acesso")
 
         fY -= 8
 
@@ -726,23 +726,23 @@ Public Class PDFMDFe
 
             PDFRetanguloFundo(fX, fY - 11, 224, 18, BaseColor.BLACK)
 
-            PDFTextoCor(fX + 1, fY - 1, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, BaseColor.WHITE, "EMISSÃO EM CONTINGÊNCIA.")
-            PDFTextoCor(fX + 120, fY - 1, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, BaseColor.WHITE, "Obrigatório a autorização em")
-            PDFTextoCor(fX + 1, fY - 9, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, BaseColor.WHITE, "168 horas após esta emissão (" & Format(CDate(fDS.Tables("ide").Rows(0)("dhEmi")), "dd/MM/yyyy") & " " & Format(CDate(fDS.Tables("ide").Rows(0)("dhEmi")), "HH:mm:ss") & ")")
+            PDFTextoCor(fX + 1, fY - 1, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Negrito, BaseColor.WHITE, "EMISSÃO EM CONTINGÊNCIA.")
+            PDFTextoCor(fX + 120, fY - 1, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, BaseColor.WHITE, "Obrigatório a autorização em")
+            PDFTextoCor(fX + 1, fY - 9, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, BaseColor.WHITE, "168 horas após esta emissão (" & Format(CDate(fDS.Tables("ide").Rows(0)("dhEmi")), "dd/MM/yyyy") & " " & Format(CDate(fDS.Tables("ide").Rows(0)("dhEmi")), "HH:mm:ss") & ")")
 
         Else
-            PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fProtocolo & " - " & fdhProtocolo)
+            PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, fProtocolo & " - " & fdhProtocolo)
         End If
 
         If Not fEspelho Then
             ' 11 groups of 4 characters starting at position 5 cover the 44-digit key and skip
             ' the Id prefix.
-            PDFTexto(fX + 251, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 5, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 9, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 13, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 17, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 21, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 25, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 29, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 33, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 37, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 41, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 45, 4))
+            PDFTexto(fX + 251, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Normal, Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 5, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 9, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 13, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 17, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 21, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 25, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 29, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 33, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 37, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 41, 4) & " " & Mid(fDS.Tables("infMDFe").Rows(0)("Id"), 45, 4))
         End If
 
         fY -= 9
-        PDFTexto(fX + 251, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 6, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Consulte em")
-        PDFTexto(fX + 286, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 6, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "https://dfe-portal.svrs.rs.gov.br/MDFE/Consulta")
+        PDFTexto(fX + 251, fY, iTextSharp.text.FontFactory.HELVETICA, 6, PDF_Alinhamento.Left, PDF_Tipo.Normal, "Consulte em")
+        PDFTexto(fX + 286, fY, iTextSharp.text.FontFactory.HELVETICA, 6, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "https://dfe-portal.svrs.rs.gov.br/MDFE/Consulta")
 
         fY -= 17
     End Sub
@@ -751,9 +751,9 @@ Public Class PDFMDFe
         ' Or, not OrElse, so FimDaFolha always runs and can break the page even when the
         ' heading is being forced.
         If FimDaFolha() Or byCabecalho Then
-            PDFTexto(fX, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Informações dos documentos fiscais vinculados ao manifesto")
-            PDFTexto(fX + 280, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Informações da unidade de transporte")
-            PDFTexto(fX + 420, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Informações da unidade de carga")
+            PDFTexto(fX, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Informações dos documentos fiscais vinculados ao manifesto")
+            PDFTexto(fX + 280, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Informações da unidade de transporte")
+            PDFTexto(fX + 420, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Informações da unidade de carga")
             fY -= 2
             PDFLinha(fX, fY - 2, fLargura - 40, fY - 2, True)
 
@@ -767,18 +767,18 @@ Public Class PDFMDFe
 
     Public Sub CabecalhoSeguro(Optional ByVal byCabecalho As Boolean = False)
         If FimDaFolha() Or byCabecalho Then
-            PDFTexto(fX + 2, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "CNPJ Seguradora")
-            PDFTexto(fX + 85, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Seguradora")
-            PDFTexto(fX + 225, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Nº Apólice")
-            PDFTexto(fX + 320, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Nº Averbação")
+            PDFTexto(fX + 2, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "CNPJ Seguradora")
+            PDFTexto(fX + 85, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Seguradora")
+            PDFTexto(fX + 225, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Nº Apólice")
+            PDFTexto(fX + 320, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Nº Averbação")
         End If
     End Sub
 
     Public Sub CabecalhoValePedagio(Optional ByVal byCabecalho As Boolean = False)
         If FimDaFolha() Or byCabecalho Then
-            PDFTexto(fX + 2, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Responsável CNPJ") 'CNPJPg
-            PDFTexto(fX + 80, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Fornecedor CNPJ") 'CNPJForn
-            PDFTexto(fX + 153, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Nº Comprovante") 'nCompra
+            PDFTexto(fX + 2, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Responsável CNPJ") 'CNPJPg
+            PDFTexto(fX + 80, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Fornecedor CNPJ") 'CNPJForn
+            PDFTexto(fX + 153, fY, iTextSharp.text.FontFactory.HELVETICA, 7, PDF_Alinhamento.Left, PDF_Tipo.Negrito, "Nº Comprovante") 'nCompra
             PDFLinha(fX, fY - 2, fX + 224, fY - 2, False)
         End If
     End Sub
@@ -793,7 +793,7 @@ Public Class PDFMDFe
 
         If fY < 30 Then
             fFim = True
-            PDFTexto(fLargura - 40, fY, iTextSharp.text.Font.FontFamily.HELVETICA.ToString, 8, PDF_Alinhamento.Right, PDF_Tipo.Negrito, "CONTINUA NA PRÓXIMA PÁGINA")
+            PDFTexto(fLargura - 40, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Right, PDF_Tipo.Negrito, "CONTINUA NA PRÓXIMA PÁGINA")
             fY = fAltura
 
             fPDF.NewPage()
@@ -860,7 +860,7 @@ Public Class PDFMDFe
         p1.Alignment = byAlinhamento
         p1.Leading = 0
         p1.MultipliedLeading = byEspacoEntreLinhas
-        ct.SetIndent(byIndentar, True)
+        ct.Indent = byIndentar
 
         If byMultiline Then
             ct.AddElement(p1)
@@ -879,7 +879,7 @@ Public Class PDFMDFe
     ''' </summary>
     Public Sub PDFImagem(ByVal byImagem As System.Drawing.Image, ByVal x As Single, ByVal y As Single, ByVal byWidth As Single, ByVal byHeight As Single, Optional ByVal byBorda As Boolean = False)
         Dim contentByte As PdfContentByte = fPDFWriter.DirectContent
-        Dim iTextImage As iTextSharp.text.Image = iTextSharp.text.Image.GetInstance(byImagem, System.Drawing.Imaging.ImageFormat.Png)
+        Dim iTextImage As iTextSharp.text.Image = iTextSharp.text.Image.GetInstance(ImagemBytes(byImagem, System.Drawing.Imaging.ImageFormat.Png))
 
         If byBorda = True Then
             PDFRetangulo(x, y, byWidth, byHeight)
@@ -1052,11 +1052,11 @@ Public Class PDFMDFe
         ' "0000012NFENormalTexto". Custom text wraps at 65 characters with 9 points between
         ' lines.
         If fCommander.BuscaEntradaPadrao(Format(byFilial, "0000000") & "NFENormalTexto", fDb) <> "" Then
-            QuebraLinha(fX + 456.5, fY + 13, iTextSharp.text.Font.FontFamily.COURIER.ToString, 6, PDF_Alinhamento.Centro, PDF_Tipo.Negrito, fCommander.BuscaEntradaPadrao(Format(byFilial, "0000000") & "NFENormalTexto", fDb), 65, 9)
+            QuebraLinha(fX + 456.5, fY + 13, iTextSharp.text.FontFactory.COURIER, 6, PDF_Alinhamento.Centro, PDF_Tipo.Negrito, fCommander.BuscaEntradaPadrao(Format(byFilial, "0000000") & "NFENormalTexto", fDb), 65, 9)
 
         Else
-            PDFTexto(fX + 456.5, fY + 13, iTextSharp.text.Font.FontFamily.COURIER.ToString, 6, PDF_Alinhamento.Centro, PDF_Tipo.Negrito, "Consulta de autenticidade no portal nacional da NF-e")
-            PDFTexto(fX + 456.5, fY + 4, iTextSharp.text.Font.FontFamily.COURIER.ToString, 6, PDF_Alinhamento.Centro, PDF_Tipo.Negrito, "www.fazenda.gov.br/portal ou no site da Sefaz Autorizadora")
+            PDFTexto(fX + 456.5, fY + 13, iTextSharp.text.FontFactory.COURIER, 6, PDF_Alinhamento.Centro, PDF_Tipo.Negrito, "Consulta de autenticidade no portal nacional da NF-e")
+            PDFTexto(fX + 456.5, fY + 4, iTextSharp.text.FontFactory.COURIER, 6, PDF_Alinhamento.Centro, PDF_Tipo.Negrito, "www.fazenda.gov.br/portal ou no site da Sefaz Autorizadora")
 
         End If
 
