@@ -51,3 +51,14 @@ CREATE TABLE geral.Cidade (
     UF text,
     CodigoIBGE int
 );
+
+-- ===== PDF =====
+-- DACTE/DAMDFE: the branch's logo and e-mail; the canhoto model 1 looks up whether the payer is blocked.
+ALTER TABLE crp0001.Filial ADD COLUMN IF NOT EXISTS NFeLogotipoBase64 text, ADD COLUMN IF NOT EXISTS Email text;
+CREATE TABLE IF NOT EXISTS geral.MovimentoCTE (Controle float8 PRIMARY KEY DEFAULT nextval('geral.ControleSeq'));
+ALTER TABLE geral.MovimentoCTE ADD COLUMN IF NOT EXISTS Chave text;
+CREATE TABLE IF NOT EXISTS geral.ConhecimentoE (Controle float8 PRIMARY KEY);
+ALTER TABLE geral.ConhecimentoE ADD COLUMN IF NOT EXISTS Tomador int, ADD COLUMN IF NOT EXISTS Remetente int,
+    ADD COLUMN IF NOT EXISTS RedespachoConsignatario int, ADD COLUMN IF NOT EXISTS Destinatario int, ADD COLUMN IF NOT EXISTS TomadorOutros int;
+CREATE TABLE IF NOT EXISTS geral.Forcli (Codigo int PRIMARY KEY);
+ALTER TABLE geral.Forcli ADD COLUMN IF NOT EXISTS BloquearVenda smallint;

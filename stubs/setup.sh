@@ -8,9 +8,9 @@ DB=${VELDATIA_DB:-veldatia}
 CAMINHO=${VELDATIA_CAMINHO:-/var/lib/veldatia/caminho}
 
 # --- packages ---
-if ! command -v mono >/dev/null || ! command -v pg_ctlcluster >/dev/null || ! command -v nginx >/dev/null; then
+if ! command -v mono >/dev/null || ! command -v pg_ctlcluster >/dev/null || ! command -v nginx >/dev/null || ! command -v pdftotext >/dev/null; then
   apt-get update -qq
-  DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete ca-certificates-mono postgresql nginx openssl >/dev/null
+  DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete ca-certificates-mono postgresql nginx openssl poppler-utils >/dev/null
 fi
 
 # --- database ---
