@@ -1045,7 +1045,7 @@ Public Class PDFCTe
         ' Center of the FL box, stored so the page numbers can be stamped after the document is
         ' closed. The last Remetente call of the run sets it.
         fYFolhas = fY + 72 - 14
-        fXFolhas = fX + 438 + 14.5
+        fXFolhas = fMargemPadraoEsquerda + 438 + 14.5
 
         PDFRetangulo(fX + 248, fY + 24, 22, 25)
         PDFTexto(fX + 248 + 2, fY + 49 - 6, iTextSharp.text.FontFactory.HELVETICA, 4, iTextSharp.text.pdf.PdfContentByte.ALIGN_LEFT, iTextSharp.text.Font.NORMAL, "MODELO")
@@ -1453,7 +1453,7 @@ Public Class PDFCTe
                         vPesoBaseCalculoKG = vPesoBaseCalculoKG + CDbl(Replace(fDS.Tables("infQ").Rows(I)("qCarga"), ".", ","))
 
                     Case "PESO AFERIDO"
-                        vPesoBaseCalculoKG = vPesoBaseCalculoKG + CDbl(Replace(fDS.Tables("infQ").Rows(I)("qCarga"), ".", ","))
+                        vPesoAferido = vPesoAferido + CDbl(Replace(fDS.Tables("infQ").Rows(I)("qCarga"), ".", ","))
 
                     Case "PESO BRUTO"
                         vPesoBrutoKG = vPesoBrutoKG + CDbl(Replace(fDS.Tables("infQ").Rows(I)("qCarga"), ".", ","))
@@ -1471,7 +1471,7 @@ Public Class PDFCTe
                         vPesoBaseCalculoKG = vPesoBaseCalculoKG + (CDbl(Replace(fDS.Tables("infQ").Rows(I)("qCarga"), ".", ",")) * 1000)
 
                     Case "PESO AFERIDO"
-                        vPesoBaseCalculoKG = vPesoBaseCalculoKG + (CDbl(Replace(fDS.Tables("infQ").Rows(I)("qCarga"), ".", ",")) * 1000)
+                        vPesoAferido = vPesoAferido + (CDbl(Replace(fDS.Tables("infQ").Rows(I)("qCarga"), ".", ",")) * 1000)
 
                     Case "PESO BRUTO"
                         vPesoBrutoKG = vPesoBrutoKG + (CDbl(Replace(fDS.Tables("infQ").Rows(I)("qCarga"), ".", ",")) * 1000)

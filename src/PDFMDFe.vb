@@ -451,7 +451,7 @@ Public Class PDFMDFe
         ' Each pass overwrites fInfAdFisco, so only the last infAdic row is kept. infCpl and
         ' infAdFisco are joined with no separator.
         For mvarIndice = 0 To fDS.Tables("infAdic").Rows.Count - 1
-            fInfAdFisco = Trim(fDS.Tables("infAdic").Rows(mvarIndice)("infCpl") & fDS.Tables("infAdic").Rows(mvarIndice)("infAdFisco"))
+            fInfAdFisco = Trim(fDS.Tables("infAdic").Rows(mvarIndice)("infCpl") & " " & fDS.Tables("infAdic").Rows(mvarIndice)("infAdFisco"))
         Next
 
         If fDS.Tables("infCIOT").Rows.Count > 0 Then

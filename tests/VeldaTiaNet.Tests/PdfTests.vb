@@ -81,9 +81,8 @@ Public Class PdfTests
         Assert.Contains("CANCELADO", Texto(pdf))
     End Sub
 
-    <Fact>
-    Public Sub DacteShowsKeyPartiesAndValues()
-        Dim xml = "<CTe xmlns=""http://www.portalfiscal.inf.br/cte""><infCte versao=""4.00"" Id=""CTe" & ChaveCTe & """>" &
+    Private Shared Function Cte() As String
+        Return "<CTe xmlns=""http://www.portalfiscal.inf.br/cte""><infCte versao=""4.00"" Id=""CTe" & ChaveCTe & """>" &
             "<ide><CFOP>5353</CFOP><natOp>PRESTACAO DE SERVICO</natOp><mod>57</mod><serie>1</serie><nCT>456</nCT><dhEmi>2026-12-15T10:00:00-03:00</dhEmi>" &
             "<tpEmis>1</tpEmis><tpAmb>1</tpAmb><tpCTe>0</tpCTe><indGlobalizado>0</indGlobalizado><tpServ>0</tpServ><xMunIni>CURITIBA</xMunIni><UFIni>PR</UFIni>" &
             "<xMunFim>SAO PAULO</xMunFim><UFFim>SP</UFFim><toma3><toma>0</toma></toma3></ide>" &
@@ -100,9 +99,13 @@ Public Class PdfTests
             "<infDoc><infNFe><chave>41261211222333000181550010000007891000007890</chave></infNFe></infDoc>" &
             "<infModal versaoModal=""4.00""><rodo><RNTRC>12345678</RNTRC></rodo></infModal></infCTeNorm></infCte>" &
             "<infCTeSupl><qrCodCTe>https://dfe-portal.svrs.rs.gov.br/cte/qrCode?chCTe=" & ChaveCTe & "&amp;tpAmb=1</qrCodCTe></infCTeSupl></CTe>"
+    End Function
+
+    <Fact>
+    Public Sub DacteShowsKeyPartiesAndValues()
         Dim pdf = Arquivo(ChaveCTe & ".pdf")
         Dim g As New PDFCTe(cmd, db)
-        g.Processar(pdf, cmd.Caminho & "\cte", xml, Protocolo("Cte", ChaveCTe), "", 901, False, 0)
+        g.Processar(pdf, cmd.Caminho & "\cte", Cte(), Protocolo("Cte", ChaveCTe), "", 901, False, 0)
         g.Dispose()
         Dim t = Texto(pdf)
         Assert.Contains(ChaveCTe, t)
@@ -111,5 +114,19 @@ Public Class PdfTests
         Assert.Contains("1.234,56", t)
         Assert.Contains("148,15", t)
         Assert.Contains("941260000012345", t)
+    End Sub
+
+    <Fact>
+    Public Sub CanhotoModel1MarksABlockedPayerWithTheRaio()
+        db.Execute("DELETE FROM MovimentoCTE WHERE Controle = 9901; DELETE FROM ConhecimentoE WHERE Controle = 9901; DELETE FROM Forcli WHERE Codigo = 9901")
+        db.Execute("INSERT INTO MovimentoCTE (Controle, Chave) VALUES (9901, '" & ChaveCTe & "'); INSERT INTO ConhecimentoE (Controle, Tomador, Remetente) VALUES (9901, 0, 9901)")
+        db.Execute("INSERT INTO Forcli (Codigo, BloquearVenda) VALUES (9901, 1)")
+        cmd.GravaEntradaPadrao("CTEImpressaoCanhotoModelo", "1", db)
+        Dim pdf = Arquivo("canhoto.pdf")
+        Dim g As New PDFCTe(cmd, db)
+        g.Processar(pdf, cmd.Caminho & "\cte", Cte(), Protocolo("Cte", ChaveCTe), "", 901, False, 0)
+        g.Dispose()
+        Assert.Contains("PAGADOR:REMETENTEINDUSTRIASA", Texto(pdf))
+        Assert.Matches("image\s+50\s+50\s", Rodar("pdfimages", "-list """ & pdf & """"))
     End Sub
 End Class
