@@ -13,10 +13,10 @@ Imports System.Text.RegularExpressions
 Public Class CIOT_Target
 
     'DB
-    Private dbCIOT As CentralCompumate.Net.Connection
+    Private dbCIOT As CentralDranolix.Net.Connection
 
     'Commander
-    Private fCommander As CentralCompumate.Net.Commander
+    Private fCommander As CentralDranolix.Net.Commander
 
     ''' <summary>
     ''' Re-entrancy guard for IniciaProcesso. It is cleared only at the end of a full pass or by
@@ -59,7 +59,7 @@ Public Class CIOT_Target
     ''' </summary>
     Dim fRepositorio As String
 
-    Public Sub New(ByVal byDB As CentralCompumate.Net.Connection, ByVal byCommander As CentralCompumate.Net.Commander)
+    Public Sub New(ByVal byDB As CentralDranolix.Net.Connection, ByVal byCommander As CentralDranolix.Net.Commander)
         Me.dbCIOT = byDB
         Me.fCommander = byCommander
 
@@ -111,7 +111,7 @@ Public Class CIOT_Target
     ''' </summary>
     Public Sub IniciaProcesso()
 
-        Dim tblFilial = New CentralCompumate.Net.Recordset
+        Dim tblFilial = New CentralDranolix.Net.Recordset
         Dim sSQL As String = ""
 
         If Not fRodando Then
@@ -153,8 +153,8 @@ Public Class CIOT_Target
     ''' Sends the next pending operation (Status 0) of the branch. TOP 1 means at most one record
     ''' per branch per pass, so the loop body runs at most once.
     ''' </summary>
-    Public Sub LeCIOT(ByVal byFilial As CentralCompumate.Net.Recordset)
-        Dim tblCIOT = New CentralCompumate.Net.Recordset
+    Public Sub LeCIOT(ByVal byFilial As CentralDranolix.Net.Recordset)
+        Dim tblCIOT = New CentralDranolix.Net.Recordset
         Dim sSQL As String
 
         fProcessandoEvento = ProcessandoEvento.CIOT
@@ -186,10 +186,10 @@ Public Class CIOT_Target
     ''' registered. The driver registration needs the carrier's CPFCNPJ as returned by the service,
     ''' which is why the carrier goes first.
     ''' </summary>
-    Public Sub TransmiteCIOT(byTblFilial As CentralCompumate.Net.Recordset, byTblCIOT As CentralCompumate.Net.Recordset)
-        Dim tblCIOTMovto = New CentralCompumate.Net.Recordset
-        Dim tblVendor = New CentralCompumate.Net.Recordset
-        Dim tblForcli = New CentralCompumate.Net.Recordset
+    Public Sub TransmiteCIOT(byTblFilial As CentralDranolix.Net.Recordset, byTblCIOT As CentralDranolix.Net.Recordset)
+        Dim tblCIOTMovto = New CentralDranolix.Net.Recordset
+        Dim tblVendor = New CentralDranolix.Net.Recordset
+        Dim tblForcli = New CentralDranolix.Net.Recordset
         Dim vMotorista As New CIOT_Target_Service.MotoristaResponse
         Dim vTransportador As New CIOT_Target_Service.TransportadorResponse
         Dim vDestinatario As New CIOT_Target_Service.ParticipanteResponse
@@ -239,7 +239,7 @@ Public Class CIOT_Target
     ''' are copied into fAuth. On failure fAuth is left unchanged and the error is logged with
     ''' Controle 0.
     ''' </summary>
-    Public Sub GerarToken(byTblFilial As CentralCompumate.Net.Recordset)
+    Public Sub GerarToken(byTblFilial As CentralDranolix.Net.Recordset)
 
         Dim wsFrete As New CIOT_Target_Service.BasicHttpBinding_FreteTMSService
         Dim auth As New CIOT_Target_Service.AutenticacaoRequest
@@ -278,8 +278,8 @@ Public Class CIOT_Target
     ''' Declares the next registered operation (Status 1) of the branch; DeclararOperacaoTransporte
     ''' moves it to 3. TOP 1 limits this to one record per branch per pass.
     ''' </summary>
-    Public Sub LeCIOTDeclararOperacaoTransporte(ByVal byFilial As CentralCompumate.Net.Recordset)
-        Dim tblCIOT = New CentralCompumate.Net.Recordset
+    Public Sub LeCIOTDeclararOperacaoTransporte(ByVal byFilial As CentralDranolix.Net.Recordset)
+        Dim tblCIOT = New CentralDranolix.Net.Recordset
         Dim sSQL As String
 
         fProcessandoEvento = ProcessandoEvento.CIOT
@@ -306,8 +306,8 @@ Public Class CIOT_Target
     ''' Fetches the PDF for the next declared operation (Status 3); EmitirDocumento moves it to 4.
     ''' TOP 1 limits this to one record per branch per pass.
     ''' </summary>
-    Public Sub LeEmitirDocumento(ByVal byFilial As CentralCompumate.Net.Recordset)
-        Dim tblCIOT = New CentralCompumate.Net.Recordset
+    Public Sub LeEmitirDocumento(ByVal byFilial As CentralDranolix.Net.Recordset)
+        Dim tblCIOT = New CentralDranolix.Net.Recordset
         Dim sSQL As String
 
         fProcessandoEvento = ProcessandoEvento.CIOT
@@ -339,7 +339,7 @@ Public Class CIOT_Target
     ''' driver code missing from Vendedor returns False without logging. A missing birth date is
     ''' logged and marks the record Status 2.
     ''' </summary>
-    Public Function CadastrarAtualizarMotorista(byControleCIOT As Double, byMotorista As Long, byTblFilial As CentralCompumate.Net.Recordset, ByRef RetMotorista As CIOT_Target_Service.MotoristaResponse, byCPFCNPJTransportador As String) As Boolean
+    Public Function CadastrarAtualizarMotorista(byControleCIOT As Double, byMotorista As Long, byTblFilial As CentralDranolix.Net.Recordset, ByRef RetMotorista As CIOT_Target_Service.MotoristaResponse, byCPFCNPJTransportador As String) As Boolean
 
         Dim lIdMotorista As Integer
         Dim wsFrete As New CIOT_Target_Service.BasicHttpBinding_FreteTMSService
@@ -347,9 +347,9 @@ Public Class CIOT_Target
         Dim reqMotorista As New CIOT_Target_Service.MotoristaRequest
         Dim instrucao As Integer = 1
 
-        Dim TblMotorista As New CentralCompumate.Net.Recordset
-        Dim TblFone As New CentralCompumate.Net.Recordset
-        Dim TblConta As New CentralCompumate.Net.Recordset
+        Dim TblMotorista As New CentralDranolix.Net.Recordset
+        Dim TblFone As New CentralDranolix.Net.Recordset
+        Dim TblConta As New CentralDranolix.Net.Recordset
 
         Dim sSQL As String
         Dim stringHolder As String = String.Empty
@@ -556,7 +556,7 @@ Public Class CIOT_Target
     ''' Itens(0) throws. The Catch logs it and returns False, which the caller reads as "not
     ''' registered".
     ''' </summary>
-    Public Function BuscarMotorista(byControleCIOT As Double, byTblFilial As CentralCompumate.Net.Recordset, ByRef RetIdMotorista As Integer, byCPFCNPJTransportador As String, byCPFMotorista As String) As Boolean
+    Public Function BuscarMotorista(byControleCIOT As Double, byTblFilial As CentralDranolix.Net.Recordset, ByRef RetIdMotorista As Integer, byCPFCNPJTransportador As String, byCPFMotorista As String) As Boolean
 
         Dim wsFrete As New CIOT_Target_Service.BasicHttpBinding_FreteTMSService
         Dim reqBuscaMT As New CIOT_Target_Service.BuscaMotoristaRequest
@@ -611,15 +611,15 @@ Public Class CIOT_Target
     ''' RetParticipante only when the response has no Erro. A code missing from Forcli returns False
     ''' without logging. The search runs before the endpoint is resolved.
     ''' </summary>
-    Public Function CadastrarAtualizarParticipante(byControleCIOT As Double, byParticipante As Long, byTblFilial As CentralCompumate.Net.Recordset, ByRef RetParticipante As CIOT_Target_Service.ParticipanteResponse) As Boolean
+    Public Function CadastrarAtualizarParticipante(byControleCIOT As Double, byParticipante As Long, byTblFilial As CentralDranolix.Net.Recordset, ByRef RetParticipante As CIOT_Target_Service.ParticipanteResponse) As Boolean
 
         Dim wsFrete As New CIOT_Target_Service.BasicHttpBinding_FreteTMSService
         Dim RetWs As New CIOT_Target_Service.ParticipanteResponse
         Dim reqParticipante As New CIOT_Target_Service.ParticipanteRequest
         Dim instrucao As Integer = 1
         Dim IDParticipante As Integer
-        Dim TblForcli As New CentralCompumate.Net.Recordset
-        Dim TblFone As New CentralCompumate.Net.Recordset
+        Dim TblForcli As New CentralDranolix.Net.Recordset
+        Dim TblFone As New CentralDranolix.Net.Recordset
         Dim sSQL As String
         Dim stringHolder As String = String.Empty
         Dim sErrorOrNome As String
@@ -751,12 +751,12 @@ Public Class CIOT_Target
     ''' with the party's id. A missing Forcli row returns False without logging. An empty result
     ''' throws at Itens(0); the Catch logs it and returns False.
     ''' </summary>
-    Public Function BuscarParticipante(byControleCIOT As Double, byParticipante As Long, byTblFilial As CentralCompumate.Net.Recordset, ByRef RetIdParticipante As Integer) As Boolean
+    Public Function BuscarParticipante(byControleCIOT As Double, byParticipante As Long, byTblFilial As CentralDranolix.Net.Recordset, ByRef RetIdParticipante As Integer) As Boolean
 
         Dim wsFrete As New CIOT_Target_Service.BasicHttpBinding_FreteTMSService
         Dim reqBuscaMT As New CIOT_Target_Service.BuscaParticipanteRequest
         Dim RetWs As New CIOT_Target_Service.ResultadoPaginadoParticipanteResponse
-        Dim tblForcli As New CentralCompumate.Net.Recordset
+        Dim tblForcli As New CentralDranolix.Net.Recordset
         Dim sSQL As String = ""
         Dim stringHolder As String = String.Empty
         Dim sError As String = String.Empty
@@ -812,16 +812,16 @@ Public Class CIOT_Target
     ''' length sends neither. Returns True and fills RetTransportador only when the response has no
     ''' Erro. A code missing from Transportadora returns False without logging.
     ''' </summary>
-    Public Function CadastrarAtualizarTransportador(byControleCIOT As Double, byTransportador As Long, byTblFilial As CentralCompumate.Net.Recordset, ByRef RetTransportador As CIOT_Target_Service.TransportadorResponse) As Boolean
+    Public Function CadastrarAtualizarTransportador(byControleCIOT As Double, byTransportador As Long, byTblFilial As CentralDranolix.Net.Recordset, ByRef RetTransportador As CIOT_Target_Service.TransportadorResponse) As Boolean
         Dim wsFrete As New CIOT_Target_Service.BasicHttpBinding_FreteTMSService
         Dim RetWs As New CIOT_Target_Service.TransportadorResponse
         Dim reqTransportadora As New CIOT_Target_Service.TransportadorRequest
         Dim instrucao As Integer = 1
 
-        Dim TblTransp As New CentralCompumate.Net.Recordset
-        Dim TblFone As New CentralCompumate.Net.Recordset
-        Dim TblTransContato As New CentralCompumate.Net.Recordset
-        Dim TblConta As New CentralCompumate.Net.Recordset
+        Dim TblTransp As New CentralDranolix.Net.Recordset
+        Dim TblFone As New CentralDranolix.Net.Recordset
+        Dim TblTransContato As New CentralDranolix.Net.Recordset
+        Dim TblConta As New CentralDranolix.Net.Recordset
 
         Dim sSQL As String
         Dim stringHolder As String = String.Empty
@@ -1007,12 +1007,12 @@ Public Class CIOT_Target
     ''' are not read, so an answer without error counts as found even if it lists nothing. A missing
     ''' Transportadora row returns False without logging.
     ''' </summary>
-    Public Function BuscarTransportador(byControleCIOT As Double, byTransportador As Long, byTblFilial As CentralCompumate.Net.Recordset) As Boolean
+    Public Function BuscarTransportador(byControleCIOT As Double, byTransportador As Long, byTblFilial As CentralDranolix.Net.Recordset) As Boolean
 
         Dim wsFrete As New CIOT_Target_Service.BasicHttpBinding_FreteTMSService
         Dim reqBuscaTransp As New CIOT_Target_Service.BuscaTransportadorRequest
         Dim RetWs As New CIOT_Target_Service.TransportadorResponse
-        Dim tblTransp As New CentralCompumate.Net.Recordset
+        Dim tblTransp As New CentralDranolix.Net.Recordset
         Dim sSQL As String = ""
         Dim stringHolder As String = String.Empty
         Dim sError As String = String.Empty
@@ -1066,7 +1066,7 @@ Public Class CIOT_Target
     ''' IdOperacaoTransporte is stored and Status goes from 0 to 1; LeCIOTDeclararOperacaoTransporte
     ''' picks that up later in the same pass. On failure the record gets Status 2.
     ''' </summary>
-    Public Function CadastrarAtualizarOperacaoTransporte(byTblCIOT As CentralCompumate.Net.Recordset, byTblFilial As CentralCompumate.Net.Recordset, byMotorista As CIOT_Target_Service.MotoristaResponse,
+    Public Function CadastrarAtualizarOperacaoTransporte(byTblCIOT As CentralDranolix.Net.Recordset, byTblFilial As CentralDranolix.Net.Recordset, byMotorista As CIOT_Target_Service.MotoristaResponse,
                                                          byDestinatario As CIOT_Target_Service.ParticipanteResponse, byContratante As CIOT_Target_Service.ParticipanteResponse,
                                                          bySubContratante As CIOT_Target_Service.ParticipanteResponse, byConsignatario As CIOT_Target_Service.ParticipanteResponse,
                                                          byTransportador As CIOT_Target_Service.TransportadorResponse) As Boolean
@@ -1078,12 +1078,12 @@ Public Class CIOT_Target
         Dim ListaVeiculos As New List(Of CIOT_Target_Service.OperacaoTransporteVeiculoRequest)
         Dim instrucao As Integer = 1
 
-        Dim TblCIOTMovto As New CentralCompumate.Net.Recordset
-        Dim TblPagto As New CentralCompumate.Net.Recordset
+        Dim TblCIOTMovto As New CentralDranolix.Net.Recordset
+        Dim TblPagto As New CentralDranolix.Net.Recordset
         Dim sSQL As String
         Dim stringHolder As String = String.Empty
         Dim lTipoOperacao As Integer = 0
-        Dim tblControleIDIntegrador As New CentralCompumate.Net.Recordset
+        Dim tblControleIDIntegrador As New CentralDranolix.Net.Recordset
 
         If Not LinkWebService(byTblFilial.Fields("AmbienteCIOT"), byTblFilial.Fields("VersaoCIOT"), stringHolder) Then
             Return False
@@ -1363,8 +1363,8 @@ Public Class CIOT_Target
                     tblControleIDIntegrador.Clear()
                     ' Stored as text; DeclararOperacaoTransporte and EmitirDocumento read it back
                     ' from this column.
-                    tblControleIDIntegrador.Add("IdOperacaoTransporte", RetWs.IdOperacaoTransporte, CentralCompumate.Net.Recordset.TP.Text)
-                    tblControleIDIntegrador.Add("Status", 1, CentralCompumate.Net.Recordset.TP.Integer)
+                    tblControleIDIntegrador.Add("IdOperacaoTransporte", RetWs.IdOperacaoTransporte, CentralDranolix.Net.Recordset.TP.Text)
+                    tblControleIDIntegrador.Add("Status", 1, CentralDranolix.Net.Recordset.TP.Integer)
                     fCommander.AtribuirDataOperador(tblControleIDIntegrador)
 
                     dbCIOT.Execute("UPDATE MovimentoCIOT " & tblControleIDIntegrador.Update(False) & " WHERE Controle = " & byTblCIOT.Fields("Controle"))
@@ -1395,7 +1395,7 @@ Public Class CIOT_Target
     ''' </summary>
     Public Function BuscaRetornaParcelas(ByVal byControle As Long, byTabelaOrigemNome As String, byCampoOrigemNome As String) As CIOT_Target_Service.OperacaoTransporteParcelaRequest()
         Dim RetornoVetor() As CIOT_Target_Service.OperacaoTransporteParcelaRequest = Nothing
-        Dim tblMovimento As New CentralCompumate.Net.Recordset
+        Dim tblMovimento As New CentralDranolix.Net.Recordset
         Dim sSQL As String
 
         sSQL = "SELECT Controle, DataDeLiberacao, Valor, Categoria, InstituicaoBancaria, Agencia, Conta, DConta, CartaoPagamento, TipoPagamento, ContaPoupanca, VariacaoContaPoupanca,"
@@ -1477,7 +1477,7 @@ Public Class CIOT_Target
     ''' </summary>
     Public Function BuscaRetornaVeiculo(byTransp As Integer, byPlacas As String) As CIOT_Target_Service.OperacaoTransporteVeiculoRequest()
         Dim RetornoVetor() As CIOT_Target_Service.OperacaoTransporteVeiculoRequest = Nothing
-        Dim tblMovimento As New CentralCompumate.Net.Recordset
+        Dim tblMovimento As New CentralDranolix.Net.Recordset
 
         tblMovimento.Open("SELECT Placa, RNTC FROM TransportadoraVeiculo WHERE Placa IN (" & byPlacas & ") AND CodigoTransportadora = " & byTransp, dbCIOT, True, 0, 10, 0, "")
 
@@ -1503,12 +1503,12 @@ Public Class CIOT_Target
     ''' Fetches one operation by its service id and stores the returned IdOperacaoTransporte in
     ''' MovimentoCIOT. It does not change Status.
     ''' </summary>
-    Public Function BuscarOperacaoTransporte(byTblFilial As CentralCompumate.Net.Recordset, byControleCIOT As Double, byIdOperacaoTransporte As Integer) As Boolean
+    Public Function BuscarOperacaoTransporte(byTblFilial As CentralDranolix.Net.Recordset, byControleCIOT As Double, byIdOperacaoTransporte As Integer) As Boolean
 
         Dim wsFrete As New CIOT_Target_Service.BasicHttpBinding_FreteTMSService
         Dim reqBuscaOperacao As New CIOT_Target_Service.BuscaOperacaoTransporteRequest
         Dim RetWs As New CIOT_Target_Service.ResultadoPaginadoOperacaoTransporteResponse
-        Dim tblBuscaOperacao As New CentralCompumate.Net.Recordset
+        Dim tblBuscaOperacao As New CentralDranolix.Net.Recordset
         Dim stringHolder As String = String.Empty
 
         If Not LinkWebService(byTblFilial.Fields("AmbienteCIOT"), byTblFilial.Fields("VersaoCIOT"), stringHolder) Then
@@ -1530,7 +1530,7 @@ Public Class CIOT_Target
             If IsNothing(RetWs.Erro) Then
 
                 tblBuscaOperacao.Clear()
-                tblBuscaOperacao.Add("IdOperacaoTransporte", RetWs.Itens(0).IdOperacaoTransporte, CentralCompumate.Net.Recordset.TP.Text)
+                tblBuscaOperacao.Add("IdOperacaoTransporte", RetWs.Itens(0).IdOperacaoTransporte, CentralDranolix.Net.Recordset.TP.Text)
                 fCommander.AtribuirDataOperador(tblBuscaOperacao)
 
                 dbCIOT.Execute("UPDATE MovimentoCIOT " & tblBuscaOperacao.Update(False) & " WHERE Controle = " & byControleCIOT)
@@ -1555,14 +1555,14 @@ Public Class CIOT_Target
     ''' Status to 3. LeEmitirDocumento picks that up later in the same pass. Any failure is logged
     ''' and sets Status 2.
     ''' </summary>
-    Public Function DeclararOperacaoTransporte(byTblFilial As CentralCompumate.Net.Recordset, byControleCIOT As Double) As Boolean
+    Public Function DeclararOperacaoTransporte(byTblFilial As CentralDranolix.Net.Recordset, byControleCIOT As Double) As Boolean
 
         Dim wsFrete As New CIOT_Target_Service.BasicHttpBinding_FreteTMSService
         Dim ReqDeclaracao As New CIOT_Target_Service.DeclaracaoOperacaoTransporteRequest
         Dim RetWs As New CIOT_Target_Service.DeclaracaoOperacaoTransporteResponse
-        Dim tblControleIDIntegrador As New CentralCompumate.Net.Recordset
+        Dim tblControleIDIntegrador As New CentralDranolix.Net.Recordset
         Dim stringHolder As String = String.Empty
-        Dim TblCIOTCodIntegrador As New CentralCompumate.Net.Recordset
+        Dim TblCIOTCodIntegrador As New CentralDranolix.Net.Recordset
         Dim sError As String
 
         TblCIOTCodIntegrador.Open("SELECT IdOperacaoTransporte FROM MovimentoCIOT WHERE Controle = " & byControleCIOT, dbCIOT, True, 0, 10, 0, "")
@@ -1592,19 +1592,19 @@ Public Class CIOT_Target
 
                 'Gravando dados retornados da declaração na tabela MovimentoCIOT
                 tblControleIDIntegrador.Clear()
-                tblControleIDIntegrador.Add("Protocolo", RetWs.ProtocoloCIOT, CentralCompumate.Net.Recordset.TP.Text)
-                tblControleIDIntegrador.Add("DataProtocolo", RetWs.DataHoraRegistro, CentralCompumate.Net.Recordset.TP.DateTime)
-                tblControleIDIntegrador.Add("CIOT", RetWs.NumeroCIOT, CentralCompumate.Net.Recordset.TP.Text)
+                tblControleIDIntegrador.Add("Protocolo", RetWs.ProtocoloCIOT, CentralDranolix.Net.Recordset.TP.Text)
+                tblControleIDIntegrador.Add("DataProtocolo", RetWs.DataHoraRegistro, CentralDranolix.Net.Recordset.TP.DateTime)
+                tblControleIDIntegrador.Add("CIOT", RetWs.NumeroCIOT, CentralDranolix.Net.Recordset.TP.Text)
 
                 ' The boolean is stored as 1 or 0.
                 If RetWs.DispensadoPelaANTT Then
-                    tblControleIDIntegrador.Add("DispensadoPelaANTT", 1, CentralCompumate.Net.Recordset.TP.Integer)
+                    tblControleIDIntegrador.Add("DispensadoPelaANTT", 1, CentralDranolix.Net.Recordset.TP.Integer)
                 Else
-                    tblControleIDIntegrador.Add("DispensadoPelaANTT", 0, CentralCompumate.Net.Recordset.TP.Integer)
+                    tblControleIDIntegrador.Add("DispensadoPelaANTT", 0, CentralDranolix.Net.Recordset.TP.Integer)
                 End If
 
-                tblControleIDIntegrador.Add("ObservacoesANTT", RetWs.ObservacoesANTT, CentralCompumate.Net.Recordset.TP.Text)
-                tblControleIDIntegrador.Add("Status", 3, CentralCompumate.Net.Recordset.TP.Integer)
+                tblControleIDIntegrador.Add("ObservacoesANTT", RetWs.ObservacoesANTT, CentralDranolix.Net.Recordset.TP.Text)
+                tblControleIDIntegrador.Add("Status", 3, CentralDranolix.Net.Recordset.TP.Integer)
                 fCommander.AtribuirDataOperador(tblControleIDIntegrador)
 
                 dbCIOT.Execute("UPDATE MovimentoCIOT " & tblControleIDIntegrador.Update(False) & " WHERE Controle = " & byControleCIOT)
@@ -1633,13 +1633,13 @@ Public Class CIOT_Target
     ''' is recorded and Status goes to 4. Any failure, including a file error, is logged and sets
     ''' Status 2.
     ''' </summary>
-    Public Function EmitirDocumento(byTblFilial As CentralCompumate.Net.Recordset, byControleCIOT As Double) As Boolean
+    Public Function EmitirDocumento(byTblFilial As CentralDranolix.Net.Recordset, byControleCIOT As Double) As Boolean
 
         Dim WsFrete As New CIOT_Target_Service.BasicHttpBinding_FreteTMSService
         Dim reqEmitirDoc As New CIOT_Target_Service.EmissaoDocumentoRequest
         Dim RetWs As New CIOT_Target_Service.EmissaoDocumentoResponse
-        Dim tblMovimentoCIOT As New CentralCompumate.Net.Recordset
-        Dim tblControleIDIntegrador As New CentralCompumate.Net.Recordset
+        Dim tblMovimentoCIOT As New CentralDranolix.Net.Recordset
+        Dim tblControleIDIntegrador As New CentralDranolix.Net.Recordset
         Dim stringHolder As String = String.Empty
         Dim sError As String
         Dim sPathArquivoPDF As String
@@ -1687,9 +1687,9 @@ Public Class CIOT_Target
                 fCommander.SalvaDOCEPDF(byControleCIOT, "CIOT", sPathArquivoPDF, dbCIOT, fCommander)
 
                 'Atualizando Status Movimento para 4 (Impresso)
-                tblControleIDIntegrador.Add("", Nothing, CentralCompumate.Net.Recordset.TP.Auto)
+                tblControleIDIntegrador.Add("", Nothing, CentralDranolix.Net.Recordset.TP.Auto)
                 ' 4 takes the record out of the Status 3 queue.
-                tblControleIDIntegrador.Add("Status", 4, CentralCompumate.Net.Recordset.TP.Auto)
+                tblControleIDIntegrador.Add("Status", 4, CentralDranolix.Net.Recordset.TP.Auto)
                 fCommander.AtribuirDataOperador(tblControleIDIntegrador)
 
                 dbCIOT.Execute("UPDATE MovimentoCIOT " & tblControleIDIntegrador.Update(False) & " WHERE Controle = " & byControleCIOT)
@@ -1742,8 +1742,8 @@ Public Class CIOT_Target
     ''' Cancels every record of the branch with StatusCancelar = 1. There is no TOP 1 here, so all
     ''' of them are handled in one pass.
     ''' </summary>
-    Public Sub LeCancelarOperacaoTransporte(ByVal byTblFilial As CentralCompumate.Net.Recordset)
-        Dim rs = New CentralCompumate.Net.Recordset
+    Public Sub LeCancelarOperacaoTransporte(ByVal byTblFilial As CentralDranolix.Net.Recordset)
+        Dim rs = New CentralDranolix.Net.Recordset
 
         fProcessandoEvento = ProcessandoEvento.Cancelamento
 
@@ -1765,12 +1765,12 @@ Public Class CIOT_Target
     ''' StatusCancelar goes to 4 with protocol, time and cancellation id. If the row is missing, the
     ''' request is still sent, without reason or id.
     ''' </summary>
-    Public Function CancelarOperacaoTransporte(ByVal byControleCIOT As Double, byTblFilial As CentralCompumate.Net.Recordset) As Boolean
+    Public Function CancelarOperacaoTransporte(ByVal byControleCIOT As Double, byTblFilial As CentralDranolix.Net.Recordset) As Boolean
         Dim wsFrete As New CIOT_Target_Service.BasicHttpBinding_FreteTMSService
         Dim ReqCancelar As New CIOT_Target_Service.CancelamentoOperacaoRequest
         Dim RetWs As New CIOT_Target_Service.CancelamentoOperacaoResponse
-        Dim tblMovimentoCIOT As New CentralCompumate.Net.Recordset
-        Dim tblControleIDCancel As New CentralCompumate.Net.Recordset
+        Dim tblMovimentoCIOT As New CentralDranolix.Net.Recordset
+        Dim tblControleIDCancel As New CentralDranolix.Net.Recordset
         Dim stringHolder As String = String.Empty
 
         If Not LinkWebService(byTblFilial.Fields("AmbienteCIOT"), byTblFilial.Fields("VersaoCIOT"), stringHolder) Then
@@ -1805,11 +1805,11 @@ Public Class CIOT_Target
                 Imprime("Cancelado com sucesso.", byControleCIOT, False)
 
                 'Atualizando Status Movimento para 4 (Cancelado)
-                tblControleIDCancel.Add("", Nothing, CentralCompumate.Net.Recordset.TP.Auto)
-                tblControleIDCancel.Add("StatusCancelar", 4, CentralCompumate.Net.Recordset.TP.Auto)
-                tblControleIDCancel.Add("ProtocoloCancelar", RetWs.ProtocoloCancelamento, CentralCompumate.Net.Recordset.TP.Text)
-                tblControleIDCancel.Add("DataHoraCancelar", RetWs.DataCancelamento, CentralCompumate.Net.Recordset.TP.DateTime)
-                tblControleIDCancel.Add("IdCancelamentoOperacaoTransporte", RetWs.IdCancelamentoOperacaoTransporte, CentralCompumate.Net.Recordset.TP.Auto)
+                tblControleIDCancel.Add("", Nothing, CentralDranolix.Net.Recordset.TP.Auto)
+                tblControleIDCancel.Add("StatusCancelar", 4, CentralDranolix.Net.Recordset.TP.Auto)
+                tblControleIDCancel.Add("ProtocoloCancelar", RetWs.ProtocoloCancelamento, CentralDranolix.Net.Recordset.TP.Text)
+                tblControleIDCancel.Add("DataHoraCancelar", RetWs.DataCancelamento, CentralDranolix.Net.Recordset.TP.DateTime)
+                tblControleIDCancel.Add("IdCancelamentoOperacaoTransporte", RetWs.IdCancelamentoOperacaoTransporte, CentralDranolix.Net.Recordset.TP.Auto)
                 fCommander.AtribuirDataOperador(tblControleIDCancel)
 
                 dbCIOT.Execute("UPDATE MovimentoCIOT " & tblControleIDCancel.Update(False) & " WHERE Controle = " & byControleCIOT)
@@ -1839,8 +1839,8 @@ Public Class CIOT_Target
     ''' <summary>
     ''' Closes every record of the branch with StatusEncerrar = 1; there is no TOP 1 limit.
     ''' </summary>
-    Public Sub LeEncerrar(ByVal byTblFilial As CentralCompumate.Net.Recordset)
-        Dim rs = New CentralCompumate.Net.Recordset
+    Public Sub LeEncerrar(ByVal byTblFilial As CentralDranolix.Net.Recordset)
+        Dim rs = New CentralDranolix.Net.Recordset
 
         fProcessandoEvento = ProcessandoEvento.Encerramento
 
@@ -1862,7 +1862,7 @@ Public Class CIOT_Target
     ''' True or False. On success StatusEncerrar goes to 4 with protocol, id and time, and Status is
     ''' set to 3.
     ''' </summary>
-    Public Function EncerrarCIOT(ByVal byControleCIOT As Double, byTblFilial As CentralCompumate.Net.Recordset)
+    Public Function EncerrarCIOT(ByVal byControleCIOT As Double, byTblFilial As CentralDranolix.Net.Recordset)
         Dim sError As String
 
         Dim wsFrete As New CIOT_Target_Service.BasicHttpBinding_FreteTMSService
@@ -1870,8 +1870,8 @@ Public Class CIOT_Target
         Dim ReqViagem As New CIOT_Target_Service.OperacaoTransporteViagemRequest
         Dim ReqRetificacao As New CIOT_Target_Service.RetificacaoEncerramentoOperacaoTransporteRequest
         Dim RetWs As New CIOT_Target_Service.EncerramentoOperacaoTransporteResponse
-        Dim tblMovimentoCIOT As New CentralCompumate.Net.Recordset
-        Dim tblControleUpdate As New CentralCompumate.Net.Recordset
+        Dim tblMovimentoCIOT As New CentralDranolix.Net.Recordset
+        Dim tblControleUpdate As New CentralDranolix.Net.Recordset
         Dim stringHolder As String = String.Empty
 
 
@@ -1913,14 +1913,14 @@ Public Class CIOT_Target
                 Imprime(sError, byControleCIOT, False)
 
                 'Atualizando Status Movimento para 3 (Encerrado)
-                tblControleUpdate.Add("", Nothing, CentralCompumate.Net.Recordset.TP.Auto)
+                tblControleUpdate.Add("", Nothing, CentralDranolix.Net.Recordset.TP.Auto)
                 ' Status 3 puts the record back in the LeEmitirDocumento queue. The next pass
                 ' fetches and saves the document again and sets Status back to 4.
-                tblControleUpdate.Add("Status", 3, CentralCompumate.Net.Recordset.TP.Auto)
-                tblControleUpdate.Add("StatusEncerrar", 4, CentralCompumate.Net.Recordset.TP.Auto)
-                tblControleUpdate.Add("ProtocoloEncerrar", RetWs.ProtocoloEncerramento, CentralCompumate.Net.Recordset.TP.Text)
-                tblControleUpdate.Add("IdEncerramentoOperacaoTransporte", RetWs.IdEncerramentoOperacaoTransporte, CentralCompumate.Net.Recordset.TP.Integer)
-                tblControleUpdate.Add("DataEncerramento", RetWs.DataEncerramento, CentralCompumate.Net.Recordset.TP.DateTime)
+                tblControleUpdate.Add("Status", 3, CentralDranolix.Net.Recordset.TP.Auto)
+                tblControleUpdate.Add("StatusEncerrar", 4, CentralDranolix.Net.Recordset.TP.Auto)
+                tblControleUpdate.Add("ProtocoloEncerrar", RetWs.ProtocoloEncerramento, CentralDranolix.Net.Recordset.TP.Text)
+                tblControleUpdate.Add("IdEncerramentoOperacaoTransporte", RetWs.IdEncerramentoOperacaoTransporte, CentralDranolix.Net.Recordset.TP.Integer)
+                tblControleUpdate.Add("DataEncerramento", RetWs.DataEncerramento, CentralDranolix.Net.Recordset.TP.DateTime)
                 fCommander.AtribuirDataOperador(tblControleUpdate)
 
                 dbCIOT.Execute("UPDATE MovimentoCIOT " & tblControleUpdate.Update(False) & " WHERE Controle = " & byControleCIOT)
@@ -1954,8 +1954,8 @@ Public Class CIOT_Target
     ''' to the branch. fControle holds the correction's Controle, which Processa passes to Imprime
     ''' with the correction flag.
     ''' </summary>
-    Public Sub LeRetificar(ByVal byTblFilial As CentralCompumate.Net.Recordset)
-        Dim rs = New CentralCompumate.Net.Recordset
+    Public Sub LeRetificar(ByVal byTblFilial As CentralDranolix.Net.Recordset)
+        Dim rs = New CentralDranolix.Net.Recordset
 
         fProcessandoEvento = ProcessandoEvento.Retificar
 
@@ -1975,13 +1975,13 @@ Public Class CIOT_Target
     ''' get Status 3. Errors set the correction row's Status to 2 and leave MovimentoCIOT alone. A
     ''' missing row returns False without logging.
     ''' </summary>
-    Public Function Retificar(ByVal byControleRetificar As Double, byTblFilial As CentralCompumate.Net.Recordset) As Boolean
+    Public Function Retificar(ByVal byControleRetificar As Double, byTblFilial As CentralDranolix.Net.Recordset) As Boolean
         Dim WsFrete As New CIOT_Target_Service.BasicHttpBinding_FreteTMSService
         Dim reqOperacao As New CIOT_Target_Service.RetificacaoOperacaoTransporteRequest
         Dim RetWs As New CIOT_Target_Service.RetificacaoOperacaoTransporteResponse
-        Dim tblMovimentoCIOT As New CentralCompumate.Net.Recordset
-        Dim tblMovimentoCIOTRetificar As New CentralCompumate.Net.Recordset
-        Dim tblControleIDIntegrador As New CentralCompumate.Net.Recordset
+        Dim tblMovimentoCIOT As New CentralDranolix.Net.Recordset
+        Dim tblMovimentoCIOTRetificar As New CentralDranolix.Net.Recordset
+        Dim tblControleIDIntegrador As New CentralDranolix.Net.Recordset
         Dim LInk As String = String.Empty
 
         If Not LinkWebService(byTblFilial.Fields("AmbienteCIOT"), byTblFilial.Fields("VersaoCIOT"), LInk) Then
@@ -2084,18 +2084,18 @@ Public Class CIOT_Target
                     Imprime(sError, byControleRetificar, False, , , , , , True)
 
                     'Gerando Retorno e Atualizando Status Movimento de 1 - Para Retificar para 3 - Retificado
-                    tblControleIDIntegrador.Add("", Nothing, CentralCompumate.Net.Recordset.TP.Auto)
-                    tblControleIDIntegrador.Add("Status", 3, CentralCompumate.Net.Recordset.TP.Auto)
-                    tblControleIDIntegrador.Add("DataRetificacao", RetWs.DataHoraRetificacao, CentralCompumate.Net.Recordset.TP.DateTime)
-                    tblControleIDIntegrador.Add("IdRetificacaoOperacaoTransporte", RetWs.IdRetificacaoOperacaoTransporte, CentralCompumate.Net.Recordset.TP.Auto)
+                    tblControleIDIntegrador.Add("", Nothing, CentralDranolix.Net.Recordset.TP.Auto)
+                    tblControleIDIntegrador.Add("Status", 3, CentralDranolix.Net.Recordset.TP.Auto)
+                    tblControleIDIntegrador.Add("DataRetificacao", RetWs.DataHoraRetificacao, CentralDranolix.Net.Recordset.TP.DateTime)
+                    tblControleIDIntegrador.Add("IdRetificacaoOperacaoTransporte", RetWs.IdRetificacaoOperacaoTransporte, CentralDranolix.Net.Recordset.TP.Auto)
                     fCommander.AtribuirDataOperador(tblControleIDIntegrador)
 
                     dbCIOT.Execute("UPDATE MovimentoCIOTRetificar " & tblControleIDIntegrador.Update(False) & " WHERE Controle = " & byControleRetificar)
 
-                    tblControleIDIntegrador.Add("", Nothing, CentralCompumate.Net.Recordset.TP.Auto)
+                    tblControleIDIntegrador.Add("", Nothing, CentralDranolix.Net.Recordset.TP.Auto)
                     ' Status 3 on MovimentoCIOT puts the record back in the LeEmitirDocumento
                     ' queue, so the next pass saves the document again.
-                    tblControleIDIntegrador.Add("Status", 3, CentralCompumate.Net.Recordset.TP.Auto)
+                    tblControleIDIntegrador.Add("Status", 3, CentralDranolix.Net.Recordset.TP.Auto)
                     fCommander.AtribuirDataOperador(tblControleIDIntegrador)
 
                     dbCIOT.Execute("UPDATE MovimentoCIOT " & tblControleIDIntegrador.Update(False) & " WHERE Controle = " & tblMovimentoCIOT.Fields("ControleCIOT"))
@@ -2125,7 +2125,7 @@ Public Class CIOT_Target
     Public Function BuscaRetornaRetificacaoValores(ByVal byControleRetificacao As Long) As CIOT_Target_Service.RetificacaoValoresRequest
 
         Dim RetornoObjeto As New CIOT_Target_Service.RetificacaoValoresRequest
-        Dim tblMovimento As New CentralCompumate.Net.Recordset
+        Dim tblMovimento As New CentralDranolix.Net.Recordset
         Dim sSQL As String
 
         sSQL = "SELECT ValorFrete, Combustivel, Pedagio, Despesas, SestSenat, IRRF, INSS, ISSQN, AjusteCombustivel, AjusteServicos, AjusteManutencao, AjusteOutros, DeduzirImpostos,"
@@ -2203,8 +2203,8 @@ Public Class CIOT_Target
     ''' </summary>
     Public Sub Imprime(ByRef byMSG As String, ByVal byControle As Double, Optional byErro As Boolean = True, Optional byGravar As Boolean = True, Optional byCancelar As Boolean = False, Optional byStatusErro As Byte = 0, Optional byEncerrar As Boolean = False, Optional byStatusEncerrar As Byte = 0, Optional byRetificar As Boolean = False)
 
-        Dim RecMovimento As New CentralCompumate.Net.Recordset
-        Dim tblControleUpdate As New CentralCompumate.Net.Recordset
+        Dim RecMovimento As New CentralDranolix.Net.Recordset
+        Dim tblControleUpdate As New CentralDranolix.Net.Recordset
 
         On Error Resume Next
         ' File number 9 is fixed and is closed first in case an earlier failed write left it open.
@@ -2222,18 +2222,18 @@ Public Class CIOT_Target
                 RecMovimento.Open("SELECT Mensagem FROM MovimentoCIOTRetificar WHERE Controle = " & byControle, dbCIOT, True, 0, 10, 0, "")
 
                 Do While Not RecMovimento.EOF
-                    tblControleUpdate.Add("", Nothing, CentralCompumate.Net.Recordset.TP.Auto)
+                    tblControleUpdate.Add("", Nothing, CentralDranolix.Net.Recordset.TP.Auto)
                     ' The newest message goes on top. With "A" stored and "B" arriving, the column
                     ' becomes the current time, "B", a blank line, then "A". Single quotes in the
                     ' new message are doubled.
-                    tblControleUpdate.Add("Mensagem", FormatDateTime(Now) & vbNewLine & Replace(byMSG, "'", "''") & vbNewLine & vbNewLine & RecMovimento.Fields("Mensagem"), CentralCompumate.Net.Recordset.TP.Text)
+                    tblControleUpdate.Add("Mensagem", FormatDateTime(Now) & vbNewLine & Replace(byMSG, "'", "''") & vbNewLine & vbNewLine & RecMovimento.Fields("Mensagem"), CentralDranolix.Net.Recordset.TP.Text)
                     ' Status changes only for errors: it takes byStatusErro when above 0,
                     ' otherwise 2.
                     If byErro Then
                         If byStatusErro > 0 Then
-                            tblControleUpdate.Add("Status", byStatusErro, CentralCompumate.Net.Recordset.TP.Auto)
+                            tblControleUpdate.Add("Status", byStatusErro, CentralDranolix.Net.Recordset.TP.Auto)
                         Else
-                            tblControleUpdate.Add("Status", 2, CentralCompumate.Net.Recordset.TP.Auto)
+                            tblControleUpdate.Add("Status", 2, CentralDranolix.Net.Recordset.TP.Auto)
                         End If
                     End If
                     fCommander.AtribuirDataOperador(tblControleUpdate)
@@ -2246,8 +2246,8 @@ Public Class CIOT_Target
                 RecMovimento.Open("SELECT MensagemErro, Controle FROM MovimentoCIOT WHERE Controle = " & byControle, dbCIOT, True, 0, 10, 0, "")
 
                 Do While Not RecMovimento.EOF
-                    tblControleUpdate.Add("", Nothing, CentralCompumate.Net.Recordset.TP.Auto)
-                    tblControleUpdate.Add("MensagemErro", FormatDateTime(Now) & vbNewLine & Replace(byMSG, "'", "''") & vbNewLine & vbNewLine & RecMovimento.Fields("MensagemErro"), CentralCompumate.Net.Recordset.TP.Text)
+                    tblControleUpdate.Add("", Nothing, CentralDranolix.Net.Recordset.TP.Auto)
+                    tblControleUpdate.Add("MensagemErro", FormatDateTime(Now) & vbNewLine & Replace(byMSG, "'", "''") & vbNewLine & vbNewLine & RecMovimento.Fields("MensagemErro"), CentralDranolix.Net.Recordset.TP.Text)
                     If byErro Then
                         ' For errors, byEncerrar sets StatusEncerrar; otherwise byCancelar sets
                         ' StatusCancelar; otherwise Status is set. Each takes its given value when
@@ -2255,21 +2255,21 @@ Public Class CIOT_Target
                         ' other two use byStatusErro.
                         If byEncerrar Then
                             If byStatusEncerrar > 0 Then
-                                tblControleUpdate.Add("StatusEncerrar", byStatusEncerrar, CentralCompumate.Net.Recordset.TP.Auto)
+                                tblControleUpdate.Add("StatusEncerrar", byStatusEncerrar, CentralDranolix.Net.Recordset.TP.Auto)
                             Else
-                                tblControleUpdate.Add("StatusEncerrar", 2, CentralCompumate.Net.Recordset.TP.Auto)
+                                tblControleUpdate.Add("StatusEncerrar", 2, CentralDranolix.Net.Recordset.TP.Auto)
                             End If
                         ElseIf byCancelar Then
                             If byStatusErro > 0 Then
-                                tblControleUpdate.Add("StatusCancelar", byStatusErro, CentralCompumate.Net.Recordset.TP.Auto)
+                                tblControleUpdate.Add("StatusCancelar", byStatusErro, CentralDranolix.Net.Recordset.TP.Auto)
                             Else
-                                tblControleUpdate.Add("StatusCancelar", 2, CentralCompumate.Net.Recordset.TP.Auto)
+                                tblControleUpdate.Add("StatusCancelar", 2, CentralDranolix.Net.Recordset.TP.Auto)
                             End If
                         Else
                             If byStatusErro > 0 Then
-                                tblControleUpdate.Add("Status", byStatusErro, CentralCompumate.Net.Recordset.TP.Auto)
+                                tblControleUpdate.Add("Status", byStatusErro, CentralDranolix.Net.Recordset.TP.Auto)
                             Else
-                                tblControleUpdate.Add("Status", 2, CentralCompumate.Net.Recordset.TP.Auto)
+                                tblControleUpdate.Add("Status", 2, CentralDranolix.Net.Recordset.TP.Auto)
                             End If
                         End If
                     End If
