@@ -42,7 +42,7 @@ CREATE TABLE crp0001.Filial (
 
 CREATE TABLE geral.UFRegiao (
     Estado text PRIMARY KEY,
-    Codigo int
+    CodigoIBGE int
 );
 
 CREATE TABLE geral.Cidade (
@@ -51,3 +51,104 @@ CREATE TABLE geral.Cidade (
     UF text,
     CodigoIBGE int
 );
+
+-- ===== CIOT Target =====
+ALTER TABLE crp0001.Filial ADD COLUMN IF NOT EXISTS UF text, ADD COLUMN IF NOT EXISTS UsarCIOT smallint,
+    ADD COLUMN IF NOT EXISTS LayoutCIOT smallint, ADD COLUMN IF NOT EXISTS AmbienteCIOT smallint,
+    ADD COLUMN IF NOT EXISTS VersaoCIOT text, ADD COLUMN IF NOT EXISTS HorarioVerao smallint,
+    ADD COLUMN IF NOT EXISTS UsuarioCIOT text, ADD COLUMN IF NOT EXISTS SenhaCIOT text;
+ALTER TABLE geral.Cidade ADD COLUMN IF NOT EXISTS CodigoMunicipioFOL int;
+
+CREATE TABLE IF NOT EXISTS geral.MovimentoCIOT (Controle float8 PRIMARY KEY);
+ALTER TABLE geral.MovimentoCIOT ADD COLUMN IF NOT EXISTS FilialCIOT int, ADD COLUMN IF NOT EXISTS Status smallint,
+    ADD COLUMN IF NOT EXISTS CodigoCIOT int, ADD COLUMN IF NOT EXISTS DataCIOT timestamp, ADD COLUMN IF NOT EXISTS CIOT text,
+    ADD COLUMN IF NOT EXISTS IdOperacaoTransporte bigint, ADD COLUMN IF NOT EXISTS Protocolo text,
+    ADD COLUMN IF NOT EXISTS DataProtocolo timestamp, ADD COLUMN IF NOT EXISTS DispensadoPelaANTT smallint,
+    ADD COLUMN IF NOT EXISTS ObservacoesANTT text, ADD COLUMN IF NOT EXISTS MensagemErro text,
+    ADD COLUMN IF NOT EXISTS StatusCancelar smallint, ADD COLUMN IF NOT EXISTS MotivoCancelar text,
+    ADD COLUMN IF NOT EXISTS ProtocoloCancelar text, ADD COLUMN IF NOT EXISTS DataHoraCancelar timestamp,
+    ADD COLUMN IF NOT EXISTS IdCancelamentoOperacaoTransporte bigint, ADD COLUMN IF NOT EXISTS StatusEncerrar smallint,
+    ADD COLUMN IF NOT EXISTS ProtocoloEncerrar text, ADD COLUMN IF NOT EXISTS IdEncerramentoOperacaoTransporte bigint,
+    ADD COLUMN IF NOT EXISTS DataEncerramento timestamp,
+    ADD COLUMN IF NOT EXISTS DataAlt timestamp, ADD COLUMN IF NOT EXISTS OperadorAlt int;
+
+CREATE TABLE IF NOT EXISTS geral.CIOTMovto (Controle float8 PRIMARY KEY);
+ALTER TABLE geral.CIOTMovto ADD COLUMN IF NOT EXISTS Codigo int, ADD COLUMN IF NOT EXISTS Contratado int,
+    ADD COLUMN IF NOT EXISTS Motorista int, ADD COLUMN IF NOT EXISTS Destinatario int, ADD COLUMN IF NOT EXISTS Contratante int,
+    ADD COLUMN IF NOT EXISTS Subcontratante int, ADD COLUMN IF NOT EXISTS Consignatario int,
+    ADD COLUMN IF NOT EXISTS CodigoMunicipioOrigem int, ADD COLUMN IF NOT EXISTS CodigoMunicipioDestino int,
+    ADD COLUMN IF NOT EXISTS CodigoNCMNaturezaCarga text, ADD COLUMN IF NOT EXISTS ProprietarioCarga text,
+    ADD COLUMN IF NOT EXISTS PesoCarga numeric, ADD COLUMN IF NOT EXISTS TipoViagem text,
+    ADD COLUMN IF NOT EXISTS DataInicioViagem timestamp, ADD COLUMN IF NOT EXISTS DataFimViagem timestamp,
+    ADD COLUMN IF NOT EXISTS ValorFrete numeric, ADD COLUMN IF NOT EXISTS Combustivel numeric, ADD COLUMN IF NOT EXISTS Pedagio numeric,
+    ADD COLUMN IF NOT EXISTS Despesas numeric, ADD COLUMN IF NOT EXISTS SestSenat numeric, ADD COLUMN IF NOT EXISTS IRRF numeric,
+    ADD COLUMN IF NOT EXISTS INSS numeric, ADD COLUMN IF NOT EXISTS ISSQN numeric, ADD COLUMN IF NOT EXISTS ISS numeric,
+    ADD COLUMN IF NOT EXISTS ModoCompraValePedagio smallint, ADD COLUMN IF NOT EXISTS CategoriaVeiculo smallint,
+    ADD COLUMN IF NOT EXISTS Placa1 text DEFAULT '', ADD COLUMN IF NOT EXISTS Placa2 text DEFAULT '',
+    ADD COLUMN IF NOT EXISTS Placa3 text DEFAULT '', ADD COLUMN IF NOT EXISTS Placa4 text DEFAULT '',
+    ADD COLUMN IF NOT EXISTS Placa5 text DEFAULT '', ADD COLUMN IF NOT EXISTS DeduzirImpostos smallint,
+    ADD COLUMN IF NOT EXISTS TarifasBancarias numeric, ADD COLUMN IF NOT EXISTS QuantidadeTarifasBancarias int,
+    ADD COLUMN IF NOT EXISTS NumeroLacreTransporteCombustivel text, ADD COLUMN IF NOT EXISTS NumeroCartaoValePedagio text,
+    ADD COLUMN IF NOT EXISTS DocumentoValePedagio text, ADD COLUMN IF NOT EXISTS CepOrigem text, ADD COLUMN IF NOT EXISTS CepDestino text,
+    ADD COLUMN IF NOT EXISTS TipoCargaANTT int, ADD COLUMN IF NOT EXISTS DistanciaPercorrida int,
+    ADD COLUMN IF NOT EXISTS AltoDesempenho smallint, ADD COLUMN IF NOT EXISTS DestinacaoComercial smallint,
+    ADD COLUMN IF NOT EXISTS FreteRetorno smallint, ADD COLUMN IF NOT EXISTS CEPRetorno text, ADD COLUMN IF NOT EXISTS DistanciaRetorno int,
+    ADD COLUMN IF NOT EXISTS QuantidadeSaques int, ADD COLUMN IF NOT EXISTS QuantidadeTransferencias int;
+
+CREATE TABLE IF NOT EXISTS geral.CIOTPagamentos (Controle float8 PRIMARY KEY);
+CREATE TABLE IF NOT EXISTS geral.MovimentoCIOTRetificarPagamentos (Controle float8 PRIMARY KEY);
+ALTER TABLE geral.CIOTPagamentos ADD COLUMN IF NOT EXISTS ControleCIOT float8;
+ALTER TABLE geral.MovimentoCIOTRetificarPagamentos ADD COLUMN IF NOT EXISTS ControleRetificar float8;
+DO $$ DECLARE t text; BEGIN FOREACH t IN ARRAY ARRAY['ciotpagamentos', 'movimentociotretificarpagamentos'] LOOP
+    EXECUTE format('ALTER TABLE geral.%I ADD COLUMN IF NOT EXISTS DataDeLiberacao timestamp, ADD COLUMN IF NOT EXISTS Valor numeric,
+        ADD COLUMN IF NOT EXISTS Categoria text, ADD COLUMN IF NOT EXISTS InstituicaoBancaria text, ADD COLUMN IF NOT EXISTS Agencia text,
+        ADD COLUMN IF NOT EXISTS Conta text, ADD COLUMN IF NOT EXISTS DConta text, ADD COLUMN IF NOT EXISTS CartaoPagamento text,
+        ADD COLUMN IF NOT EXISTS TipoPagamento text, ADD COLUMN IF NOT EXISTS ContaPoupanca smallint,
+        ADD COLUMN IF NOT EXISTS VariacaoContaPoupanca text, ADD COLUMN IF NOT EXISTS InformacaoAdicional text', t);
+END LOOP; END $$;
+
+CREATE TABLE IF NOT EXISTS geral.MovimentoCIOTRetificar (Controle float8 PRIMARY KEY);
+ALTER TABLE geral.MovimentoCIOTRetificar ADD COLUMN IF NOT EXISTS ControleCIOT float8, ADD COLUMN IF NOT EXISTS Status smallint,
+    ADD COLUMN IF NOT EXISTS Sequencia int, ADD COLUMN IF NOT EXISTS Mensagem text, ADD COLUMN IF NOT EXISTS DataRetificacao timestamp,
+    ADD COLUMN IF NOT EXISTS IdRetificacaoOperacaoTransporte bigint,
+    ADD COLUMN IF NOT EXISTS DataInicioViagem timestamp, ADD COLUMN IF NOT EXISTS DataFimViagem timestamp,
+    ADD COLUMN IF NOT EXISTS Placa1 text DEFAULT '', ADD COLUMN IF NOT EXISTS Placa2 text DEFAULT '',
+    ADD COLUMN IF NOT EXISTS Placa3 text DEFAULT '', ADD COLUMN IF NOT EXISTS Placa4 text DEFAULT '',
+    ADD COLUMN IF NOT EXISTS Placa5 text DEFAULT '', ADD COLUMN IF NOT EXISTS CodigoNCMNaturezaCarga text,
+    ADD COLUMN IF NOT EXISTS CodigoMunicipioOrigem int, ADD COLUMN IF NOT EXISTS CodigoMunicipioDestino int,
+    ADD COLUMN IF NOT EXISTS PesoCarga numeric, ADD COLUMN IF NOT EXISTS ValorFrete numeric, ADD COLUMN IF NOT EXISTS Combustivel numeric,
+    ADD COLUMN IF NOT EXISTS Pedagio numeric, ADD COLUMN IF NOT EXISTS Despesas numeric, ADD COLUMN IF NOT EXISTS SestSenat numeric,
+    ADD COLUMN IF NOT EXISTS IRRF numeric, ADD COLUMN IF NOT EXISTS INSS numeric, ADD COLUMN IF NOT EXISTS ISSQN numeric,
+    ADD COLUMN IF NOT EXISTS AjusteCombustivel numeric, ADD COLUMN IF NOT EXISTS AjusteServicos numeric,
+    ADD COLUMN IF NOT EXISTS AjusteManutencao numeric, ADD COLUMN IF NOT EXISTS AjusteOutros numeric,
+    ADD COLUMN IF NOT EXISTS DeduzirImpostos smallint, ADD COLUMN IF NOT EXISTS TarifasBancarias numeric,
+    ADD COLUMN IF NOT EXISTS QuantidadeTarifasBancarias int,
+    ADD COLUMN IF NOT EXISTS DataAlt timestamp, ADD COLUMN IF NOT EXISTS OperadorAlt int;
+
+CREATE TABLE IF NOT EXISTS geral.Transportadora (Codigo int PRIMARY KEY);
+CREATE TABLE IF NOT EXISTS geral.Vendedor (Codigo int PRIMARY KEY);
+CREATE TABLE IF NOT EXISTS geral.Forcli (Codigo int PRIMARY KEY);
+DO $$ DECLARE t text; BEGIN FOREACH t IN ARRAY ARRAY['transportadora', 'vendedor', 'forcli'] LOOP
+    EXECUTE format('ALTER TABLE geral.%I ADD COLUMN IF NOT EXISTS Nome text, ADD COLUMN IF NOT EXISTS RazaoSocial text,
+        ADD COLUMN IF NOT EXISTS Documento text, ADD COLUMN IF NOT EXISTS RG text, ADD COLUMN IF NOT EXISTS RGOrgaoExpedidor text,
+        ADD COLUMN IF NOT EXISTS Email text, ADD COLUMN IF NOT EXISTS Endereco text, ADD COLUMN IF NOT EXISTS NumeroEndereco text,
+        ADD COLUMN IF NOT EXISTS EnderecoComplemento text, ADD COLUMN IF NOT EXISTS Bairro text, ADD COLUMN IF NOT EXISTS CEP text,
+        ADD COLUMN IF NOT EXISTS CodigoCidade int', t);
+END LOOP; END $$;
+ALTER TABLE geral.Transportadora ADD COLUMN IF NOT EXISTS RNTRC text, ADD COLUMN IF NOT EXISTS IE text,
+    ADD COLUMN IF NOT EXISTS DataNascimento timestamp, ADD COLUMN IF NOT EXISTS Habilitacao text,
+    ADD COLUMN IF NOT EXISTS HabilitacaoCategoria text, ADD COLUMN IF NOT EXISTS HabilitacaoVencimento timestamp,
+    ADD COLUMN IF NOT EXISTS PisPasep text, ADD COLUMN IF NOT EXISTS CodForcliContato int;
+ALTER TABLE geral.Vendedor ADD COLUMN IF NOT EXISTS DataNascimento timestamp, ADD COLUMN IF NOT EXISTS Sexo text,
+    ADD COLUMN IF NOT EXISTS EstadoCivil smallint, ADD COLUMN IF NOT EXISTS Pai text, ADD COLUMN IF NOT EXISTS Mae text,
+    ADD COLUMN IF NOT EXISTS Cidade text, ADD COLUMN IF NOT EXISTS UF text, ADD COLUMN IF NOT EXISTS Inativo smallint,
+    ADD COLUMN IF NOT EXISTS Nacionalidade text;
+ALTER TABLE geral.Forcli ADD COLUMN IF NOT EXISTS Inativo smallint;
+
+CREATE TABLE IF NOT EXISTS geral.TransportadoraVeiculo (Controle float8 PRIMARY KEY DEFAULT nextval('geral.ControleSeq'));
+ALTER TABLE geral.TransportadoraVeiculo ADD COLUMN IF NOT EXISTS CodigoTransportadora int, ADD COLUMN IF NOT EXISTS Placa text,
+    ADD COLUMN IF NOT EXISTS RNTC text;
+
+CREATE TABLE IF NOT EXISTS geral.Telefone (TabelaOrigem text, Codigo int, Tipo text, DDD text, Fone text, DataAlt timestamp, OperadorAlt int);
+CREATE TABLE IF NOT EXISTS geral.BancoConta (Tabela text, Chave int, Banco int, Agencia text, AgenciaD text, Conta text, DConta text);
+CREATE TABLE IF NOT EXISTS geral.Portador (Codigo int PRIMARY KEY, Nome text);
