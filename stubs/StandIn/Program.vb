@@ -31,6 +31,7 @@ Module Program
 
     Private Sub PreencheRotas()
         ' Each service adds its lines here, e.g.: Rotas.Add(New Rota("mdfe*.svrs.rs.gov.br", "/ws/MDFeStatusServico/", AddressOf Mdfe.StatusServico, "mdfeStatusServicoMDF"))
+        Rotas.Add(New Rota("*transportesbra.com.br", "/frete/TMS/FreteService.svc", AddressOf Target.Atende))
     End Sub
 
     Private fContadores As New Dictionary(Of String, Long)
