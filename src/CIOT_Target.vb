@@ -1818,10 +1818,8 @@ Public Class CIOT_Target
 
             Else
                 Dim sError As String = RetWs.Erro.MensagemErro
-                ' A service error sets Status to 2, not StatusCancelar. StatusCancelar stays 1, so
-                ' the record is tried again on the next pass. An exception (below) sets
-                ' StatusCancelar to 2 instead.
-                Imprime(sError, byControleCIOT, True, True)
+                ' A service error sets StatusCancelar to 2, as an exception (below) does.
+                Imprime(sError, byControleCIOT, True, True, True)
                 RetWs.Erro.MensagemErro = sError
             End If
 
