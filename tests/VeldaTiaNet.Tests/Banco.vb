@@ -5,8 +5,11 @@ Imports System.Configuration
 ''' <summary>The database and Commander the tests run the workers with, as the start makes them.
 ''' VELDATIA_DB and VELDATIA_CAMINHO override the configured database and folder.</summary>
 Public Module Banco
+    ' Read once: on Mono, the first SOAP proxy call installs System.Web's configuration, and AppSettings reads come back empty after it.
+    Private ReadOnly Configurado As New Specialized.NameValueCollection(ConfigurationManager.AppSettings)
+
     Public Function Setting(ByVal key As String) As String
-        Return If(Environment.GetEnvironmentVariable("VELDATIA_" & key.ToUpper()), ConfigurationManager.AppSettings(key))
+        Return If(Environment.GetEnvironmentVariable("VELDATIA_" & key.ToUpper()), Configurado(key))
     End Function
 
     Public Function Conectar() As Connection
