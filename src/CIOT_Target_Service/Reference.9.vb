@@ -38,113 +38,59 @@ Namespace CIOT_Target_Service
     Public Delegate Sub CancelarOperacaoTransporteCompletedEventHandler(ByVal sender As Object, ByVal e As CancelarOperacaoTransporteCompletedEventArgs)
     Public Delegate Sub ComprarPedagioAvulsoCompletedEventHandler(ByVal sender As Object, ByVal e As ComprarPedagioAvulsoCompletedEventArgs)
 
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class AssociacaoSubstituicaoCartaoRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class AssociacaoSubstituicaoCartaoResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaCombustivelAvulsoCartaoRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaCompraValePedagioRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaInformacoesContratacaoRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaInformacoesContratacaoResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaItemReguaImpostoRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaPagamentoAvulsoCartaoRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaRoteiroRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaTerminaisCarregamentoAutorizadosResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaTransacoesFinanceirasRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CadastroAtualizacaoDadosItemReguaImpostoRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CadastroAtualizacaoDadosItemReguaImpostoResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CadastroAtualizacaoDadosQuitacaoRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CadastroRoteiroCustomizadoRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CadastroRoteiroCustomizadoResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CalculoImpostosFreteRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CalculoImpostosFreteResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CalculoValorTabelaFreteRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CalculoValorTabelaFreteResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CalculoValoresPisCofinsRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CalculoValoresPisCofinsResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CombustivelAvulsoCartaoRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CombustivelAvulsoCartaoResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CompraValePedagioPorPracaRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ConsultaSituacaoEmpresaTransportadorAnttRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ConsultaSituacaoEmpresaTransportadorAnttResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ConsultaSituacaoTransportadorAnttRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ConsultaSituacaoTransportadorAnttResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ConsultaTaxasCalculadasRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class DadosComplementaresCompraValePedagio
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class FinalizacaoOperacaoTransporteRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class FinalizacaoOperacaoTransporteResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class InformacaoCartaoRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class InformacaoCartaoResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ListarRotasClienteResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ObtencaoCustoRotaPorPracasRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ObtencaoCustoRotaRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ObtencaoCustoRotaResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class PagamentoAvulsoCartaoRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class PagamentoAvulsoCartaoResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ResultadoPaginadoBuscaCombustivelAvulsoCartaoResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ResultadoPaginadoBuscaCompraValePedagioResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ResultadoPaginadoBuscaItemReguaImpostoResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ResultadoPaginadoBuscaPagamentoAvulsoCartaoResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ResultadoPaginadoBuscaTransacoesFinanceirasResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ResultadoPaginadoConsultaTaxasCalculadasResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ResultadoPaginadoRoteiroResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class RotaDetalhadaRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class RotaDetalhadaResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class RoteiroRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class RoteiroResponse
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class TrocaPlacaCompraValePedagioTAGRequest
-    End Class
-    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class TrocaPlacaCompraValePedagioTAGResponse
-    End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class AssociacaoSubstituicaoCartaoRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class AssociacaoSubstituicaoCartaoResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaCombustivelAvulsoCartaoRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaCompraValePedagioRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaInformacoesContratacaoRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaInformacoesContratacaoResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaItemReguaImpostoRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaPagamentoAvulsoCartaoRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaRoteiroRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaTerminaisCarregamentoAutorizadosResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class BuscaTransacoesFinanceirasRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CadastroAtualizacaoDadosItemReguaImpostoRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CadastroAtualizacaoDadosItemReguaImpostoResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CadastroAtualizacaoDadosQuitacaoRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CadastroRoteiroCustomizadoRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CadastroRoteiroCustomizadoResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CalculoImpostosFreteRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CalculoImpostosFreteResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CalculoValorTabelaFreteRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CalculoValorTabelaFreteResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CalculoValoresPisCofinsRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CalculoValoresPisCofinsResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CombustivelAvulsoCartaoRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CombustivelAvulsoCartaoResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class CompraValePedagioPorPracaRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ConsultaSituacaoEmpresaTransportadorAnttRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ConsultaSituacaoEmpresaTransportadorAnttResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ConsultaSituacaoTransportadorAnttRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ConsultaSituacaoTransportadorAnttResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ConsultaTaxasCalculadasRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class DadosComplementaresCompraValePedagio : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class FinalizacaoOperacaoTransporteRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class FinalizacaoOperacaoTransporteResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class InformacaoCartaoRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class InformacaoCartaoResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ListarRotasClienteResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ObtencaoCustoRotaPorPracasRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ObtencaoCustoRotaRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ObtencaoCustoRotaResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class PagamentoAvulsoCartaoRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class PagamentoAvulsoCartaoResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ResultadoPaginadoBuscaCombustivelAvulsoCartaoResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ResultadoPaginadoBuscaCompraValePedagioResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ResultadoPaginadoBuscaItemReguaImpostoResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ResultadoPaginadoBuscaPagamentoAvulsoCartaoResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ResultadoPaginadoBuscaTransacoesFinanceirasResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ResultadoPaginadoConsultaTaxasCalculadasResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class ResultadoPaginadoRoteiroResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class RotaDetalhadaRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class RotaDetalhadaResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class RoteiroRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class RoteiroResponse : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class TrocaPlacaCompraValePedagioTAGRequest : End Class
+    <XmlType([Namespace]:="http://tmsfrete.v2.targetmp.com.br")> Public Class TrocaPlacaCompraValePedagioTAGResponse : End Class
 
 End Namespace
