@@ -18,7 +18,7 @@ Public Class ConsultaCIOTGeradoResponse
         Inherits JsonConverter(Of String)
 
         Public Overrides Function ReadJson(reader As JsonReader, objectType As Type, existingValue As String, hasExistingValue As Boolean, serializer As JsonSerializer) As String
-            Dim jToken = JToken.Load(reader)
+            Dim jToken = Newtonsoft.Json.Linq.JToken.Load(reader)
 
             Select Case jToken.Type
                 ' A list such as ["a","b"] becomes "a" and "b" on separate lines.

@@ -22,7 +22,7 @@ Public Class RetificarOperacaoTransporteResponse
         Inherits JsonConverter(Of String)
 
         Public Overrides Function ReadJson(reader As JsonReader, objectType As Type, existingValue As String, hasExistingValue As Boolean, serializer As JsonSerializer) As String
-            Dim jToken = JToken.Load(reader)
+            Dim jToken = Newtonsoft.Json.Linq.JToken.Load(reader)
 
             Select Case jToken.Type
                 ' List items are joined by newlines, so ["a","b"] gives two lines.
