@@ -326,7 +326,7 @@ Public Class CIOT_ANTT
                 vCIOTEnvio.TipoOperacao = vTipo
                 vCIOTEnvio.CpfCnpjContratado = fCommander.TrataMascaraDocumento(tblCIOTMovto.Fields("ContratadoDocumento"))
                 ' This pads the RNTRC to nine digits. 12345 becomes "000012345".
-                vCIOTEnvio.RNTRCContratado = Format(tblCIOTMovto.Fields("ContratadoRNTRC"), "000000000")
+                vCIOTEnvio.RNTRCContratado = Format(Val(tblCIOTMovto.Fields("ContratadoRNTRC")), "000000000")
                 vCIOTEnvio.CpfCnpjContratante = fCommander.TrataMascaraDocumento(tblCIOTMovto.Fields("ContratanteDocumento"))
                 vCIOTEnvio.CpfCnpjDestinatario = fCommander.TrataMascaraDocumento(tblCIOTMovto.Fields("DestinatarioDocumento"))
                 ' Format with "0.00" uses the current culture's decimal separator. 1500.5 gives
@@ -367,7 +367,7 @@ Public Class CIOT_ANTT
                     'Dados veiculos
                     vVeiculo = New Veiculo
                     vVeiculo.Placa = tblVeiculos.Fields("Placa")
-                    vVeiculo.RNTRC = Format(tblVeiculos.Fields("RNTRC"), "000000000")
+                    vVeiculo.RNTRC = Format(Val(tblVeiculos.Fields("RNTRC")), "000000000")
                     ' Null NumeroDeEixos is sent as "0".
                     vVeiculo.NumeroEixos = fCommander.ValNull(tblVeiculos.Fields("NumeroDeEixos"), CStr(0))
 
