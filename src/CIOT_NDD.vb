@@ -715,7 +715,7 @@ Public Class CIOT_NDD
                     ' Any codigo containing "219" anywhere counts as already transmitted. Nothing
                     ' is logged and Status stays at 0, so the row is picked up again in the next
                     ' cycle.
-                    If InStr(ResponseGerarCIOT.codigo, "219", 1) > 0 Then
+                    If InStr(ResponseGerarCIOT.codigo, "219", CompareMethod.Text) > 0 Then
                         'Transmitido anteriormente
                     Else
                         fMSG = ResponseGerarCIOT.mensagem
@@ -1861,7 +1861,7 @@ Public Class CIOT_NDD
                         .Add("", Nothing, 0)
                         ' The new text goes in front of the old message, so the newest entry
                         ' appears first, each with its timestamp.
-                        .Add("Mensagem", FormatDateTime(Now, DateFormat.GeneralDate) & vbNewLine & Replace(byMSG, "'", "''") & vbNewLine & vbNewLine & tblMovimento.Fields("Mensagem"), 2)
+                        .Add("Mensagem", FormatDateTime(Now, Microsoft.VisualBasic.DateFormat.GeneralDate) & vbNewLine & Replace(byMSG, "'", "''") & vbNewLine & vbNewLine & tblMovimento.Fields("Mensagem"), 2)
                         If byErro Then
                             ' byStatusErro also carries non-error states, such as 3 for awaiting a
                             ' query or 4 for finished. When it is 0, the chosen column is set to
@@ -1884,7 +1884,7 @@ Public Class CIOT_NDD
                 While Not tblMovimento.EOF
                     With tblSomaMensagem
                         .Add("", Nothing, 0)
-                        .Add("MensagemErro", FormatDateTime(Now, DateFormat.GeneralDate) & vbNewLine & Replace(byMSG, "'", "''") & vbNewLine & vbNewLine & tblMovimento.Fields("MensagemErro"), 2)
+                        .Add("MensagemErro", FormatDateTime(Now, Microsoft.VisualBasic.DateFormat.GeneralDate) & vbNewLine & Replace(byMSG, "'", "''") & vbNewLine & vbNewLine & tblMovimento.Fields("MensagemErro"), 2)
 
                         If byErro Then
                             ' Closing takes precedence over cancelling. In the closing branch only

@@ -8,7 +8,8 @@ Module Start
         db.Open()
         Dim commander As New CentralDranolix.Net.Commander With {.Caminho = settings("Caminho"), .IDTerminal = CInt(settings("IDTerminal")), .Operador = CInt(settings("Operador"))}
         Dim workers As New List(Of Object) From {
-            New CIOT_ANTT(db, commander)
+            New CIOT_ANTT(db, commander),
+            New CIOT_NDD(db, commander)
         }
         Do
             For Each worker In workers
