@@ -973,6 +973,13 @@ Public Class CIOT_NDD
                     ' byStatusErro 3 with byCancelar True sets StatusCancelar = 3. Imprime is
                     ' writing the next state here, not an error.
                     Imprime(fMSG, byCIOT.Controle, True, True, True, 3)
+                    ' The cancel/close query reads MovimentoCIOT.Protocolo: it gets the guid this request returned.
+                    With tblResultado
+                        .Add("", Nothing, 0)
+                        .Add("Protocolo", responseCancelamentoCIOT.guid, 2)
+                        fCommander.AtribuirDataOperador(tblResultado)
+                        dbCIOT.Execute("UPDATE MovimentoCIOT " & .Update & " WHERE Controle = " & byCIOT.Controle)
+                    End With
 
                     'grava json retorno cancelamento
                     fEtapa = "Gravando JSON retorno cancelamento"
@@ -1239,6 +1246,13 @@ Public Class CIOT_NDD
                     ' byEncerrar True with byStatusEncerrar 3 sets StatusEncerrar = 3, meaning
                     ' accepted and awaiting a query.
                     Imprime(fMSG, byCIOT.Controle, True, True, False, 0, True, 3)
+                    ' The cancel/close query reads MovimentoCIOT.Protocolo: it gets the guid this request returned.
+                    With tblResultado
+                        .Add("", Nothing, 0)
+                        .Add("Protocolo", ResponseConsultaEncerramentoCIOT.guid, 2)
+                        fCommander.AtribuirDataOperador(tblResultado)
+                        dbCIOT.Execute("UPDATE MovimentoCIOT " & .Update & " WHERE Controle = " & byCIOT.Controle)
+                    End With
 
                     'grava json retorno encerramento
                     fEtapa = "Gravando JSON retorno encerramento"
@@ -1456,7 +1470,7 @@ Public Class CIOT_NDD
 
             ' The match ignores case, but the hyphen must be present. Only then are the end date
             ' and the origin and destination sent.
-            If tblCIOT.Fields("TipoViagem") = "TAC-Agregado" Then
+            If tblCIOT.Fields("TipoViagem") = "TAC Agregado" Then
                 requestRetificarCIOT.DataFimViagem = tblCIOT.Fields("DataFimViagem")
                 oOrigem = New NDD_Origem
                 oOrigem.CodigoMunicipioOrigem = tblCIOT.Fields("CidadeOrigem")
@@ -1624,7 +1638,7 @@ Public Class CIOT_NDD
                         .Add("", Nothing, 0)
                         .Add("retRetificJSON", response.Content, 2)
                         fCommander.AtribuirDataOperador(tblResultado)
-                        dbCIOT.Execute("UPDATE CTE..CIOT " & .Update & " WHERE Controle = " & byCIOT.Controle)
+                        dbCIOT.Execute("UPDATE CTE..CIOT " & .Update & " WHERE Controle = " & byCIOT.ControleCIOT)
                     End With
                 Else
                     fMSG = ResponseConsultas.erros

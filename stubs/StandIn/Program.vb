@@ -32,6 +32,7 @@ Module Program
     Private Sub PreencheRotas()
         ' Each service adds its lines here, e.g.: Rotas.Add(New Rota("mdfe*.svrs.rs.gov.br", "/ws/MDFeStatusServico/", AddressOf Mdfe.StatusServico, "mdfeStatusServicoMDF"))
         Antt.Rotas(Rotas)
+        Ndd.Rotas(Rotas)
     End Sub
 
     Private fContadores As New Dictionary(Of String, Long)

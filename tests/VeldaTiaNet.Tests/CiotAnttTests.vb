@@ -21,6 +21,11 @@ Public Class CiotAnttTests
     End Sub
 
     Private Sub Grava(tabela As String, ParamArray campos() As Object)
+        Grava(db, tabela, campos)
+    End Sub
+
+    ' Inserts a row; the values go through the data library's field list, which quotes them.
+    Friend Shared Sub Grava(db As Connection, tabela As String, ParamArray campos() As Object)
         Dim rs As New Recordset
         For i = 0 To campos.Length - 1 Step 2
             rs.Add(campos(i), campos(i + 1))
@@ -29,11 +34,15 @@ Public Class CiotAnttTests
     End Sub
 
     Private Sub Muda(tabela As String, controle As Double, ParamArray campos() As Object)
+        Muda(db, tabela, controle, campos)
+    End Sub
+
+    Friend Shared Sub Muda(db As Connection, tabela As String, controle As Double, ParamArray campos() As Object)
         Dim rs As New Recordset
         For i = 0 To campos.Length - 1 Step 2
             rs.Add(campos(i), campos(i + 1))
         Next
-        db.Execute("UPDATE " & tabela & " " & rs.Update() & " WHERE " & If(tabela = "Transportadora", "Codigo", "Controle") & " = " & controle)
+        db.Execute("UPDATE " & tabela & " " & rs.Update() & " WHERE " & If(tabela.EndsWith("Filial") OrElse tabela = "Transportadora", "Codigo", "Controle") & " = " & controle)
     End Sub
 
     Private Function Campo(sql As String, controle As Double) As Object
