@@ -5,12 +5,12 @@ Public Class CiotAnttTests
 
     Public Sub New()
         Dim cert = Convert.ToBase64String(IO.File.ReadAllBytes("/var/lib/veldatia/a1.pfx")), senha = IO.File.ReadAllText("/var/lib/veldatia/a1.pwd").Trim()
-        db.Execute("DELETE FROM crp0001.Filial WHERE Codigo IN (901, 902); DELETE FROM UFRegiao WHERE Estado = 'SP'; DELETE FROM Cidade WHERE Codigo IN (9001, 9002)")
+        db.Execute("DELETE FROM crp0001.Filial WHERE Codigo IN (901, 902, 903); DELETE FROM UFRegiao WHERE Estado = 'SP'; DELETE FROM Cidade WHERE Codigo IN (9001, 9002)")
         db.Execute("DELETE FROM Transportadora WHERE Codigo = 901; DELETE FROM TransportadoraVeiculo WHERE CodigoTransportadora = 901; DELETE FROM Forcli WHERE Codigo IN (901, 902)")
         Grava("UFRegiao", "Estado", "SP", "CodigoIBGE", 35)
-        For Each f In {901, 902}
-            Grava("CRP0001..Filial", "Codigo", f, "Nome", "Filial " & f, "Documento", "12.345.678/0001-95", "UF", "SP", "UsarCIOT", 1, "LayoutCIOT", 1,
-                  "AmbienteCIOT", If(f = 901, 2, 1), "CertificadoBase64", cert, "Certificado", "", "CertificadoSenha", senha, "CertificadoA3", "", "CertificadoA3Senha", "")
+        For Each f In {901, 902, 903}
+            Grava("CRP0001..Filial", "Codigo", f, "Nome", "Filial " & f, "Documento", If(f = 903, "12.345", "12.345.678/0001-95"), "UF", "SP", "UsarCIOT", 1, "LayoutCIOT", 1,
+                  "AmbienteCIOT", If(f = 902, 1, 2), "CertificadoBase64", cert, "Certificado", "", "CertificadoSenha", senha, "CertificadoA3", "", "CertificadoA3Senha", "")
         Next
         Grava("Cidade", "Codigo", 9001, "Nome", "Campinas", "CodigoMunicipioFOL", 3509502)
         Grava("Cidade", "Codigo", 9002, "Nome", "Santos", "CodigoMunicipioFOL", 3548500)
@@ -98,6 +98,25 @@ Public Class CiotAnttTests
         worker.Processa()
         Assert.Equal(2, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 90103)))
         Assert.Contains("RNTRCContratado deve ter 9", CStr(Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 90103)))
+    End Sub
+
+    <Fact>
+    Public Sub GerarIdRefusedJoinsTheErrorsOnTheRow()
+        Semeia(90109, 903)
+        worker.Processa()
+        Assert.Equal(2, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 90109)))
+        Assert.Contains("Erro montagem JSON GerarId: CpfCnpj inválido", CStr(Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 90109)))
+    End Sub
+
+    <Fact>
+    Public Sub RepeatedDeclarationAnswered219LeavesTheRowPending()
+        Declarada(90110)
+        Dim mensagem = Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 90110)
+        Muda("MovimentoCIOT", 90110, "Status", 0)
+        worker.Processa()
+        Assert.Equal(0, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 90110)))
+        Assert.Equal(mensagem, Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 90110))
+        Muda("MovimentoCIOT", 90110, "Status", 4)
     End Sub
 
     <Fact>
