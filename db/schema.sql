@@ -105,7 +105,7 @@ ALTER TABLE geral.CIOTMovto ADD COLUMN IF NOT EXISTS Codigo int, ADD COLUMN IF N
     ADD COLUMN IF NOT EXISTS FreteRetorno smallint, ADD COLUMN IF NOT EXISTS CEPRetorno text, ADD COLUMN IF NOT EXISTS DistanciaRetorno int,
     ADD COLUMN IF NOT EXISTS QuantidadeSaques int, ADD COLUMN IF NOT EXISTS QuantidadeTransferencias int;
 
-CREATE TABLE IF NOT EXISTS geral.CIOTPagamentos (Controle float8 PRIMARY KEY);
+CREATE TABLE IF NOT EXISTS geral.CIOTPagamentos (Controle float8 PRIMARY KEY DEFAULT nextval('geral.ControleSeq'));
 CREATE TABLE IF NOT EXISTS geral.MovimentoCIOTRetificarPagamentos (Controle float8 PRIMARY KEY);
 ALTER TABLE geral.CIOTPagamentos ADD COLUMN IF NOT EXISTS ControleCIOT float8;
 ALTER TABLE geral.MovimentoCIOTRetificarPagamentos ADD COLUMN IF NOT EXISTS ControleRetificar float8;

@@ -71,19 +71,19 @@ Public Class CiotAnttTests
 
     <Fact>
     Public Sub GerarIdProducaoTakesTheIdFromTheGenerator()
-        Semeia(90101, 902)
+        Semeia(92101, 902)
         worker.Processa()
-        Dim id = Campo("SELECT IdOperacaoTransporte AS v FROM MovimentoCIOT WHERE Controle = @c", 90101)
+        Dim id = Campo("SELECT IdOperacaoTransporte AS v FROM MovimentoCIOT WHERE Controle = @c", 92101)
         Assert.Matches("^9\d{11}$", CStr(id))
-        Assert.Contains("""IdOperacaoTransporte"":""" & CStr(id), CStr(Campo("SELECT JSON AS v FROM CTE..CIOT WHERE Controle = @c", 90101)))
+        Assert.Contains("""IdOperacaoTransporte"":""" & CStr(id), CStr(Campo("SELECT JSON AS v FROM CTE..CIOT WHERE Controle = @c", 92101)))
     End Sub
 
     <Fact>
     Public Sub GerarCIOTDeclaresAndStoresCiotCodeAndProtocol()
-        Semeia(90102)
+        Semeia(92102)
         worker.Processa()
         Dim rs As New Recordset
-        rs.Open("SELECT m.Status, m.CIOT, m.Protocolo, m.IdOperacaoTransporte, c.JSON, c.retJSON FROM MovimentoCIOT m JOIN CTE..CIOT c ON c.Controle = m.Controle WHERE m.Controle = 90102", db)
+        rs.Open("SELECT m.Status, m.CIOT, m.Protocolo, m.IdOperacaoTransporte, c.JSON, c.retJSON FROM MovimentoCIOT m JOIN CTE..CIOT c ON c.Controle = m.Controle WHERE m.Controle = 92102", db)
         Assert.Equal(4, CInt(rs.Fields("Status")))
         Assert.Matches("^[0-9A-F]{4}$", CStr(rs.Fields("CIOT")))
         Assert.Equal(Year(Now) & CStr(rs.Fields("IdOperacaoTransporte")), rs.Fields("Protocolo"))
@@ -94,79 +94,79 @@ Public Class CiotAnttTests
 
     <Fact>
     Public Sub RejectedDeclarationIsRecordedOnTheRow()
-        Semeia(90103, rntrc:="1234567890")
+        Semeia(92103, rntrc:="1234567890")
         worker.Processa()
-        Assert.Equal(2, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 90103)))
-        Assert.Contains("RNTRCContratado deve ter 9", CStr(Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 90103)))
+        Assert.Equal(2, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 92103)))
+        Assert.Contains("RNTRCContratado deve ter 9", CStr(Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 92103)))
     End Sub
 
     <Fact>
     Public Sub GerarIdRefusedJoinsTheErrorsOnTheRow()
-        Semeia(90109, 903)
+        Semeia(92109, 903)
         worker.Processa()
-        Assert.Equal(2, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 90109)))
-        Assert.Contains("Erro montagem JSON GerarId: CpfCnpj inválido", CStr(Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 90109)))
+        Assert.Equal(2, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 92109)))
+        Assert.Contains("Erro montagem JSON GerarId: CpfCnpj inválido", CStr(Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 92109)))
     End Sub
 
     <Fact>
     Public Sub RepeatedDeclarationAnswered219LeavesTheRowPending()
-        Declarada(90110)
-        Dim mensagem = Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 90110)
-        Muda("MovimentoCIOT", 90110, "Status", 0)
+        Declarada(92110)
+        Dim mensagem = Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 92110)
+        Muda("MovimentoCIOT", 92110, "Status", 0)
         worker.Processa()
-        Assert.Equal(0, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 90110)))
-        Assert.Equal(mensagem, Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 90110))
-        Muda("MovimentoCIOT", 90110, "Status", 4)
+        Assert.Equal(0, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 92110)))
+        Assert.Equal(mensagem, Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 92110))
+        Muda("MovimentoCIOT", 92110, "Status", 4)
     End Sub
 
     <Fact>
     Public Sub ConsultaCIOTFindsTheDeclaredOperationOrMarksTheError()
-        Declarada(90104)
-        Dim id = Campo("SELECT IdOperacaoTransporte AS v FROM MovimentoCIOT WHERE Controle = @c", 90104)
-        Muda("MovimentoCIOT", 90104, "Status", 5)
-        Semeia(90105)
-        Muda("MovimentoCIOT", 90105, "Status", 5, "IdOperacaoTransporte", 123456789012)
+        Declarada(92104)
+        Dim id = Campo("SELECT IdOperacaoTransporte AS v FROM MovimentoCIOT WHERE Controle = @c", 92104)
+        Muda("MovimentoCIOT", 92104, "Status", 5)
+        Semeia(92105)
+        Muda("MovimentoCIOT", 92105, "Status", 5, "IdOperacaoTransporte", 123456789012)
         worker.Processa()
-        Assert.Equal(4, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 90104)))
-        Assert.Equal(id, Campo("SELECT IdOperacaoTransporte AS v FROM MovimentoCIOT WHERE Controle = @c", 90104))
-        Assert.Equal(2, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 90105)))
-        Assert.Contains("Nenhuma operação declarada", CStr(Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 90105)))
+        Assert.Equal(4, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 92104)))
+        Assert.Equal(id, Campo("SELECT IdOperacaoTransporte AS v FROM MovimentoCIOT WHERE Controle = @c", 92104))
+        Assert.Equal(2, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 92105)))
+        Assert.Contains("Nenhuma operação declarada", CStr(Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 92105)))
     End Sub
 
     <Fact>
     Public Sub CancelarCIOTCancelsAndARepeatAnswer222EndsTheRequest()
-        Declarada(90106)
-        Muda("MovimentoCIOT", 90106, "StatusCancelar", 1, "MotivoCancelar", "Viagem desfeita")
+        Declarada(92106)
+        Muda("MovimentoCIOT", 92106, "StatusCancelar", 1, "MotivoCancelar", "Viagem desfeita")
         worker.Processa()
-        Assert.Equal(4, CInt(Campo("SELECT StatusCancelar AS v FROM MovimentoCIOT WHERE Controle = @c", 90106)))
-        Assert.NotNull(Campo("SELECT ProtocoloCancelar AS v FROM MovimentoCIOT WHERE Controle = @c AND DataHoraCancelar IS NOT NULL", 90106))
-        Assert.Contains("Viagem desfeita", CStr(Campo("SELECT cancJSON AS v FROM CTE..CIOT WHERE Controle = @c", 90106)))
-        Muda("MovimentoCIOT", 90106, "StatusCancelar", 1)
+        Assert.Equal(4, CInt(Campo("SELECT StatusCancelar AS v FROM MovimentoCIOT WHERE Controle = @c", 92106)))
+        Assert.NotNull(Campo("SELECT ProtocoloCancelar AS v FROM MovimentoCIOT WHERE Controle = @c AND DataHoraCancelar IS NOT NULL", 92106))
+        Assert.Contains("Viagem desfeita", CStr(Campo("SELECT cancJSON AS v FROM CTE..CIOT WHERE Controle = @c", 92106)))
+        Muda("MovimentoCIOT", 92106, "StatusCancelar", 1)
         worker.Processa()
-        Assert.Equal(4, CInt(Campo("SELECT StatusCancelar AS v FROM MovimentoCIOT WHERE Controle = @c", 90106)))
-        Assert.Contains("já cancelada", CStr(Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 90106)))
+        Assert.Equal(4, CInt(Campo("SELECT StatusCancelar AS v FROM MovimentoCIOT WHERE Controle = @c", 92106)))
+        Assert.Contains("já cancelada", CStr(Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 92106)))
     End Sub
 
     <Fact>
     Public Sub EncerrarCIOTClosesTheOperation()
-        Declarada(90107)
-        Muda("MovimentoCIOT", 90107, "StatusEncerrar", 1)
+        Declarada(92107)
+        Muda("MovimentoCIOT", 92107, "StatusEncerrar", 1)
         worker.Processa()
-        Assert.Equal(4, CInt(Campo("SELECT StatusEncerrar AS v FROM MovimentoCIOT WHERE Controle = @c AND DataEncerramento IS NOT NULL", 90107)))
-        Assert.Contains("""PesoTotalCarga"":""12000.00""", CStr(Campo("SELECT enceJSON AS v FROM CTE..CIOT WHERE Controle = @c", 90107)))
-        Assert.Contains("""Codigo"":""110""", CStr(Campo("SELECT retEnceJSON AS v FROM CTE..CIOT WHERE Controle = @c", 90107)))
+        Assert.Equal(4, CInt(Campo("SELECT StatusEncerrar AS v FROM MovimentoCIOT WHERE Controle = @c AND DataEncerramento IS NOT NULL", 92107)))
+        Assert.Contains("""PesoTotalCarga"":""12000.00""", CStr(Campo("SELECT enceJSON AS v FROM CTE..CIOT WHERE Controle = @c", 92107)))
+        Assert.Contains("""Codigo"":""110""", CStr(Campo("SELECT retEnceJSON AS v FROM CTE..CIOT WHERE Controle = @c", 92107)))
     End Sub
 
     <Fact>
     Public Sub RetificarCIOTRectifiesTheOperation()
-        Declarada(90108)
-        db.Execute("DELETE FROM MovimentoCIOTRetificar WHERE Controle = 90198")
-        Grava("MovimentoCIOTRetificar", "Controle", 90198, "ControleCIOT", 90108, "Status", 1, "ValorFrete", 1800.75, "DataFimViagem", Today.AddDays(5),
+        Declarada(92108)
+        db.Execute("DELETE FROM MovimentoCIOTRetificar WHERE Controle = 92198")
+        Grava("MovimentoCIOTRetificar", "Controle", 92198, "ControleCIOT", 92108, "Status", 1, "ValorFrete", 1800.75, "DataFimViagem", Today.AddDays(5),
               "CodigoMunicipioOrigem", 9001, "CodigoMunicipioDestino", 9002, "CodigoNCMNaturezaCarga", "0901", "PesoCarga", 11000, "TipoCargaANTT", "5")
         worker.Processa()
-        Assert.Equal(3, CInt(Campo("SELECT Status AS v FROM MovimentoCIOTRetificar WHERE Controle = @c AND DataRetificacao IS NOT NULL", 90198)))
-        Assert.NotNull(Campo("SELECT ProtocoloRetificacao AS v FROM MovimentoCIOTRetificar WHERE Controle = @c", 90198))
-        Assert.Contains("""ValorFrete"":""1800.75""", CStr(Campo("SELECT retificJSON AS v FROM CTE..CIOT WHERE Controle = @c", 90108)))
-        Assert.Contains("retificada", CStr(Campo("SELECT retRetificJSON AS v FROM CTE..CIOT WHERE Controle = @c", 90108)))
+        Assert.Equal(3, CInt(Campo("SELECT Status AS v FROM MovimentoCIOTRetificar WHERE Controle = @c AND DataRetificacao IS NOT NULL", 92198)))
+        Assert.NotNull(Campo("SELECT ProtocoloRetificacao AS v FROM MovimentoCIOTRetificar WHERE Controle = @c", 92198))
+        Assert.Contains("""ValorFrete"":""1800.75""", CStr(Campo("SELECT retificJSON AS v FROM CTE..CIOT WHERE Controle = @c", 92108)))
+        Assert.Contains("retificada", CStr(Campo("SELECT retRetificJSON AS v FROM CTE..CIOT WHERE Controle = @c", 92108)))
     End Sub
 End Class
