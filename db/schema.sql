@@ -51,3 +51,35 @@ CREATE TABLE geral.Cidade (
     UF text,
     CodigoIBGE int
 );
+
+-- ===== Delivery proof (ComprovanteEntrega) =====
+ALTER TABLE crp0001.Filial ADD COLUMN IF NOT EXISTS TipoDocumento smallint, ADD COLUMN IF NOT EXISTS HorarioVerao smallint,
+    ADD COLUMN IF NOT EXISTS FusoHorario text, ADD COLUMN IF NOT EXISTS AmbienteNFE smallint, ADD COLUMN IF NOT EXISTS AmbienteCTE smallint,
+    ADD COLUMN IF NOT EXISTS VersaoCTE text, ADD COLUMN IF NOT EXISTS UF text, ADD COLUMN IF NOT EXISTS Certificado text,
+    ADD COLUMN IF NOT EXISTS CertificadoBase64 text, ADD COLUMN IF NOT EXISTS CertificadoSenha text,
+    ADD COLUMN IF NOT EXISTS CertificadoA3 text, ADD COLUMN IF NOT EXISTS CertificadoA3Senha text;
+ALTER TABLE geral.UFRegiao ADD COLUMN IF NOT EXISTS CodigoIBGE int;
+
+CREATE TABLE geral.MovimentoComprovanteEntrega (
+    Guid uuid PRIMARY KEY, Filial int, Origem text, ChaveEvento text, SequenciaEvento int, tpAmb smallint,
+    DataEvento timestamp, DataHoraEntrega timestamp, DocRecebedor text, NomeRecebedor text, Latitude text, Longitude text,
+    ImagemBase64 text, nTentativa int, tpMotivo int, xJustMotivo text, OperadorInclusao int,
+    StatusEvento smallint, StatusCancelar smallint, MensagemErroEvento text, LoteEvento int, LoteCancelamento int,
+    xml text, OrgaoEvento int, ProtocoloEvento text, DataProtocoloEvento timestamp, XMLResposta text, XMLDistribuicao text,
+    ProtocoloCancelar text, DataReciboCancelar timestamp, XMLDistribuicaoCancelamento text,
+    DataAlt timestamp, OperadorAlt int
+);
+
+CREATE TABLE IF NOT EXISTS geral.MovimentoNFE (Controle float8);
+ALTER TABLE geral.MovimentoNFE ADD COLUMN IF NOT EXISTS Chave text, ADD COLUMN IF NOT EXISTS Status smallint;
+CREATE TABLE IF NOT EXISTS geral.MovimentoCTE (Controle float8);
+ALTER TABLE geral.MovimentoCTE ADD COLUMN IF NOT EXISTS Chave text, ADD COLUMN IF NOT EXISTS Status smallint,
+    ADD COLUMN IF NOT EXISTS Protocolo text;
+CREATE TABLE IF NOT EXISTS geral.ConhecimentoNF (ControleCTE float8);
+ALTER TABLE geral.ConhecimentoNF ADD COLUMN IF NOT EXISTS Chave text;
+CREATE TABLE IF NOT EXISTS geral.Movimento (Controle float8);
+ALTER TABLE geral.Movimento ADD COLUMN IF NOT EXISTS StatusPedido int,
+    ADD COLUMN IF NOT EXISTS DataAlt timestamp, ADD COLUMN IF NOT EXISTS OperadorAlt int;
+CREATE TABLE IF NOT EXISTS geral.ConhecimentoE (Controle float8);
+ALTER TABLE geral.ConhecimentoE ADD COLUMN IF NOT EXISTS StatusConhecimento int,
+    ADD COLUMN IF NOT EXISTS DataAlt timestamp, ADD COLUMN IF NOT EXISTS OperadorAlt int;

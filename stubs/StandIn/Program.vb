@@ -31,6 +31,13 @@ Module Program
 
     Private Sub PreencheRotas()
         ' Each service adds its lines here, e.g.: Rotas.Add(New Rota("mdfe*.svrs.rs.gov.br", "/ws/MDFeStatusServico/", AddressOf Mdfe.StatusServico, "mdfeStatusServicoMDF"))
+        ' Delivery proof and failed delivery events (Comprovante.vb)
+        Rotas.Add(New Rota("*.nfe.fazenda.gov.br", "/NFeRecepcaoEvento4/", AddressOf Comprovante.NFe))
+        Rotas.Add(New Rota("nfe*.svrs.rs.gov.br", "/ws/recepcaoevento/", AddressOf Comprovante.NFe))
+        Rotas.Add(New Rota("cte*.svrs.rs.gov.br", "/ws/CTeRecepcaoEventoV4/", AddressOf Comprovante.CTe))
+        Rotas.Add(New Rota("cte*.svrs.rs.gov.br", "/ws/cterecepcaoevento/", AddressOf Comprovante.CTe))
+        Rotas.Add(New Rota("*nfe.fazenda.sp.gov.br", "/cteweb/services/cteRecepcaoEvento", AddressOf Comprovante.CTe))
+        Rotas.Add(New Rota("*cte.fazenda.pr.gov.br", "/cte/CteRecepcaoEvento", AddressOf Comprovante.CTe))
     End Sub
 
     Private fContadores As New Dictionary(Of String, Long)
