@@ -735,7 +735,7 @@ Public Class ComprovanteEntrega
             fErrGuid = vTblInsucessoEntrega.Fields("Guid")
 
             fErrCancelamento = True
-            CancelarInsucessoEntregaEvento(byTblFilial, vTblInsucessoEntrega.Fields("Guid"), vTblInsucessoEntrega.Fields("ChaveEvento"), vTblInsucessoEntrega.Fields("SequenciaEvento"), vTblInsucessoEntrega.Fields("tpAmb"), vTblInsucessoEntrega.Fields("ProtocoloEvento"), vTblInsucessoEntrega.Fields("ProtocoloCTe"), vTblInsucessoEntrega.Fields("Origem"))
+            CancelarInsucessoEntregaEvento(byTblFilial, vTblInsucessoEntrega.Fields("Guid"), vTblInsucessoEntrega.Fields("ChaveEvento"), vTblInsucessoEntrega.Fields("SequenciaEvento"), vTblInsucessoEntrega.Fields("tpAmb"), vTblInsucessoEntrega.Fields("ProtocoloEvento"), fCommander.ValNull(vTblInsucessoEntrega.Fields("ProtocoloCTe"), ""), vTblInsucessoEntrega.Fields("Origem"))
 
             vTblInsucessoEntrega.MoveNext()
         Loop
@@ -1659,7 +1659,7 @@ Public Class ComprovanteEntrega
                 Exit Sub
             End Try
 
-            validaXML(oDocCTe, fCommander.Caminho & "\Schema\evCancCECTe_v" & byTblFilial.Fields("VersaoCTE") & ".xsd", byTblFilial.Fields("VersaoCTE"))
+            validaXML(oDocCTe, fCommander.Caminho & "\Schema\evCancCECTe_v" & byTblFilial.Fields("VersaoCTE") & ".xsd", fXmlNameSpaceCTe)
 
 
             vtblConsulta.Open("SELECT StatusCancelar FROM MovimentoComprovanteEntrega WHERE Guid = '" & byGuid.ToString & "'", dbNFE)
@@ -1733,7 +1733,7 @@ Public Class ComprovanteEntrega
                 If byAmbiente <> 2 Then byRetornoLink = Replace(byRetornoLink, "https://cte-homologacao.svrs.rs.gov.br", "https://cte.svrs.rs.gov.br")
             Case "PR"
                 byRetornoLink = "https://homologacao.cte.fazenda.pr.gov.br/cte/CteRecepcaoEvento?wsdl"
-                If byAmbiente <> 2 Then byRetornoLink = Replace(byRetornoLink, "https://homologacao.cte.fazenda.pr.gov.br", vbTab & "https://cte.fazenda.pr.gov.br")
+                If byAmbiente <> 2 Then byRetornoLink = Replace(byRetornoLink, "https://homologacao.cte.fazenda.pr.gov.br", "https://cte.fazenda.pr.gov.br")
             Case "PA", "SC"
                 byRetornoLink = "https://cte-homologacao.svrs.rs.gov.br/ws/cterecepcaoevento/cterecepcaoevento.asmx"
                 If byAmbiente <> 2 Then byRetornoLink = Replace(byRetornoLink, "https://cte-homologacao.svrs.rs.gov.br", "https://cte.svrs.rs.gov.br")
@@ -1762,7 +1762,7 @@ Public Class ComprovanteEntrega
         Do While vTblLoop.EOF = False
 
             On Error Resume Next
-            Kill(fCommander.Caminho & "Arquivo\MovimentoComprovanteEntrega\" & vTblLoop.Fields("arquivo"))
+            Kill(fCommander.Caminho & "\Arquivo\MovimentoComprovanteEntrega\" & vTblLoop.Fields("arquivo"))
             On Error GoTo 0
 
             fCommander.Exclusao("Arquivo", " WHERE Origem = 'MovimentoComprovanteEntrega' AND Controle = " & vTblLoop.Fields("Controle"), dbNFE)
