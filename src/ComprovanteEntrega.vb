@@ -726,7 +726,7 @@ Public Class ComprovanteEntrega
         vSQL = vSQL & " MovimentoComprovanteEntrega.ProtocoloEvento, MovimentoComprovanteEntrega.Origem, MovimentoCTe.Protocolo ProtocoloCTe"
         vSQL = vSQL & " FROM MovimentoComprovanteEntrega"
         vSQL = vSQL & " LEFT JOIN MovimentoCTe ON MovimentoCTe.Chave = MovimentoComprovanteEntrega.ChaveEvento"
-        vSQL = vSQL & " WHERE MovimentoComprovanteEntrega.StatusCancelar = 1"
+        vSQL = vSQL & " WHERE MovimentoComprovanteEntrega.StatusCancelar = 1 AND (MovimentoComprovanteEntrega.Origem = 'NFeInsu' OR MovimentoComprovanteEntrega.Origem = 'CTeInsu')"
         'FILIAL
         vSQL = vSQL & " AND MovimentoComprovanteEntrega.Filial = " & byTblFilial.Fields("Codigo")
 
@@ -882,7 +882,7 @@ Public Class ComprovanteEntrega
                 vtblConsulta.Open(vVerificaAuto, dbNFE)
                 If vtblConsulta.EOF = False Then
                     Try
-                        vXMLRetorno = GerarXMLDistribuicaoNFE(oDocCTe.OuterXml, oDoc.OuterXml)
+                        If byOrigem = "NFeInsu" Then vXMLRetorno = GerarXMLDistribuicaoNFE(oDocCTe.OuterXml, oDoc.OuterXml) Else vXMLRetorno = GerarXMLDistribuicaoCTE(oDocCTe.OuterXml, oDoc.OuterXml, "4.00")
                     Catch ex As Exception
                     End Try
 
@@ -1741,7 +1741,7 @@ Public Class ComprovanteEntrega
                 byRetornoLink = "https://homologacao.nfe.fazenda.sp.gov.br/cteweb/services/cteRecepcaoEvento.asmx"
                 If byAmbiente <> 2 Then byRetornoLink = Replace(byRetornoLink, "https://homologacao.nfe.fazenda.sp.gov.br", "https://nfe.fazenda.sp.gov.br")
             Case Else
-                Imprime("Link do webservica não encontrado para a UF do emitente [" & byUF & "]!", byControleCTE)
+                Imprime("Link do webservica não encontrado para a UF do emitente [" & byUF & "]!", byControleCTE, True, True, fErrCancelamento)
                 Return False
         End Select
 

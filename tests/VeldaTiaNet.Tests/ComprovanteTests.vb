@@ -88,6 +88,7 @@ Public Class ComprovanteTests
         Assert.Matches("^43\d{13}$", Campo(g, "ProtocoloCancelar"))
         Assert.NotEqual(Campo(g, "ProtocoloEvento"), Campo(g, "ProtocoloCancelar"))
         Assert.False(IsDBNull(Campo(g, "DataReciboCancelar")))
+        Assert.Contains("<retEvento", Campo(g, "XMLDistribuicaoCancelamento"))
         Assert.Single(Enviados(tpEvento, chave))
         Assert.Equal(0, CInt(Valor(db, "SELECT COUNT(*) AS v FROM Arquivo WHERE Chave = '" & chave & "'")))
         Assert.False(IO.File.Exists(imagem))
@@ -166,6 +167,18 @@ Public Class ComprovanteTests
         Assert.Equal(2, CInt(Campo(g, "StatusEvento")))
         Assert.True(IsDBNull(Campo(g, "ProtocoloEvento")))
         Assert.Contains("236", Campo(g, "MensagemErroEvento"))
+    End Sub
+
+    <Fact>
+    Public Sub CancelamentoDeComprovanteCTeSemLinkNaUFNaoViraInsucesso()
+        Grava("UFRegiao", "Estado", "'MG'", {"Estado", "MG", "CodigoIBGE", 31})
+        db.Execute("UPDATE crp0001.Filial SET UF = 'MG' WHERE Codigo = " & Filial)
+        Dim chave = NovaChave("57")
+        Dim g = Semeia("CTe", chave, "StatusEvento", 3, "StatusCancelar", 1, "tpAmb", 2, "ProtocoloEvento", "431260000099999")
+        Call New ComprovanteEntrega(db, cmd).Processa()
+        Assert.Equal(3, CInt(Campo(g, "StatusEvento")))
+        Assert.Equal(2, CInt(Campo(g, "StatusCancelar")))
+        Assert.Empty(Enviados("110191", chave))
     End Sub
 
     <Fact>
