@@ -174,6 +174,7 @@ Public Class ComprovanteTests
         Grava("UFRegiao", "Estado", "'MG'", {"Estado", "MG", "CodigoIBGE", 31})
         db.Execute("UPDATE crp0001.Filial SET UF = 'MG' WHERE Codigo = " & Filial)
         Dim chave = NovaChave("57")
+        Grava("MovimentoCTE", "Chave", "'" & chave & "'", {"Controle", 2, "Chave", chave, "Status", 1, "Protocolo", "131260000012345"})
         Dim g = Semeia("CTe", chave, "StatusEvento", 3, "StatusCancelar", 1, "tpAmb", 2, "ProtocoloEvento", "431260000099999")
         Call New ComprovanteEntrega(db, cmd).Processa()
         Assert.Equal(3, CInt(Campo(g, "StatusEvento")))
