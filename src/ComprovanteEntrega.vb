@@ -1733,7 +1733,7 @@ Public Class ComprovanteEntrega
                 If byAmbiente <> 2 Then byRetornoLink = Replace(byRetornoLink, "https://cte-homologacao.svrs.rs.gov.br", "https://cte.svrs.rs.gov.br")
             Case "PR"
                 byRetornoLink = "https://homologacao.cte.fazenda.pr.gov.br/cte/CteRecepcaoEvento?wsdl"
-                If byAmbiente <> 2 Then byRetornoLink = Replace(byRetornoLink, "https://homologacao.cte.fazenda.pr.gov.br", "https://cte.fazenda.pr.gov.br")
+                If byAmbiente <> 2 Then byRetornoLink = Replace(byRetornoLink, "https://homologacao.cte.fazenda.pr.gov.br", vbTab & "https://cte.fazenda.pr.gov.br")
             Case "PA", "SC"
                 byRetornoLink = "https://cte-homologacao.svrs.rs.gov.br/ws/cterecepcaoevento/cterecepcaoevento.asmx"
                 If byAmbiente <> 2 Then byRetornoLink = Replace(byRetornoLink, "https://cte-homologacao.svrs.rs.gov.br", "https://cte.svrs.rs.gov.br")
