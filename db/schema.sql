@@ -53,6 +53,8 @@ CREATE TABLE geral.Cidade (
 );
 
 -- ===== Delivery proof (ComprovanteEntrega) =====
+-- ConfigRelatorio entries it reads (none by default): CEImpressaoStatusNFeAlterarAposCE / CEImpressaoStatusCTeAlterarAposCE,
+-- Dado = the Movimento.StatusPedido / ConhecimentoE.StatusConhecimento an accepted proof sets (then GravaHistoricoPedido).
 ALTER TABLE crp0001.Filial ADD COLUMN IF NOT EXISTS TipoDocumento smallint, ADD COLUMN IF NOT EXISTS HorarioVerao smallint,
     ADD COLUMN IF NOT EXISTS FusoHorario text, ADD COLUMN IF NOT EXISTS AmbienteNFE smallint, ADD COLUMN IF NOT EXISTS AmbienteCTE smallint,
     ADD COLUMN IF NOT EXISTS VersaoCTE text, ADD COLUMN IF NOT EXISTS UF text, ADD COLUMN IF NOT EXISTS Certificado text,
