@@ -31,6 +31,9 @@ Module Program
 
     Private Sub PreencheRotas()
         ' Each service adds its lines here, e.g.: Rotas.Add(New Rota("mdfe*.svrs.rs.gov.br", "/ws/MDFeStatusServico/", AddressOf Mdfe.StatusServico, "mdfeStatusServicoMDF"))
+        Rotas.Add(New Rota("*transportesbra.com.br", "/frete/TMS/FreteService.svc", AddressOf Target.Atende))
+        Antt.Rotas(Rotas)
+        Ndd.Rotas(Rotas)
         ' Delivery proof and failed delivery events (Comprovante.vb)
         Rotas.Add(New Rota("*.nfe.fazenda.gov.br", "/NFeRecepcaoEvento4/", AddressOf Comprovante.NFe))
         Rotas.Add(New Rota("nfe*.svrs.rs.gov.br", "/ws/recepcaoevento/", AddressOf Comprovante.NFe))

@@ -1,7 +1,6 @@
 ''' <summary>Delivery proofs and failed deliveries: ComprovanteEntrega's Processa sends the NF-e and CT-e
 ''' events of the rows seeded here to the stand-in and writes its answers back.</summary>
 Public Class ComprovanteTests
-    ' Read once: after a SOAP proxy has read My.Settings, Mono's ConfigurationManager no longer gives the tests' appSettings.
     Private Shared ReadOnly db As Connection = Conectar(), cmd As Commander = NovoCommander(), Log = Setting("StandInLog")
     Private Const Filial = 7001, A1 = "/var/lib/veldatia/a1"
     Private Shared ReadOnly Sorteio As New Random
@@ -161,7 +160,7 @@ Public Class ComprovanteTests
     <Fact>
     Public Sub RejeicaoDaChaveDeixaOEventoEmErro()
         Dim chave = NovaChave("55", True)
-        Grava("MovimentoNFE", "Chave", "'" & chave & "'", {"Controle", 1, "Chave", chave, "Status", 1})
+        Grava("MovimentoNFE", "Chave", "'" & chave & "'", {"Controle", Sorteio.Next(1, 1000000000), "Chave", chave, "Status", 1})
         Dim g = Semeia("NFe", chave)
         Call New ComprovanteEntrega(db, cmd).Processa()
         Assert.Equal(2, CInt(Campo(g, "StatusEvento")))
@@ -174,7 +173,7 @@ Public Class ComprovanteTests
         Grava("UFRegiao", "Estado", "'MG'", {"Estado", "MG", "CodigoIBGE", 31})
         db.Execute("UPDATE crp0001.Filial SET UF = 'MG' WHERE Codigo = " & Filial)
         Dim chave = NovaChave("57")
-        Grava("MovimentoCTE", "Chave", "'" & chave & "'", {"Controle", 2, "Chave", chave, "Status", 1, "Protocolo", "131260000012345"})
+        Grava("MovimentoCTE", "Chave", "'" & chave & "'", {"Controle", Sorteio.Next(1, 1000000000), "Chave", chave, "Status", 1, "Protocolo", "131260000012345"})
         Dim g = Semeia("CTe", chave, "StatusEvento", 3, "StatusCancelar", 1, "tpAmb", 2, "ProtocoloEvento", "431260000099999")
         Call New ComprovanteEntrega(db, cmd).Processa()
         Assert.Equal(3, CInt(Campo(g, "StatusEvento")))
