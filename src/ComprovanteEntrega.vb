@@ -726,7 +726,7 @@ Public Class ComprovanteEntrega
         vSQL = vSQL & " MovimentoComprovanteEntrega.ProtocoloEvento, MovimentoComprovanteEntrega.Origem, MovimentoCTe.Protocolo ProtocoloCTe"
         vSQL = vSQL & " FROM MovimentoComprovanteEntrega"
         vSQL = vSQL & " LEFT JOIN MovimentoCTe ON MovimentoCTe.Chave = MovimentoComprovanteEntrega.ChaveEvento"
-        vSQL = vSQL & " WHERE MovimentoComprovanteEntrega.StatusCancelar = 1"
+        vSQL = vSQL & " WHERE MovimentoComprovanteEntrega.StatusCancelar = 1 AND (MovimentoComprovanteEntrega.Origem = 'NFeInsu' OR MovimentoComprovanteEntrega.Origem = 'CTeInsu')"
         'FILIAL
         vSQL = vSQL & " AND MovimentoComprovanteEntrega.Filial = " & byTblFilial.Fields("Codigo")
 
@@ -735,7 +735,7 @@ Public Class ComprovanteEntrega
             fErrGuid = vTblInsucessoEntrega.Fields("Guid")
 
             fErrCancelamento = True
-            CancelarInsucessoEntregaEvento(byTblFilial, vTblInsucessoEntrega.Fields("Guid"), vTblInsucessoEntrega.Fields("ChaveEvento"), vTblInsucessoEntrega.Fields("SequenciaEvento"), vTblInsucessoEntrega.Fields("tpAmb"), vTblInsucessoEntrega.Fields("ProtocoloEvento"), vTblInsucessoEntrega.Fields("ProtocoloCTe"), vTblInsucessoEntrega.Fields("Origem"))
+            CancelarInsucessoEntregaEvento(byTblFilial, vTblInsucessoEntrega.Fields("Guid"), vTblInsucessoEntrega.Fields("ChaveEvento"), vTblInsucessoEntrega.Fields("SequenciaEvento"), vTblInsucessoEntrega.Fields("tpAmb"), vTblInsucessoEntrega.Fields("ProtocoloEvento"), fCommander.ValNull(vTblInsucessoEntrega.Fields("ProtocoloCTe"), ""), vTblInsucessoEntrega.Fields("Origem"))
 
             vTblInsucessoEntrega.MoveNext()
         Loop
@@ -882,7 +882,7 @@ Public Class ComprovanteEntrega
                 vtblConsulta.Open(vVerificaAuto, dbNFE)
                 If vtblConsulta.EOF = False Then
                     Try
-                        vXMLRetorno = GerarXMLDistribuicaoNFE(oDocCTe.OuterXml, oDoc.OuterXml)
+                        If byOrigem = "NFeInsu" Then vXMLRetorno = GerarXMLDistribuicaoNFE(oDocCTe.OuterXml, oDoc.OuterXml) Else vXMLRetorno = GerarXMLDistribuicaoCTE(oDocCTe.OuterXml, oDoc.OuterXml, "4.00")
                     Catch ex As Exception
                     End Try
 
@@ -1659,7 +1659,7 @@ Public Class ComprovanteEntrega
                 Exit Sub
             End Try
 
-            validaXML(oDocCTe, fCommander.Caminho & "\Schema\evCancCECTe_v" & byTblFilial.Fields("VersaoCTE") & ".xsd", byTblFilial.Fields("VersaoCTE"))
+            validaXML(oDocCTe, fCommander.Caminho & "\Schema\evCancCECTe_v" & byTblFilial.Fields("VersaoCTE") & ".xsd", fXmlNameSpaceCTe)
 
 
             vtblConsulta.Open("SELECT StatusCancelar FROM MovimentoComprovanteEntrega WHERE Guid = '" & byGuid.ToString & "'", dbNFE)
@@ -1741,7 +1741,7 @@ Public Class ComprovanteEntrega
                 byRetornoLink = "https://homologacao.nfe.fazenda.sp.gov.br/cteweb/services/cteRecepcaoEvento.asmx"
                 If byAmbiente <> 2 Then byRetornoLink = Replace(byRetornoLink, "https://homologacao.nfe.fazenda.sp.gov.br", "https://nfe.fazenda.sp.gov.br")
             Case Else
-                Imprime("Link do webservica não encontrado para a UF do emitente [" & byUF & "]!", byControleCTE)
+                Imprime("Link do webservica não encontrado para a UF do emitente [" & byUF & "]!", byControleCTE, True, True, fErrCancelamento)
                 Return False
         End Select
 
@@ -1762,7 +1762,7 @@ Public Class ComprovanteEntrega
         Do While vTblLoop.EOF = False
 
             On Error Resume Next
-            Kill(fCommander.Caminho & "Arquivo\MovimentoComprovanteEntrega\" & vTblLoop.Fields("arquivo"))
+            Kill(fCommander.Caminho & "\Arquivo\MovimentoComprovanteEntrega\" & vTblLoop.Fields("arquivo"))
             On Error GoTo 0
 
             fCommander.Exclusao("Arquivo", " WHERE Origem = 'MovimentoComprovanteEntrega' AND Controle = " & vTblLoop.Fields("Controle"), dbNFE)

@@ -10,7 +10,8 @@ Module Start
         Dim workers As New List(Of Object) From {
             New CIOT_Target(db, commander),
             New CIOT_ANTT(db, commander),
-            New CIOT_NDD(db, commander)
+            New CIOT_NDD(db, commander),
+            New ComprovanteEntrega(db, commander)
         }
         Do
             For Each worker In workers

@@ -34,6 +34,13 @@ Module Program
         Rotas.Add(New Rota("*transportesbra.com.br", "/frete/TMS/FreteService.svc", AddressOf Target.Atende))
         Antt.Rotas(Rotas)
         Ndd.Rotas(Rotas)
+        ' Delivery proof and failed delivery events (Comprovante.vb)
+        Rotas.Add(New Rota("*.nfe.fazenda.gov.br", "/NFeRecepcaoEvento4/", AddressOf Comprovante.NFe))
+        Rotas.Add(New Rota("nfe*.svrs.rs.gov.br", "/ws/recepcaoevento/", AddressOf Comprovante.NFe))
+        Rotas.Add(New Rota("cte*.svrs.rs.gov.br", "/ws/CTeRecepcaoEventoV4/", AddressOf Comprovante.CTe))
+        Rotas.Add(New Rota("cte*.svrs.rs.gov.br", "/ws/cterecepcaoevento/", AddressOf Comprovante.CTe))
+        Rotas.Add(New Rota("*nfe.fazenda.sp.gov.br", "/cteweb/services/cteRecepcaoEvento", AddressOf Comprovante.CTe))
+        Rotas.Add(New Rota("*cte.fazenda.pr.gov.br", "/cte/CteRecepcaoEvento", AddressOf Comprovante.CTe))
     End Sub
 
     Private fContadores As New Dictionary(Of String, Long)
