@@ -21,7 +21,7 @@ su postgres -c "dropdb --if-exists $DB && createdb -O veldatia $DB"
 PGPASSWORD=veldatia psql -q -h localhost -U veldatia -d "$DB" -v ON_ERROR_STOP=1 -f db/schema.sql
 
 # --- data files under Caminho ---
-mkdir -p "$CAMINHO"
+mkdir -p "$CAMINHO/log"
 if [ -d src/Caminho ]; then cp -r src/Caminho/. "$CAMINHO/"; fi
 
 # --- stand-ins ---
