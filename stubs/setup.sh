@@ -8,9 +8,9 @@ DB=${VELDATIA_DB:-veldatia}
 CAMINHO=${VELDATIA_CAMINHO:-/var/lib/veldatia/caminho}
 
 # --- packages ---
-if ! command -v mono >/dev/null || ! command -v pg_ctlcluster >/dev/null || ! command -v nginx >/dev/null; then
+if ! command -v mono >/dev/null || ! command -v pg_ctlcluster >/dev/null || ! command -v nginx >/dev/null || ! command -v pdftotext >/dev/null; then
   apt-get update -qq
-  DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete ca-certificates-mono postgresql nginx openssl >/dev/null
+  DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete ca-certificates-mono postgresql nginx openssl poppler-utils >/dev/null
 fi
 
 # --- database ---
@@ -21,7 +21,7 @@ su postgres -c "dropdb --if-exists $DB && createdb -O veldatia $DB"
 PGPASSWORD=veldatia psql -q -h localhost -U veldatia -d "$DB" -v ON_ERROR_STOP=1 -f db/schema.sql
 
 # --- data files under Caminho ---
-mkdir -p "$CAMINHO"
+mkdir -p "$CAMINHO/log"
 if [ -d src/Caminho ]; then cp -r src/Caminho/. "$CAMINHO/"; fi
 
 # --- stand-ins ---
@@ -29,7 +29,7 @@ if [ -d src/Caminho ]; then cp -r src/Caminho/. "$CAMINHO/"; fi
 # host name the code calls, those names sent to 127.0.0.1 in /etc/hosts, nginx ending TLS on 127.0.0.1:443
 # (and :6061, the eFrete settings' port) and handing each request to the stand-in with its Host header,
 # the stand-in built and started, and the branches' A1 test certificates. Safe to run again.
-SI_ROOT="$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)"
+SI_ROOT="$PWD"  # the top of this script went to the repo root
 STANDIN_PORT="${STANDIN_PORT:-8180}"
 STANDIN_LOG="${STANDIN_LOG:-/tmp/standin}"
 PKI=/var/lib/veldatia
@@ -68,7 +68,7 @@ if [ ! -s "$PKI/server.crt" ] || [ "$(cat "$PKI/server.san" 2>/dev/null)" != "$S
 fi
 
 # /etc/hosts: the names to this machine (rewritten in place: /etc/hosts may be a mount).
-{ grep -v '# stand-in$' /etc/hosts; for h in $STANDIN_HOSTS; do echo "127.0.0.1 $h # stand-in"; done; } > /tmp/hosts.standin
+{ grep -v '# stand-in$' /etc/hosts || true; for h in $STANDIN_HOSTS; do echo "127.0.0.1 $h # stand-in"; done; } > /tmp/hosts.standin
 cat /tmp/hosts.standin > /etc/hosts && rm -f /tmp/hosts.standin
 
 # nginx: TLS for those names, to the stand-in with the original Host header.
@@ -111,9 +111,9 @@ if [ ! -s "$PKI/a1.pfx" ] || ! openssl pkcs12 -in "$PKI/a1.pfx" -passin "file:$P
 fi
 [ -s "$PKI/a1-expired.pfx" ] || si_a1 a1-expired "$(date -u -d '-2 years' +%Y%m%d000000Z)" "$(date -u -d '-1 day' +%Y%m%d000000Z)"
 # Branches without a certificate get the valid A1 the way ObterCertificado reads it (once the columns exist).
-SI_DB="${SI_DB:-veldatia}"
-if runuser -u postgres -- psql -d "$SI_DB" -tAc "SELECT 1 FROM information_schema.columns WHERE table_schema='crp0001'
-     AND lower(table_name)='filial' AND lower(column_name)='certificadobase64'" 2>/dev/null | grep -q 1; then
+SI_DB="${SI_DB:-$DB}"
+if [ "$(runuser -u postgres -- psql -d "$SI_DB" -tAc "SELECT 1 FROM information_schema.columns WHERE table_schema='crp0001'
+     AND lower(table_name)='filial' AND lower(column_name)='certificadobase64'" 2>/dev/null)" = 1 ]; then
   echo "UPDATE crp0001.Filial SET CertificadoBase64='$(base64 -w0 "$PKI/a1.pfx")', CertificadoSenha='$(cat "$PKI/a1.pwd")'
         WHERE COALESCE(CertificadoBase64,'')='';" | runuser -u postgres -- psql -q -d "$SI_DB"
 fi
