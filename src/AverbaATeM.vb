@@ -149,7 +149,7 @@ Public Class AverbaATeM
         ' New messages are put in front of the stored text, so the newest entry comes first. For
         ' example, "dd/mm/yyyy hh:mm:ss", then the message, then a blank line, then the previous
         ' MensagemErro.
-        tblLog.Add("MensagemErro", FormatDateTime(Now, DateFormat.GeneralDate) & vbNewLine & byMSG & vbNewLine & vbNewLine & tblTransportadoraAverbacao.Fields("MensagemErro"), Recordset.TP.Text)
+        tblLog.Add("MensagemErro", FormatDateTime(Now, DateFormat.GeneralDate) & vbNewLine & Replace(byMSG, "'", "''") & vbNewLine & vbNewLine & tblTransportadoraAverbacao.Fields("MensagemErro"), Recordset.TP.Text)
         ' LogMensagem updates only MensagemErro and leaves every status untouched. The other modes
         ' also set exactly one status column: Status, StatusCancelar or StatusEncerrar.
         If byModo <> Imprime_Modo.LogMensagem Then

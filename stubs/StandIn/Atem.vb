@@ -12,7 +12,7 @@ Module Atem
         If usuario = "" Or senha = "" Or codatm = "" Then erros.Add("001|Usuário, senha ou código AT&M não informado")
         SyncLock fSenhas
             If usuario <> "" AndAlso Not fSenhas.ContainsKey(usuario) Then fSenhas(usuario) = senha
-            If usuario <> "" AndAlso fSenhas(usuario) <> senha Then erros.Add("002|Usuário '" & usuario & "' ou senha inválidos")
+            If usuario <> "" AndAlso fSenhas(usuario) <> senha Then erros.Add("002|Usuário ou senha inválidos")
         End SyncLock
         Dim doc As New XmlDocument, tipo = "", chave = "", valor = ""
         Try

@@ -159,7 +159,7 @@ Public Class AverbacaoTests
         Linha(885102, 885001, "CT-e", 885, chave, 1)
         Processa()
         Assert.Equal(2, CInt(Coluna(885102, "Status")))
-        Assert.Contains("Erro ao averbar CT-e: 002 - Usuário 'averba885' ou senha inválidos", CStr(Coluna(885102, "MensagemErro")))
+        Assert.Contains("Erro ao averbar CT-e: 002 - Usuário ou senha inválidos", CStr(Coluna(885102, "MensagemErro")))
         Assert.True(IsDBNull(Coluna(885102, "AverbacaoData")))
     End Sub
 End Class
