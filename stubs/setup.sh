@@ -13,6 +13,12 @@ if ! command -v mono >/dev/null || ! command -v pg_ctlcluster >/dev/null || ! co
   DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete ca-certificates-mono postgresql nginx openssl poppler-utils >/dev/null
 fi
 
+# pt_BR.UTF-8 (LANG of every run): without it Mono's default encoding is ASCII.
+if ! locale -a 2>/dev/null | grep -qi '^pt_BR.utf8$'; then
+  DEBIAN_FRONTEND=noninteractive apt-get install -y -qq locales >/dev/null
+  sed -i 's/^# *pt_BR.UTF-8 UTF-8/pt_BR.UTF-8 UTF-8/' /etc/locale.gen && locale-gen >/dev/null
+fi
+
 # --- database ---
 pg_ctlcluster "$(ls /usr/lib/postgresql | sort -n | tail -1)" main start 2>/dev/null || true
 until su postgres -c "psql -qAtc 'SELECT 1'" >/dev/null 2>&1; do sleep 1; done
