@@ -61,7 +61,7 @@ Partial Public Class MDFE
       cabecalho.cUF = byTblFilial("CodigoIBGE")
 
       Dim strUrl As String = ""
-      If Me.LinkWebService(MDFe_TipoLink.MDFeRecepcaoSinc, byTblFilial("UF"), byTblFilial("AmbienteMDFe"), byTblFilial("VersaoMDFE"), strUrl) Then
+      If Me.LinkWebService(MDFe_TipoLink.MDFeRecepcaoSinc, byTblFilial("UF"), byTblFilial("AmbienteMDFe"), byTblFilial("VersaoMDFE"), strUrl, 0) Then
 
          objNFSinc.Url = strUrl
          Dim strMensagem As String
@@ -137,7 +137,7 @@ Partial Public Class MDFE
                      Me.GravaAverbacao(byTblFilial, rsMensagemErro("Controle"))
                      Me.AlterarParaEmissaoNormal(byTblFilial)
                      strMensagem = " Nota ref. Chave : [" & dsRet.Tables("infProt").Rows(idRet).Item("chMDFe") & "] OK. " & dsRet.Tables("retMDFe").Rows(idRet).Item("cStat") & " - " & dsRet.Tables("retMDFe").Rows(idRet).Item("xMotivo")
-                     ImprimeNovo(strMensagem)
+                     ImprimeNovo(strMensagem, 0, 0, False, False)
                   End If
 
                Case 101
@@ -186,7 +186,7 @@ Partial Public Class MDFE
                               dbMDFE.Execute("UPDATE CTE.dbo.MDFE " & rsMovimentoMDFE.Update & " WHERE Controle =" & byTblMDFe("Controle"))
                               Me.GravaMDFERepositorioControle(byTblMDFe("Controle"), byTblFilial("Codigo"))
                               strMensagem = " Nota ref. Chave : [" & dsEventoMDFe.Tables("infEvento").Rows(0).Item("chMDFe") & "] OK. " & dsRetEventoMDFe.Tables("infEvento").Rows(0).Item("cStat") & " - " & dsRetEventoMDFe.Tables("infEvento").Rows(0).Item("xMotivo")
-                              ImprimeNovo(strMensagem)
+                              ImprimeNovo(strMensagem, 0, 0, False, False)
                            End If
                         End If
                      Next

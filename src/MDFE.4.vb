@@ -262,9 +262,9 @@ Partial Public Class MDFE
                 Exit Sub
             End If
 
-            If UCase(Dir$(sCaminho & "\schema\mdfe_v" & byVersaoMFDE & ".xsd")) <> UCase("mdfe_v" & byVersaoMFDE & ".xsd") Then
+            If UCase(Dir$(sCaminho & "\Schema\mdfe_v" & byVersaoMFDE & ".xsd")) <> UCase("mdfe_v" & byVersaoMFDE & ".xsd") Then
 
-                MsgBox("Arquivo [" & sCaminho & "\schema\mdfe_v" & byVersaoMFDE & ".xsd] não encontrado. Schema completo é necessário para validar XML.")
+                MsgBox("Arquivo [" & sCaminho & "\Schema\mdfe_v" & byVersaoMFDE & ".xsd] não encontrado. Schema completo é necessário para validar XML.")
                 Exit Sub
             End If
 

@@ -34,7 +34,7 @@ Partial Public Class MDFE
                     tblImprimir.Add()
                     ' The new message goes above the earlier text with a timestamp. Quotes are
                     ' doubled because the value ends up inside the UPDATE statement text.
-                    tblImprimir.Add("MensagemErro", FormatDateTime(Now, DateFormat.GeneralDate) & vbCrLf & Replace(byMSG, "'", "''") & vbCrLf & vbCrLf & tblMensagem.Fields("MensagemErro"), Recordset.TP.Descrever)
+                    tblImprimir.Add("MensagemErro", FormatDateTime(Now, Microsoft.VisualBasic.DateFormat.GeneralDate) & vbCrLf & Replace(byMSG, "'", "''") & vbCrLf & vbCrLf & tblMensagem.Fields("MensagemErro"), Recordset.TP.Descrever)
                     If byErro Then
                         ' A status of 0 means none was given, so errors default to 2.
                         If byStatus = 0 Then byStatus = 2
@@ -55,7 +55,7 @@ Partial Public Class MDFE
                 tblMensagem.Open(wSQL, dbMDFE)
                 While Not tblMensagem.EOF
                     tblImprimir.Add()
-                    tblImprimir.Add("MensagemErro", FormatDateTime(Now, DateFormat.GeneralDate) & vbCrLf & Replace(byMSG, "'", "''") & vbCrLf & vbCrLf & tblMensagem.Fields("MensagemErro"), Recordset.TP.Descrever)
+                    tblImprimir.Add("MensagemErro", FormatDateTime(Now, Microsoft.VisualBasic.DateFormat.GeneralDate) & vbCrLf & Replace(byMSG, "'", "''") & vbCrLf & vbCrLf & tblMensagem.Fields("MensagemErro"), Recordset.TP.Descrever)
                     If byErro Then
                         If byStatus = 0 Then byStatus = 2
                         ' The event being processed decides which status column gets the error.

@@ -230,7 +230,7 @@ Partial Public Class MDFE
             End Select
 
 
-            rstAux.MoveNext()
+            ' rstAux stays on its row: MDFeAutorizacaoSincrono reads its Controle, Chave and TpEmissao.
 
             ' Only rows still at status 0 with this batch number are included.
             rstMaxLote.Open("" &

@@ -8,6 +8,7 @@ Module Start
         db.Open()
         Dim commander As New CentralDranolix.Net.Commander With {.Caminho = settings("Caminho"), .IDTerminal = CInt(settings("IDTerminal")), .Operador = CInt(settings("Operador"))}
         Dim workers As New List(Of Object) From {
+            New MDFE(db, commander)
         }
         Do
             For Each worker In workers

@@ -31,6 +31,14 @@ Module Program
 
     Private Sub PreencheRotas()
         ' Each service adds its lines here, e.g.: Rotas.Add(New Rota("mdfe*.svrs.rs.gov.br", "/ws/MDFeStatusServico/", AddressOf Mdfe.StatusServico, "mdfeStatusServicoMDF"))
+        ' MDF-e SEFAZ (Mdfe.vb)
+        Rotas.Add(New Rota("mdfe*.svrs.rs.gov.br", "/ws/MDFeRecepcaoSinc/", AddressOf Mdfe.RecepcaoSinc))
+        Rotas.Add(New Rota("mdfe*.svrs.rs.gov.br", "/ws/MDFerecepcao/", AddressOf Mdfe.RecepcaoLote))
+        Rotas.Add(New Rota("mdfe*.svrs.rs.gov.br", "/ws/MDFeRetRecepcao/", AddressOf Mdfe.RetRecepcao))
+        Rotas.Add(New Rota("mdfe*.svrs.rs.gov.br", "/ws/MDFeRecepcaoEvento/", AddressOf Mdfe.RecepcaoEvento))
+        Rotas.Add(New Rota("mdfe*.svrs.rs.gov.br", "/ws/MDFeConsulta/", AddressOf Mdfe.Consulta))
+        Rotas.Add(New Rota("mdfe*.svrs.rs.gov.br", "/ws/MDFeStatusServico/", AddressOf Mdfe.StatusServico))
+        Rotas.Add(New Rota("mdfe*.svrs.rs.gov.br", "/ws/MDFeConsNaoEnc/", AddressOf Mdfe.ConsNaoEnc))
     End Sub
 
     Private fContadores As New Dictionary(Of String, Long)
