@@ -33,7 +33,7 @@ Module Mdfe
         Return RespondeSoap(p, "<" & op & "Result xmlns=""http://www.portalfiscal.inf.br/mdfe/wsdl/" & svc & """>" & payload & "</" & op & "Result>")
     End Function
 
-    ' Mod-11 check digit of the first 43 digits of a key.
+    ' Mod-11 check digit (weights 2 to 9 from the right): of a key's 43 digits, or of a CNPJ.
     Public Function Digito(chave43 As String) As Integer
         Dim soma = 0, peso = 2
         For i = chave43.Length - 1 To 0 Step -1
@@ -44,7 +44,8 @@ Module Mdfe
         Return If(r < 2, 0, 11 - r)
     End Function
 
-    ' Receives one signed MDFe: 100 with a protocol, 204 for a key seen before, 253/252 for a bad key.
+    ' Receives one signed MDFe: 100 with a protocol, 204 for a key seen before, 253/252 for a bad key,
+    ' 207 for an emitter CNPJ with wrong check digits.
     Private Function Recebe(mdfe As XmlElement, tpAmb As String, ByRef chave As String) As String
         Dim inf = CType(mdfe.GetElementsByTagName("infMDFe", "*")(0), XmlElement)
         chave = Replace(inf.GetAttribute("Id"), "MDFe", "")
@@ -54,6 +55,8 @@ Module Mdfe
         Dim prot As String = Nothing, cStat As String, xMotivo As String
         If chave.Length <> 44 OrElse Digito(Left(chave, 43)) <> Val(Right(chave, 1)) Then
             cStat = "253" : xMotivo = "Rejeição: Digito Verificador da chave de acesso composta inválido"
+        ElseIf Not Mid(chave, 7, 3) = "000" AndAlso Mid(chave, 19, 2) <> Digito(Mid(chave, 7, 12)) & Digito(Mid(chave, 7, 13)) Then
+            cStat = "207" : xMotivo = "Rejeição: CNPJ do emitente inválido"
         ElseIf montada <> chave Then
             cStat = "252" : xMotivo = "Rejeição: Chave de acesso difere da composta pelos campos do MDF-e"
         ElseIf fChaves.ContainsKey(chave) Then

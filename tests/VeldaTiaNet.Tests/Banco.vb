@@ -5,8 +5,11 @@ Imports System.Configuration
 ''' <summary>The database and Commander the tests run the workers with, as the start makes them.
 ''' VELDATIA_DB and VELDATIA_CAMINHO override the configured database and folder.</summary>
 Public Module Banco
+    ' A copy taken at first use: on Mono the first My.Settings read (a proxy's constructor) empties AppSettings.
+    Private ReadOnly fAppSettings As New Specialized.NameValueCollection(ConfigurationManager.AppSettings)
+
     Public Function Setting(ByVal key As String) As String
-        Return If(Environment.GetEnvironmentVariable("VELDATIA_" & key.ToUpper()), ConfigurationManager.AppSettings(key))
+        Return If(Environment.GetEnvironmentVariable("VELDATIA_" & key.ToUpper()), fAppSettings(key))
     End Function
 
     Public Function Conectar() As Connection

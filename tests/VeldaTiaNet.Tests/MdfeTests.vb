@@ -5,12 +5,10 @@ Public Class MdfeTests
     Private ReadOnly cmd As Commander = NovoCommander()
     Private ReadOnly fFilial As Integer
     Private ReadOnly fCnpj As String
-    Private Shared fSeq As Integer
 
     Public Sub New()
-        fSeq += 1
         fFilial = CInt(Valor(db, "SELECT (nextval('geral.ControleSeq') % 9000 + 100)::int AS v"))
-        fCnpj = Format(Now, "yyMMddHHmmss") & Format(fFilial Mod 100, "00")
+        fCnpj = Cnpj(Format(Now, "MMddHHmmss") & Format(fFilial Mod 100, "00"))
         IO.Directory.CreateDirectory(cmd.Caminho & "/CTERepositorioTemp")
         IO.Directory.CreateDirectory(cmd.Caminho & "/log")
         db.Execute("UPDATE MovimentoMDFE SET Status = 9, StatusCancelar = 9, StatusEncerrar = 9, StatusPagamento = 9, DAMDFE = 9 WHERE Status IN (0, 1, 5) OR StatusCancelar IN (1, 5) OR StatusEncerrar = 1 OR StatusPagamento = 1 OR DAMDFE = 1")
@@ -19,6 +17,17 @@ Public Class MdfeTests
         db.Execute("INSERT INTO Cidade (Codigo, Nome, UF, CodigoMunicipioFOL) VALUES (4314902, 'PORTO ALEGRE', 'RS', 4314902), (4305108, 'CAXIAS DO SUL', 'RS', 4305108) ON CONFLICT DO NOTHING")
         Certificado("a1")
     End Sub
+
+    Private Shared Function Cnpj(base As String) As String
+        For Each n In {12, 13}
+            Dim soma = 0
+            For i = 0 To n - 1
+                soma += Val(base(n - 1 - i)) * (i Mod 8 + 2)
+            Next
+            base &= If(soma Mod 11 < 2, 0, 11 - soma Mod 11)
+        Next
+        Return base
+    End Function
 
     ''' <summary>The branch with the setup's A1 certificate (a1 or a1-expired).</summary>
     Private Sub Certificado(nome As String)
@@ -56,15 +65,230 @@ Public Class MdfeTests
         Return Valor(db, "SELECT " & col & " AS v FROM MovimentoMDFE WHERE Controle = " & c)
     End Function
 
-    <Fact>
-    Public Sub IssueAuthorisesTheManifestAndFilesItsXmlAndDamdfe()
+    Private Function Autorizado() As Double
         Dim c = Manifesto()
         Processa()
         Assert.Equal(3, CInt(Mov(c, "Status")))
-        Dim chave = CStr(Mov(c, "Chave"))
+        Return c
+    End Function
+
+    Private Function Pedidos(texto As String) As Integer
+        Return IO.Directory.GetFiles(Setting("StandInLog")).Count(Function(f) IO.File.ReadAllText(f).Contains(texto))
+    End Function
+
+    ' ---- issue 5 ----
+
+    <Fact>
+    Public Sub IssueAuthorisesTheManifestFilesItsXmlAndDamdfeAndHandsOffTheAverbacao()
+        Dim c = Manifesto()
+        Processa()
+        Assert.Equal(3, CInt(Mov(c, "Status")))
         Assert.Equal(15, CStr(Mov(c, "Protocolo")).Length)
         Assert.NotNull(Mov(c, "DataProtocolo"))
+        Assert.Equal(3, CInt(Mov(c, "DAMDFE")))
         Assert.Contains("<Signature", CStr(Valor(db, "SELECT XML AS v FROM CTE..MDFE WHERE Controle = " & c)))
         Assert.Contains("<cStat>100</cStat>", CStr(Valor(db, "SELECT retConsReciMDFe AS v FROM CTE..MDFE WHERE Controle = " & c)))
+        Dim pasta = cmd.Caminho & "/Repositorio/" & fCnpj & "/" & Format(Now, "yyyy-MM") & "/MDF-e/" & CStr(Mov(c, "Chave"))
+        Assert.Contains("<mdfeProc", IO.File.ReadAllText(pasta & ".xml"))
+        Assert.StartsWith("%PDF", IO.File.ReadAllText(pasta & ".pdf"))
+        Assert.Equal(1, CInt(Valor(db, "SELECT Status AS v FROM TransportadoraAverbacao WHERE DocumentoTipo = 'MDF-e' AND ControleOrigem = " & c)))
+    End Sub
+
+    <Fact>
+    Public Sub ServiceStatusRecords107AndTheCertificate()
+        db.Execute("INSERT INTO MDFeStatusServico (Controle, Filial, Status) VALUES (" & fFilial & ", " & fFilial & ", 0)")
+        Processa()
+        Assert.Equal(107, CInt(Valor(db, "SELECT cStat AS v FROM MDFeStatusServico WHERE Controle = " & fFilial)))
+        Assert.Equal(3, CInt(Valor(db, "SELECT Status AS v FROM MDFeStatusServico WHERE Controle = " & fFilial)))
+        Assert.Contains("EMPRESA TESTE", CStr(Valor(db, "SELECT CertificadoSubject AS v FROM MDFeStatusServico WHERE Controle = " & fFilial)))
+    End Sub
+
+    <Fact>
+    Public Sub BatchReturnAuthorisesByReceiptAndRecordsDeliveryOccurrences()
+        Dim c = Manifesto()
+        db.Execute("INSERT INTO ManifestoMDFEDocumentos (ControleMDFE, MunicipioDescarga, TipoDocumento, Chave, Numero, Serie) VALUES (" & c & ", 4305108, 3, 'NFE" & c & "', 77, '2')")
+        cmd.GravaEntradaPadrao("OcorrenciaEntregaOcorrenciaMDFeCodigo", "1", db)
+        Dim w As New MDFE(db, cmd), f As New Recordset, m As New Recordset
+        f.Open("SELECT Filial.*, UFRegiao.CodigoIBGE FROM CRP0001..Filial AS Filial INNER JOIN UFRegiao ON Filial.UF = UFRegiao.Estado WHERE Codigo = " & fFilial, db)
+        m.Open("SELECT Controle, Chave, TpEmissao FROM MovimentoMDFE WHERE Controle = " & c, db)
+        Dim lote = CLng(Valor(db, "SELECT MAX(Lote) + 1 AS v FROM MovimentoMDFE"))
+        w.CarregaXSDeSchema("3.00")
+        Assert.True(w.GerarMDFE_3(f, m, lote))
+        Dim doc As New Xml.XmlDocument
+        doc.LoadXml("<enviMDFe versao=""3.00"" xmlns=""http://www.portalfiscal.inf.br/mdfe""><idLote>" & lote & "</idLote>" & CStr(Valor(db, "SELECT XML AS v FROM CTE..MDFE WHERE Controle = " & c)) & "</enviMDFe>")
+        w.TransmiteMDFE(doc, lote, f)
+        Assert.Equal(1, CInt(Mov(c, "Status")))
+        Processa()
+        cmd.GravaEntradaPadrao("OcorrenciaEntregaOcorrenciaMDFeCodigo", "", db)
+        Assert.Equal(3, CInt(Mov(c, "Status")))
+        Assert.Equal(15, CStr(Mov(c, "Protocolo")).Length)
+        Assert.Equal(1, CInt(Valor(db, "SELECT OcorrenciaCodigo AS v FROM OcorrenciaEntrega WHERE Chave = 'NFE" & c & "'")))
+    End Sub
+
+    <Fact>
+    Public Sub QueryByKeyOnEvery15thCallRecoversALostAuthorisation()
+        Dim c = Autorizado()
+        db.Execute("UPDATE MovimentoMDFE SET Status = 5, Protocolo = NULL WHERE Controle = " & c)
+        Dim w As New MDFE(db, cmd)
+        For i = 1 To 14
+            w.Processa()
+        Next
+        Assert.Equal(5, CInt(Mov(c, "Status")))
+        w.Processa()
+        Assert.Equal(3, CInt(Mov(c, "Status")))
+        Assert.Equal(15, CStr(Mov(c, "Protocolo")).Length)
+    End Sub
+
+    <Fact>
+    Public Sub KeyCheckDigitsNumericAndAlphanumeric()
+        Dim c = Manifesto()
+        db.Execute("UPDATE MovimentoMDFE SET Numero = 12345678 WHERE Controle = " & c)
+        Dim w As New MDFE(db, cmd)
+        Assert.Equal("43261211222333000181580010000000421123456783", w.CalcularChaveMDFE(c, "RS", "15/12/2026", "11.222.333/0001-81", 42, 0, "1", 1, "3.00"))
+        Assert.Equal("43261212ABC34501DE35580010000000421123456784", w.CalcularChaveMDFEAlfanumerica(c, "RS", "15/12/2026", "12.ABC.345/01DE-35", 42, 0, "1", 1, "3.00"))
+        Assert.Equal("43261212ABC34501DE35580010000000421123456784", CStr(Mov(c, "Chave")))
+    End Sub
+
+    <Fact>
+    Public Sub MirrorSkipsOnlyTheSchemaValidation()
+        Dim c = Manifesto()
+        db.Execute("UPDATE ManifestoMDFE SET TipoCarga = 'X' WHERE Controle = " & c)
+        db.Execute("UPDATE TransportadoraVeiculo SET Placa = 'abc-123' WHERE Placa = 'ABC1D23'")
+        Try
+            Dim w As New MDFE(db, cmd), f As New Recordset, m As New Recordset
+            f.Open("SELECT Filial.*, UFRegiao.CodigoIBGE FROM CRP0001..Filial AS Filial INNER JOIN UFRegiao ON Filial.UF = UFRegiao.Estado WHERE Codigo = " & fFilial, db)
+            m.Open("SELECT Controle, Chave, TpEmissao FROM MovimentoMDFE WHERE Controle = " & c, db)
+            db.Execute("UPDATE ManifestoMDFE SET Placa = 'abc-123' WHERE Controle = " & c)
+            w.CarregaXSDeSchema("3.00")
+            Assert.True(w.GerarMDFE_3(f, m, 99, True))
+            Assert.Equal(99, CInt(Mov(c, "Lote")))
+            Assert.Contains("<placa>abc-123</placa>", CStr(Valor(db, "SELECT XML AS v FROM CTE..MDFE WHERE Controle = " & c)))
+            Assert.True(w.GerarMDFE_3(f, m, 99))
+            Assert.Equal(0, CInt(Mov(c, "Lote")))
+        Finally
+            db.Execute("UPDATE TransportadoraVeiculo SET Placa = 'ABC1D23' WHERE Placa = 'abc-123'")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExpiredCertificateIsRecordedOnTheRowAndNothingIsSent()
+        Certificado("a1-expired")
+        Dim c = Manifesto()
+        Processa()
+        Assert.Equal(2, CInt(Mov(c, "Status")))
+        Assert.Contains("CERTIFICADO VENCEU", CStr(Mov(c, "MensagemErro")))
+        Assert.Equal(0, Pedidos(CStr(Mov(c, "Chave")).Substring(20)))
+    End Sub
+
+    <Fact>
+    Public Sub DuplicateKeyIs204AndGoesToTheCheckByKey()
+        Dim a = Autorizado()
+        Dim c = Manifesto()
+        db.Execute("UPDATE MovimentoMDFE SET Numero = " & CLng(Mov(a, "Numero")) & " WHERE Controle = " & c)
+        db.Execute("UPDATE ManifestoMDFE SET Numero = (SELECT Numero FROM ManifestoMDFE WHERE Controle = " & a & ") WHERE Controle = " & c)
+        Processa()
+        Assert.Equal(Mov(a, "Chave"), Mov(c, "Chave"))
+        Assert.Equal(5, CInt(Mov(c, "Status")))
+    End Sub
+
+    <Fact>
+    Public Sub RejectionOtherThan100SetsStatus2()
+        db.Execute("UPDATE CRP0001..Filial SET Documento = '" & Left(fCnpj, 12) & "00' WHERE Codigo = " & fFilial)
+        Dim c = Manifesto()
+        Processa()
+        Assert.Equal(2, CInt(Mov(c, "Status")))
+        Assert.Contains("207", CStr(Mov(c, "MensagemErro")))
+    End Sub
+
+    ' ---- issue 6 ----
+
+    <Fact>
+    Public Sub CancelRecordsProtocolDistributionXmlAndAverbacaoCancel()
+        Dim c = Autorizado()
+        db.Execute("UPDATE MovimentoMDFE SET StatusCancelar = 1, MotivoCancelar = 'DESISTENCIA DO TRANSPORTE', DataHoraCancelar = now() WHERE Controle = " & c)
+        Processa()
+        Assert.Equal(4, CInt(Mov(c, "StatusCancelar")))
+        Assert.Equal(15, CStr(Mov(c, "ProtocoloCancelar")).Length)
+        Assert.Contains("110111", CStr(Valor(db, "SELECT XMLDistribuicaoCancelamento AS v FROM CTE..MDFE WHERE Controle = " & c)))
+        Assert.Single(IO.Directory.GetFiles(cmd.Caminho & "/Repositorio/" & fCnpj, "*ProcEventoMDFe.xml", IO.SearchOption.AllDirectories))
+        Assert.Equal(1, CInt(Valor(db, "SELECT StatusCancelar AS v FROM TransportadoraAverbacao WHERE ControleOrigem = " & c)))
+    End Sub
+
+    <Fact>
+    Public Sub CloseRecordsProtocolAndAverbacaoClose()
+        Dim c = Autorizado()
+        db.Execute("UPDATE MovimentoMDFE SET StatusEncerrar = 1, MunicipioEncerrar = 4305108, DataHoraEncerrar = now() WHERE Controle = " & c)
+        Processa()
+        Assert.Equal(4, CInt(Mov(c, "StatusEncerrar")))
+        Assert.Equal(15, CStr(Mov(c, "ProtocoloEncerrar")).Length)
+        Assert.NotNull(Mov(c, "DataReciboEncerrar"))
+        Assert.Equal(1, CInt(Valor(db, "SELECT StatusEncerrar AS v FROM TransportadoraAverbacao WHERE ControleOrigem = " & c)))
+    End Sub
+
+    <Fact>
+    Public Sub PaymentGetsItsProtocol()
+        Dim c = Autorizado()
+        db.Execute("INSERT INTO Forcli (Codigo, Nome, RazaoSocial, TipoDocumento, Documento) VALUES (1, 'CONTRATANTE', 'CONTRATANTE SA', 1, '11222333000181') ON CONFLICT DO NOTHING")
+        db.Execute("INSERT INTO ManifestoMDFEPagamento (ControleMDFE, CodigoResponsavelPagamento, vContrato, indPag, codBanco, codAgencia, FormOrigem) VALUES (" & c & ", 1, 2500, 0, '001', '1234', 1)")
+        db.Execute("INSERT INTO ManifestoMDFEPagamentoComponentes (ControleMDFEPagamento, tpComp, vComp) SELECT Controle, '01', 2500 FROM ManifestoMDFEPagamento WHERE ControleMDFE = " & c)
+        db.Execute("UPDATE MovimentoMDFE SET StatusPagamento = 1, qtdViagens = 1, nroViagem = 1 WHERE Controle = " & c)
+        Processa()
+        Assert.Equal(3, CInt(Mov(c, "StatusPagamento")))
+        Assert.Equal(15, CStr(Mov(c, "ProtocoloPagamento")).Length)
+    End Sub
+
+    <Fact>
+    Public Sub DfeInclusionEventGetsItsProtocol()
+        Dim c = Autorizado()
+        Dim e = CDbl(Valor(db, "SELECT RetornaIDTerminal(1) AS v"))
+        db.Execute("INSERT INTO ManifestoMDFEEventoIncluirDFe (Controle, Sequencia, Status) VALUES (" & e & ", 1, 1)")
+        db.Execute("INSERT INTO ManifestoMDFEEventoIncluirDFeChave (IncluirDFeControle, ControleMDFE, Chave, MunicipioCarga, MunicipioDescarga) VALUES (" & e & ", " & c & ", '43" & Format(Now, "yyMM") & fCnpj & "550010000000771000000010', 4314902, 4305108)")
+        Processa()
+        Assert.Equal(3, CInt(Valor(db, "SELECT Status AS v FROM ManifestoMDFEEventoIncluirDFe WHERE Controle = " & e)))
+        Assert.Equal(15, CStr(Valor(db, "SELECT nProt AS v FROM ManifestoMDFEEventoIncluirDFe WHERE Controle = " & e)).Length)
+        Assert.NotNull(Valor(db, "SELECT dhRegEvento AS v FROM ManifestoMDFEEventoIncluirDFe WHERE Controle = " & e))
+        Assert.Contains("<Signature", CStr(Valor(db, "SELECT XML AS v FROM CTE..MDFE WHERE Controle = " & c)))
+    End Sub
+
+    <Fact>
+    Public Sub NotClosedQueryListsExactlyTheOpenManifest()
+        Dim aberto = Autorizado(), cancelado = Autorizado()
+        db.Execute("UPDATE MovimentoMDFE SET StatusCancelar = 1, MotivoCancelar = 'DESISTENCIA DO TRANSPORTE', DataHoraCancelar = now() WHERE Controle = " & cancelado)
+        Processa()
+        db.Execute("INSERT INTO ManifestoMDFENaoEncerrados (Controle, Filial, Status, CNPJ) VALUES (" & fFilial & ", " & fFilial & ", 0, '" & fCnpj & "')")
+        Processa()
+        Assert.Equal(3, CInt(Valor(db, "SELECT Status AS v FROM ManifestoMDFENaoEncerrados WHERE Controle = " & fFilial)))
+        Assert.Equal(CStr(Mov(aberto, "Chave")), Valor(db, "SELECT string_agg(Chave, ',') AS v FROM ManifestoMDFENaoEncerradosRetorno WHERE ControleConsulta = " & fFilial))
+        Assert.Equal(CLng(Mov(aberto, "NumeroMDFE")), CLng(Valor(db, "SELECT NumeroMDFE AS v FROM ManifestoMDFENaoEncerradosRetorno WHERE ControleConsulta = " & fFilial)))
+    End Sub
+
+    <Fact>
+    Public Sub RepeatedCancelIs573AndGoesToTheCheckByKey()
+        Dim c = Autorizado()
+        db.Execute("UPDATE MovimentoMDFE SET StatusCancelar = 1, MotivoCancelar = 'DESISTENCIA DO TRANSPORTE', DataHoraCancelar = now() WHERE Controle = " & c)
+        Processa()
+        db.Execute("UPDATE MovimentoMDFE SET StatusCancelar = 1 WHERE Controle = " & c)
+        Processa()
+        Assert.Equal(5, CInt(Mov(c, "StatusCancelar")))
+    End Sub
+
+    <Fact>
+    Public Sub CloseOfACancelledManifestIs218()
+        Dim c = Autorizado()
+        db.Execute("UPDATE MovimentoMDFE SET StatusCancelar = 1, MotivoCancelar = 'DESISTENCIA DO TRANSPORTE', DataHoraCancelar = now() WHERE Controle = " & c)
+        Processa()
+        db.Execute("UPDATE MovimentoMDFE SET StatusCancelar = 0, StatusEncerrar = 1, MunicipioEncerrar = 4305108, DataHoraEncerrar = now() WHERE Controle = " & c)
+        Processa()
+        Assert.Equal(4, CInt(Mov(c, "StatusCancelar")))
+        Assert.Null(Mov(c, "ProtocoloEncerrar"))
+    End Sub
+
+    <Fact>
+    Public Sub EventWithAnotherProtocolIsRejected()
+        Dim c = Autorizado()
+        db.Execute("UPDATE MovimentoMDFE SET StatusPagamento = 1, qtdViagens = 1, nroViagem = 1, Protocolo = 999999999999999 WHERE Controle = " & c)
+        Processa()
+        Assert.Equal(2, CInt(Mov(c, "StatusPagamento")))
+        Assert.Contains("222", CStr(Mov(c, "MensagemErro")))
     End Sub
 End Class
