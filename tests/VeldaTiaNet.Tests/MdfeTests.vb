@@ -185,7 +185,7 @@ Public Class MdfeTests
         Dim a = Autorizado()
         Dim c = Manifesto()
         db.Execute("UPDATE MovimentoMDFE SET Numero = " & CLng(Mov(a, "Numero")) & " WHERE Controle = " & c)
-        db.Execute("UPDATE ManifestoMDFE SET Numero = (SELECT Numero FROM ManifestoMDFE WHERE Controle = " & a & ") WHERE Controle = " & c)
+        db.Execute("UPDATE ManifestoMDFE SET Numero = " & CLng(Valor(db, "SELECT Numero AS v FROM ManifestoMDFE WHERE Controle = " & a)) & " WHERE Controle = " & c)
         Processa()
         Assert.Equal(Mov(a, "Chave"), Mov(c, "Chave"))
         Assert.Equal(5, CInt(Mov(c, "Status")))
@@ -280,7 +280,7 @@ Public Class MdfeTests
         db.Execute("UPDATE MovimentoMDFE SET StatusCancelar = 0, StatusEncerrar = 1, MunicipioEncerrar = 4305108, DataHoraEncerrar = now() WHERE Controle = " & c)
         Processa()
         Assert.Equal(4, CInt(Mov(c, "StatusCancelar")))
-        Assert.Null(Mov(c, "ProtocoloEncerrar"))
+        Assert.True(IsDBNull(Mov(c, "ProtocoloEncerrar")))
     End Sub
 
     <Fact>
