@@ -29,9 +29,9 @@ Partial Public Class MDFE
       Pagamento
       Status
       ''' <summary>
-      ''' The explicit 4 gives this the same value as Status, and InclusaoDFe follows as 5.
+      ''' Its own value, so that Processa can tell its errors from Status ones; InclusaoDFe follows.
       ''' </summary>
-      ConsultaNaoEncerrados = 4
+      ConsultaNaoEncerrados
       InclusaoDFe
    End Enum
 

@@ -66,7 +66,8 @@ Partial Public Class MDFE
                 Case ProcessandoEvento.Encerramento : ImprimeNovo("Processando MDF-e: " + ex.Message, fControle, 0, True, True, 0)
                 Case ProcessandoEvento.Pagamento : ImprimeNovo("Processando MDF-e: " + ex.Message, fControle, 0, True, True, 0)
                 Case ProcessandoEvento.Status : ImprimeStatusServico(fControle, "Processando MDF-e: " + ex.Message, 2)
-                Case ProcessandoEvento.InclusaoDFe : ImprimeMDFeConsultaNaoEncerrados("Processando MDF-e: " + ex.Message, fControle, True, True, 0)
+                Case ProcessandoEvento.ConsultaNaoEncerrados : ImprimeMDFeConsultaNaoEncerrados("Processando MDF-e: " + ex.Message, fControle, True, True, 0)
+                Case ProcessandoEvento.InclusaoDFe : ImprimeNovo("Processando MDF-e: " + ex.Message, fControle, 0, True, True, 0)
 
             End Select
             ' Clearing the flag lets the next Processa call run again after an exception.

@@ -218,7 +218,7 @@ Partial Public Class MDFE
 
         bxMDFeNaoEncerrados.Open("SELECT * FROM ManifestoMDFENaoEncerrados WHERE Filial = " & byTblFilial!Codigo & " AND Status = 0", dbMDFE, True, 0, 10, 0, "")
         While bxMDFeNaoEncerrados.EOF = False
-            fProcessandoEvento = ProcessandoEvento.Status
+            fProcessandoEvento = ProcessandoEvento.ConsultaNaoEncerrados
             fControle = bxMDFeNaoEncerrados!Controle
             TransmiteConsultarMDFeNaoEncerrados(byTblFilial, bxMDFeNaoEncerrados)
             bxMDFeNaoEncerrados.MoveNext()

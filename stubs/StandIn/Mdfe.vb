@@ -192,7 +192,7 @@ Module Mdfe
             End If
         Next
         Return Envia(p, "mdfeConsNaoEnc", "MDFeConsNaoEnc", "<retConsMDFeNaoEnc versao=""3.00"" xmlns=""" & NS & """><tpAmb>" & tpAmb &
-            "</tpAmb><verAplic>SI-MDFe</verAplic>" & If(lista = "", "<cStat>112</cStat><xMotivo>Rejeição: Não existe MDF-e não encerrado para o emitente</xMotivo>",
+            "</tpAmb><verAplic>SI-MDFe</verAplic>" & If(lista = "", "<cStat>112</cStat><xMotivo>Consulta MDF-e não encerrados não localizou MDF-e nessa situação</xMotivo>",
             "<cStat>111</cStat><xMotivo>Consulta MDF-e não encerrados localizou MDF-e nessa situação</xMotivo>") & "<cUF>43</cUF>" & lista & "</retConsMDFeNaoEnc>")
     End Function
 

@@ -291,4 +291,24 @@ Public Class MdfeTests
         Assert.Equal(2, CInt(Mov(c, "StatusPagamento")))
         Assert.Contains("222", CStr(Mov(c, "MensagemErro")))
     End Sub
+    <Fact>
+    Public Sub NotClosedQueryErrorIsRecordedOnTheQueryRow()
+        db.Execute("INSERT INTO MDFeStatusServico (Controle, Filial, Status) VALUES (" & fFilial & ", " & fFilial & ", 3)")
+        db.Execute("INSERT INTO ManifestoMDFENaoEncerrados (Controle, Filial, Status, tpAmb, CNPJ) VALUES (" & fFilial & ", " & fFilial & ", 0, NULL, '" & fCnpj & "')")
+        Processa()
+        Assert.Equal(2, CInt(Valor(db, "SELECT Status AS v FROM ManifestoMDFENaoEncerrados WHERE Controle = " & fFilial)))
+        Assert.Contains("Processando MDF-e", CStr(Valor(db, "SELECT MensagemErro AS v FROM ManifestoMDFENaoEncerrados WHERE Controle = " & fFilial)))
+        Assert.Equal("", Valor(db, "SELECT Mensagem AS v FROM MDFeStatusServico WHERE Controle = " & fFilial))
+    End Sub
+
+    <Fact>
+    Public Sub DfeInclusionErrorIsRecordedOnTheEventRow()
+        Dim c = Autorizado()
+        Dim e = CDbl(Valor(db, "SELECT RetornaIDTerminal(1) AS v"))
+        db.Execute("INSERT INTO ManifestoMDFEEventoIncluirDFe (Controle, Sequencia, Status) VALUES (" & e & ", NULL, 1)")
+        db.Execute("INSERT INTO ManifestoMDFEEventoIncluirDFeChave (IncluirDFeControle, ControleMDFE, Chave, MunicipioCarga, MunicipioDescarga) VALUES (" & e & ", " & c & ", 'NFE" & e & "', 4314902, 4305108)")
+        Processa()
+        Assert.Equal(2, CInt(Valor(db, "SELECT Status AS v FROM ManifestoMDFEEventoIncluirDFe WHERE Controle = " & e)))
+        Assert.Contains("Processando MDF-e", CStr(Valor(db, "SELECT MensagemErro AS v FROM ManifestoMDFEEventoIncluirDFe WHERE Controle = " & e)))
+    End Sub
 End Class
