@@ -45,7 +45,7 @@ Public Class MdfeTests
         db.Execute("INSERT INTO TransportadoraVeiculo (Placa, CodigoTransportadora, Renavam, Tara, CapacidadeKG, CapacidadeM3, TipoRodado, TipoCarroceria, UFLicenciado) SELECT 'ABC1D23', 1, '12345678901', 9000, 25000, 80, '03', '02', 'RS' WHERE NOT EXISTS (SELECT 1 FROM TransportadoraVeiculo WHERE Placa = 'ABC1D23')")
         db.Execute("INSERT INTO Vendedor (Codigo, Nome, Documento) VALUES (1, 'MOTORISTA TESTE', '12345678909') ON CONFLICT DO NOTHING")
         db.Execute("INSERT INTO ManifestoMDFE (Controle, Filial, Data, Hora, Numero, Transportadora, UFInicio, UFDestino, Placa, ValorCarga, PesoBruto, QuantidadeCTe, ProdutoPredominante, TipoCarga) " &
-                   "VALUES (" & c & ", " & fFilial & ", current_date, now(), " & (c Mod 1000000) & ", 1, 'RS', 'RS', 'ABC1D23', 1500.75, 1200, 2, 'CARGA GERAL', '05')")
+                   "VALUES (" & c & ", " & fFilial & ", '" & Format(Now, "yyyy-MM-dd") & "', '" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "', " & (c Mod 1000000) & ", 1, 'RS', 'RS', 'ABC1D23', 1500.75, 1200, 2, 'CARGA GERAL', '05')")
         db.Execute("INSERT INTO MovimentoMDFE (Controle, FilialMDFE, DataMDFE, NumeroMDFE, Status) VALUES (" & c & ", " & fFilial & ", current_date, " & (c Mod 1000000) & ", 0)")
         db.Execute("INSERT INTO ManifestoMDFEMunicipios (ControleMDFE, Municipio, Tipo) VALUES (" & c & ", 4314902, 0)")
         db.Execute("INSERT INTO ManifestoMDFEMotorista (ControleMDFE, Motorista) VALUES (" & c & ", 1)")
