@@ -72,10 +72,6 @@ Public Class MdfeTests
         Return c
     End Function
 
-    Private Function Pedidos(texto As String) As Integer
-        Return IO.Directory.GetFiles(Setting("StandInLog")).Count(Function(f) IO.File.ReadAllText(f).Contains(texto))
-    End Function
-
     ' ---- issue 5 ----
 
     <Fact>
@@ -177,7 +173,7 @@ Public Class MdfeTests
         Processa()
         Assert.Equal(2, CInt(Mov(c, "Status")))
         Assert.Contains("CERTIFICADO VENCEU", CStr(Mov(c, "MensagemErro")))
-        Assert.Equal(0, Pedidos(CStr(Mov(c, "Chave")).Substring(20)))
+        Assert.Equal("", Valor(db, "SELECT retConsReciMDFe AS v FROM CTE..MDFE WHERE Controle = " & c))
     End Sub
 
     <Fact>
