@@ -12,7 +12,10 @@ Module Start
             New CIOT_ANTT(db, commander),
             New CIOT_NDD(db, commander),
             New ComprovanteEntrega(db, commander),
-            New AverbaATeM(commander, db), New Lognex(db, commander), New SimFrete(db, commander)
+            New AverbaATeM(commander, db),
+            New Lognex(db, commander),
+            New SimFrete(db, commander),
+            New MDFE(db, commander)
         }
         Do
             For Each worker In workers
