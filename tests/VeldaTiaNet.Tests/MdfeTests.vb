@@ -42,10 +42,10 @@ Public Class MdfeTests
     Private Function Manifesto() As Double
         Dim c = CDbl(Valor(db, "SELECT RetornaIDTerminal(1) AS v"))
         db.Execute("INSERT INTO Transportadora (Codigo, Documento, TipoDocumento, RNTRC, Nome, IE, UF) VALUES (1, '" & fCnpj & "', 1, '12345678', 'PROPRIA', '0960000001', 'RS') ON CONFLICT DO NOTHING")
-        db.Execute("INSERT INTO TransportadoraVeiculo (Placa, CodigoTransportadora, Renavam, Tara, CapacidadeKG, CapacidadeM3, TipoRodado, TipoCarroceria, UFLicenciado) SELECT 'ABC1D23', 1, '12345678901', 9000, 25000, 80, '03', '02', 'RS' WHERE NOT EXISTS (SELECT 1 FROM TransportadoraVeiculo WHERE Placa = 'ABC1D23')")
+        db.Execute("INSERT INTO TransportadoraVeiculo (Placa, CodigoTransportadora, Renavam, Tara, CapacidadeKG, CapacidadeM3, TipoRodado, TipoCarroceria, UFLicenciado) SELECT 'MDF1E23', 1, '12345678901', 9000, 25000, 80, '03', '02', 'RS' WHERE NOT EXISTS (SELECT 1 FROM TransportadoraVeiculo WHERE Placa = 'MDF1E23')")
         db.Execute("INSERT INTO Vendedor (Codigo, Nome, Documento) VALUES (1, 'MOTORISTA TESTE', '12345678909') ON CONFLICT DO NOTHING")
         db.Execute("INSERT INTO ManifestoMDFE (Controle, Filial, Data, Hora, Numero, Transportadora, UFInicio, UFDestino, Placa, ValorCarga, PesoBruto, QuantidadeCTe, ProdutoPredominante, TipoCarga) " &
-                   "VALUES (" & c & ", " & fFilial & ", '" & Format(Now, "yyyy-MM-dd") & "', '" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "', " & (c Mod 1000000) & ", 1, 'RS', 'RS', 'ABC1D23', 1500.75, 1200, 2, 'CARGA GERAL', '05')")
+                   "VALUES (" & c & ", " & fFilial & ", '" & Format(Now, "yyyy-MM-dd") & "', '" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "', " & (c Mod 1000000) & ", 1, 'RS', 'RS', 'MDF1E23', 1500.75, 1200, 2, 'CARGA GERAL', '05')")
         db.Execute("INSERT INTO MovimentoMDFE (Controle, FilialMDFE, DataMDFE, NumeroMDFE, Status) VALUES (" & c & ", " & fFilial & ", current_date, " & (c Mod 1000000) & ", 0)")
         db.Execute("INSERT INTO ManifestoMDFEMunicipios (ControleMDFE, Municipio, Tipo) VALUES (" & c & ", 4314902, 0)")
         db.Execute("INSERT INTO ManifestoMDFEMotorista (ControleMDFE, Motorista) VALUES (" & c & ", 1)")
@@ -149,7 +149,7 @@ Public Class MdfeTests
     Public Sub MirrorSkipsOnlyTheSchemaValidation()
         Dim c = Manifesto()
         db.Execute("UPDATE ManifestoMDFE SET TipoCarga = 'X' WHERE Controle = " & c)
-        db.Execute("UPDATE TransportadoraVeiculo SET Placa = 'abc-123' WHERE Placa = 'ABC1D23'")
+        db.Execute("UPDATE TransportadoraVeiculo SET Placa = 'abc-123' WHERE Placa = 'MDF1E23'")
         Try
             Dim w As New MDFE(db, cmd), f As New Recordset, m As New Recordset
             f.Open("SELECT Filial.*, UFRegiao.CodigoIBGE FROM CRP0001..Filial AS Filial INNER JOIN UFRegiao ON Filial.UF = UFRegiao.Estado WHERE Codigo = " & fFilial, db)
@@ -162,7 +162,7 @@ Public Class MdfeTests
             Assert.True(w.GerarMDFE_3(f, m, 99))
             Assert.Equal(0, CInt(Mov(c, "Lote")))
         Finally
-            db.Execute("UPDATE TransportadoraVeiculo SET Placa = 'ABC1D23' WHERE Placa = 'abc-123'")
+            db.Execute("UPDATE TransportadoraVeiculo SET Placa = 'MDF1E23' WHERE Placa = 'abc-123'")
         End Try
     End Sub
 
