@@ -8,6 +8,14 @@ Module Start
         db.Open()
         Dim commander As New CentralDranolix.Net.Commander With {.Caminho = settings("Caminho"), .IDTerminal = CInt(settings("IDTerminal")), .Operador = CInt(settings("Operador"))}
         Dim workers As New List(Of Object) From {
+            New CIOT_Target(db, commander),
+            New CIOT_ANTT(db, commander),
+            New CIOT_NDD(db, commander),
+            New ComprovanteEntrega(db, commander),
+            New AverbaATeM(commander, db),
+            New Lognex(db, commander),
+            New SimFrete(db, commander),
+            New MDFE(db, commander),
             New CIOT_eFrete(db, commander)
         }
         Do
