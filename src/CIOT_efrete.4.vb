@@ -57,7 +57,7 @@ Partial Public Class CIOT_eFrete
         Dim TomadorServico As New TomadorServico
         Dim Endereco_TomadorServico As New Endereco
 
-        Dim Veiculos(0) As Veiculo
+        Dim Veiculos(0) As CIOT_efrete_PEF.Veiculo
         Dim Telefone As New Telefone
         Dim Telefones As New Telefones
 
@@ -790,31 +790,31 @@ Partial Public Class CIOT_eFrete
                     ' With no plates at all, the single Nothing element from the declaration is
                     ' sent.
                     ReDim Preserve Veiculos(0 To 0)
-                    Veiculos(0) = New Veiculo
+                    Veiculos(0) = New CIOT_efrete_PEF.Veiculo
                     Veiculos(0).Placa = Trim(tbCIOT("Placa1"))
                 End If
 
                 If Trim(tbCIOT("Placa2")) <> "" Then
                     ReDim Preserve Veiculos(0 To 1)
-                    Veiculos(1) = New Veiculo
+                    Veiculos(1) = New CIOT_efrete_PEF.Veiculo
                     Veiculos(1).Placa = Trim(tbCIOT("Placa2"))
                 End If
 
                 If Trim(tbCIOT("Placa3")) <> "" Then
                     ReDim Preserve Veiculos(0 To 2)
-                    Veiculos(2) = New Veiculo
+                    Veiculos(2) = New CIOT_efrete_PEF.Veiculo
                     Veiculos(2).Placa = Trim(tbCIOT("Placa3"))
                 End If
 
                 If Trim(tbCIOT("Placa4")) <> "" Then
                     ReDim Preserve Veiculos(0 To 3)
-                    Veiculos(3) = New Veiculo
+                    Veiculos(3) = New CIOT_efrete_PEF.Veiculo
                     Veiculos(3).Placa = Trim(tbCIOT("Placa4"))
                 End If
 
                 If Trim(tbCIOT("Placa5")) <> "" Then
                     ReDim Preserve Veiculos(0 To 4)
-                    Veiculos(4) = New Veiculo
+                    Veiculos(4) = New CIOT_efrete_PEF.Veiculo
                     Veiculos(4).Placa = Trim(tbCIOT("Placa5"))
                 End If
 

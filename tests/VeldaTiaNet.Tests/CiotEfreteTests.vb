@@ -13,7 +13,7 @@ Public Class CiotEfreteTests
         ' The branch's A1 (made by the setup) goes in as its certificate in PEM text, which survives Encoding.Default.
         Dim a1 As New X509Certificate2("/var/lib/veldatia/a1.pfx", File.ReadAllText("/var/lib/veldatia/a1.pwd").Trim())
         Dim pem = "-----BEGIN CERTIFICATE-----" & vbLf & Convert.ToBase64String(a1.RawData) & vbLf & "-----END CERTIFICATE-----"
-        db.Execute("DELETE FROM crp0001.Filial WHERE Codigo = 930; DELETE FROM UFRegiao WHERE Estado = 'SP'; DELETE FROM Cidade WHERE Codigo = 930;" &
+        db.Execute("DELETE FROM crp0001.Filial WHERE Codigo = 930; DELETE FROM UFRegiao WHERE Estado = 'MT'; DELETE FROM Cidade WHERE Codigo = 930;" &
             "DELETE FROM Vendedor WHERE Codigo = 930; DELETE FROM Transportadora WHERE Codigo = 930; DELETE FROM Forcli WHERE Codigo = 930;" &
             "DELETE FROM TransportadoraVeiculo WHERE Placa = 'EFR0A30'; DELETE FROM Telefone WHERE Codigo = 930;" &
             "DELETE FROM Arquivo WHERE Origem = 'CIOT' AND Controle BETWEEN 930000 AND 930099;" &
@@ -22,8 +22,8 @@ Public Class CiotEfreteTests
             "DELETE FROM MovimentoCIOTRetificar WHERE ControleCIOT IN (SELECT Controle FROM MovimentoCIOT WHERE FilialCIOT = 930);" &
             "DELETE FROM CIOTMovto WHERE Controle IN (SELECT Controle FROM MovimentoCIOT WHERE FilialCIOT = 930); DELETE FROM MovimentoCIOT WHERE FilialCIOT = 930")
         db.Execute("INSERT INTO crp0001.Filial (Codigo, Nome, Documento, UF, UsarCIOT, LayoutCIOT, AmbienteCIOT, VersaoCIOT, Certificado, CertificadoSenha)" &
-            " VALUES (930, 'FILIAL EFRETE', '12.345.678/0001-95', 'SP', 1, 3, 2, '3.8', @pem, 'x')", New Dictionary(Of String, Object) From {{"pem", pem}})
-        db.Execute("INSERT INTO UFRegiao (Estado) VALUES ('SP'); INSERT INTO Cidade (Codigo, Nome, UF, CodigoMunicipioFOL) VALUES (930, 'SAO PAULO', 'SP', 3550308);" &
+            " VALUES (930, 'FILIAL EFRETE', '12.345.678/0001-95', 'MT', 1, 3, 2, '3.8', @pem, 'x')", New Dictionary(Of String, Object) From {{"pem", pem}})
+        db.Execute("INSERT INTO UFRegiao (Estado, CodigoIBGE) VALUES ('MT', 51); INSERT INTO Cidade (Codigo, Nome, UF, CodigoMunicipioFOL) VALUES (930, 'CUIABA', 'MT', 5103403);" &
             "INSERT INTO Vendedor (Codigo, Nome, Documento, Habilitacao, DataNascimento, Bairro, CEP, Endereco, NumeroEndereco, CodigoCidade)" &
             " VALUES (930, 'JOSE MOTORISTA', '123.456.789-09', '01234567890', '1980-05-17', 'CENTRO', '01001000', 'RUA A', '10', 930);" &
             "INSERT INTO Telefone (TabelaOrigem, Codigo, Tipo, DDD, Fone, DataAlt) VALUES ('Vendedor', 930, 'CELULAR', '11', '98765-4321', now());" &
@@ -33,6 +33,22 @@ Public Class CiotEfreteTests
             " VALUES (930, 'CLIENTE TESTE SA', '11.222.333/0001-81', 'CENTRO', '01001000', 'RUA C', '30', 930);" &
             "INSERT INTO TransportadoraVeiculo (Placa, AnoFab, AnoMod, CapacidadeKg, CapacidadeM3, Chassi, Cor, Marca, Modelo, NumeroDeEixos, RNTC, Renavam, Tara, CodigoCidadeLicenciado)" &
             " VALUES ('EFR0A30', 2020, 2021, 30000, 90, '9BWZZZ377VT004251', 'BRANCA', 'VOLVO', 'FH 540', 3, '12345678', '00123456789', 8000, 930)")
+        For Each tabela In {"Vendedor", "Transportadora", "Forcli"}
+            SemNulos(tabela, "Codigo = 930")
+        Next
+        SemNulos("TransportadoraVeiculo", "Placa = 'EFR0A30'")
+    End Sub
+
+    ''' <summary>The text and number columns a seed leaves out hold '' and 0, as the branch's own rows do
+    ''' (other areas' sections may create these tables without defaults).</summary>
+    Private Sub SemNulos(tabela As String, filtro As String)
+        Dim rs As New Recordset
+        rs.Open("SELECT column_name AS c, data_type AS t FROM information_schema.columns WHERE table_schema = 'geral' AND table_name = @t" &
+                " AND data_type IN ('text', 'numeric', 'integer', 'smallint', 'double precision')", db, parametros:=New Dictionary(Of String, Object) From {{"t", LCase(tabela)}})
+        Do While Not rs.EOF
+            db.Execute("UPDATE " & tabela & " SET " & rs("c") & " = " & If(rs("t") = "text", "''", "0") & " WHERE " & rs("c") & " IS NULL AND " & filtro)
+            rs.MoveNext()
+        Loop
     End Sub
 
     ''' <summary>A MovimentoCIOT row (Status 0) of branch 930 and its CIOTMovto, every party 930.</summary>
@@ -40,9 +56,10 @@ Public Class CiotEfreteTests
         db.Execute("INSERT INTO MovimentoCIOT (Controle, FilialCIOT, Status, StatusEncerrar, MensagemErro) VALUES (@c, 930, 0, @e, '');" &
             "INSERT INTO CIOTMovto (Controle, Codigo, TipoViagem, DataInicioViagem, DataFimViagem, CodigoNCMNaturezaCarga, PesoCarga, DocumentoViagem," &
             " CodigoMunicipioOrigem, CodigoMunicipioDestino, TotalOperacao, TotalViagem, Motorista, Contratado, Contratante, Subcontratante, Consignatario," &
-            " TomadorServico, Destinatario, ResponsavelPagamento, Placa1, QuantidadeSaques, QuantidadeTransferencias)" &
+            " TomadorServico, Destinatario, ResponsavelPagamento, Placa1, QuantidadeSaques, QuantidadeTransferencias, TipoPagamento, EmissaoGratuita)" &
             " VALUES (@c, @c, @t, '2026-12-16 08:00', '2026-12-18 18:00', '10059010', 25000, 'CTE-1', 930, 930, 5000, 5000, 930, 930, 930, 930, 930, 930, 930," &
-            " 'Contratante', 'EFR0A30', 1, 1)", New Dictionary(Of String, Object) From {{"c", controle}, {"e", statusEncerrar}, {"t", tipo}})
+            " 'Contratante', 'EFR0A30', 1, 1, 'eFRETE', 'Não')", New Dictionary(Of String, Object) From {{"c", controle}, {"e", statusEncerrar}, {"t", tipo}})
+        SemNulos("CIOTMovto", "Controle = " & controle)
     End Sub
 
     Private Sub Processa()
@@ -67,6 +84,8 @@ Public Class CiotEfreteTests
             " VALUES (930010, 1, '1', '2026-12-15', 1000, '10059010', 12000, 'Porcentagem', 1), (930010, 2, '1', '2026-12-15', 2000, '10059010', 13000, 'Valor Absoluto', 50);" &
             "INSERT INTO CIOTPagamentos (ControleCIOT, Codigo, DataDeLiberacao, Valor, TipoPagamento, Categoria, InstituicaoBancaria, Agencia, Conta)" &
             " VALUES (930010, 'P1', '2026-12-16', 2000, 'Transferência Bancária', 'Adiantamento', '001', '1234', '5678-9'), (930010, 'P2', '2026-12-20', 3000, 'Transferência Bancária', 'Quitação', '341', '4321', '9876-5')")
+        SemNulos("CIOTNotasFiscais", "ControleCIOT = 930010")
+        SemNulos("CIOTPagamentos", "ControleCIOT = 930010")
 
         Processa()
 
@@ -108,6 +127,7 @@ Public Class CiotEfreteTests
         Semeia(930030, "Frota")
         db.Execute("INSERT INTO MovimentoCIOTRetificar (Controle, ControleCIOT, Status, Sequencia, DataInicioViagem, DataFimViagem, Placa1, CodigoNCMNaturezaCarga," &
             " CodigoMunicipioOrigem, CodigoMunicipioDestino, PesoCarga) VALUES (930031, 930030, 1, 1, '2026-12-16 08:00', '2026-12-19 12:00', 'EFR0A30', '10059010', 930, 930, 27000)")
+        SemNulos("MovimentoCIOTRetificar", "Controle = 930031")
 
         Processa()
 
