@@ -390,6 +390,7 @@ Partial Public Class CIOT_eFrete
                             ' Bank details are attached only to bank-transfer payments. eFRETE
                             ' payments send none.
                             If tbPagamentos("TipoPagamento") = "Transferência Bancária" Then
+
                                 Informacoes_Bancarias = New InformacoesBancarias
                                 Informacoes_Bancarias.InstituicaoBancaria = tbPagamentos("InstituicaoBancaria")
                                 Informacoes_Bancarias.Agencia = tbPagamentos("Agencia")
