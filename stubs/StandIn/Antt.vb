@@ -13,17 +13,6 @@ Module Antt
     Private ReadOnly fPorProtocolo As New Dictionary(Of String, Operacao)
     Private ReadOnly fTokens As New HashSet(Of String)
 
-    Public Sub Rotas(r As List(Of Rota))
-        r.Add(New Rota("appservices*.antt.gov.br", "/pefServices/Gerar", AddressOf Gerar))
-        r.Add(New Rota("appservices*.antt.gov.br", "/pefServices/api/DeclaracaoOperacaoTransporte", AddressOf Declara))
-        r.Add(New Rota("appservices*.antt.gov.br", "/pefServices/api/ConsultarCIOTGerado", AddressOf Consulta))
-        r.Add(New Rota("appservices*.antt.gov.br", "/pefServices/api/CancelamentoOperacaoTransporte", AddressOf Cancela))
-        r.Add(New Rota("appservices*.antt.gov.br", "/pefServices/api/EncerramentoOperacaoTransporte", AddressOf Encerra))
-        r.Add(New Rota("appservices*.antt.gov.br", "/pefServices/api/RetificacaoOperacaoTransporte", AddressOf Retifica))
-        r.Add(New Rota("gerador-ciot.example", "/api-ciot-prd/GeradorCIOT/token", AddressOf GeradorToken))
-        r.Add(New Rota("gerador-ciot.example", "/api-ciot-prd/GeradorCIOT/gerar", AddressOf GeradorGerar))
-    End Sub
-
     ' A member of the request, its name in any case ("" when absent or null).
     Private Function V(o As JToken, nome As String) As String
         Dim j As JObject = TryCast(o, JObject)

@@ -16,11 +16,6 @@ Module Ndd
     Private ReadOnly fClientes As New Dictionary(Of String, String)
     Private ReadOnly fTokens As New Dictionary(Of String, Date)
 
-    Public Sub Rotas(r As List(Of Rota))
-        r.Add(New Rota("integra-api*.nddcargo.com.br", "/auth/token", AddressOf Token))
-        r.Add(New Rota("integra-api*.nddcargo.com.br", "/frete/lote/operacaoTransporte/", AddressOf Frete))
-    End Sub
-
     Private Function V(o As JToken, nome As String) As String
         Dim j As JObject = TryCast(o, JObject)
         If j Is Nothing Then Return ""
