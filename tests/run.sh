@@ -5,7 +5,7 @@ cd "$(dirname "$0")/.."
 export LANG=pt_BR.UTF-8 TZ=America/Sao_Paulo MONO_IOMAP=all
 out=$(mktemp)
 dotnet build -v q -nologo tests/VeldaTiaNet.Tests/VeldaTiaNet.Tests.vbproj || exit 1
-mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe" \
+mono "$(dotnet nuget locals global-packages -l | sed "s/^global-packages: //")/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe" \
   tests/VeldaTiaNet.Tests/bin/Debug/net48/VeldaTiaNet.Tests.dll -noshadow -parallel none "$@" | tee "$out"
 total=$(grep -oP 'Total: \K\d+' "$out" | tail -1); failed=$(grep -oP 'Failed: \K\d+' "$out" | tail -1)
 errors=$(grep -oP 'Errors: \K\d+' "$out" | tail -1); skipped=$(grep -oP 'Skipped: \K\d+' "$out" | tail -1)
