@@ -182,9 +182,9 @@ CREATE TABLE geral.ManifestoMDFE (
     PlacaCarreta text DEFAULT '', PlacaCarreta2 text DEFAULT '', PlacaCarreta3 text DEFAULT '',
     ModalidadeTransporte smallint DEFAULT 1, ProdutoPredominante text DEFAULT '',
     ProdutoPredominanteEAN text DEFAULT '', ProdutoPredominanteNCM text DEFAULT '',
-    TipoCarga text DEFAULT '', QuantidadeCTe int DEFAULT 0, QuantidadeNFe int DEFAULT 0,
+    TipoCarga int, QuantidadeCTe int DEFAULT 0, QuantidadeNFe int DEFAULT 0,
     QuantidadeCT int DEFAULT 0, QuantidadeNF int DEFAULT 0, ValorCarga numeric(15,2) DEFAULT 0,
-    CodigoUNPesoBruto text DEFAULT '01', PesoBruto numeric(15,4) DEFAULT 0,
+    CodigoUNPesoBruto int DEFAULT 1, PesoBruto numeric(15,4) DEFAULT 0,
     InformacoesComplementares text DEFAULT '', InformacoesAdicionais text DEFAULT '', DataAlt timestamp,
     OperadorAlt int
 );
@@ -248,11 +248,11 @@ CREATE TABLE geral.ManifestoMDFEPagamento (
 );
 
 CREATE TABLE geral.ManifestoMDFEPagamentoComponentes (
-    ControleMDFEPagamento float8, tpComp text, vComp numeric(15,2), xComp text DEFAULT ''
+    ControleMDFEPagamento float8, tpComp int, vComp numeric(15,2), xComp text DEFAULT ''
 );
 
 CREATE TABLE geral.ManifestoMDFEPagamentoPrazo (
-    ControleMDFEPagamento float8, nParcela text, dVenc date, vParcela numeric(15,2)
+    ControleMDFEPagamento float8, nParcela int, dVenc date, vParcela numeric(15,2)
 );
 
 CREATE TABLE geral.ManifestoMDFEProdutosPerigosos (
@@ -319,7 +319,7 @@ CREATE TABLE geral.MovimentoCIOTRetificar (
     Controle float8 PRIMARY KEY, ControleCIOT float8, Status smallint, Sequencia int, Mensagem text,
     DataRetificacao timestamp, IdRetificacaoOperacaoTransporte bigint, DataInicioViagem timestamp,
     DataFimViagem timestamp, Placa1 text DEFAULT '', Placa2 text DEFAULT '', Placa3 text DEFAULT '',
-    Placa4 text DEFAULT '', Placa5 text DEFAULT '', CodigoNCMNaturezaCarga text, CodigoMunicipioOrigem int,
+    Placa4 text DEFAULT '', Placa5 text DEFAULT '', CodigoNCMNaturezaCarga int, CodigoMunicipioOrigem int,
     CodigoMunicipioDestino int, PesoCarga numeric, ValorFrete numeric, Combustivel numeric, Pedagio numeric,
     Despesas numeric, SestSenat numeric, IRRF numeric, INSS numeric, ISSQN numeric,
     AjusteCombustivel numeric, AjusteServicos numeric, AjusteManutencao numeric, AjusteOutros numeric,

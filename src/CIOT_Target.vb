@@ -893,7 +893,7 @@ Public Class CIOT_Target
 
                 ' Sent as read, without the yyyy-MM-dd formatting used for the personal birth date
                 ' below.
-                If fCommander.ValNull(TblTransp.Fields("DataNascimento"), "") <> "" Then
+                If CStr(fCommander.ValNull(TblTransp.Fields("DataNascimento"), "")) <> "" Then
                     reqTransportadora.DataNascimentoContato = fCommander.ValNull(TblTransp.Fields("DataNascimento"), "")
                     reqTransportadora.DataNascimentoContatoSpecified = True
                 End If
@@ -911,7 +911,7 @@ Public Class CIOT_Target
                 reqTransportadora.Nome = Trim(Left(sErrorOrNome, lTamNome))
                 reqTransportadora.Sobrenome = Trim(Replace(sErrorOrNome, Trim(Left(sErrorOrNome, lTamNome)), ""))
 
-                If fCommander.ValNull(TblTransp.Fields("DataNascimento"), "") <> "" Then
+                If CStr(fCommander.ValNull(TblTransp.Fields("DataNascimento"), "")) <> "" Then
                     reqTransportadora.DataNascimento = Format(fCommander.ValNull(TblTransp.Fields("DataNascimento"), ""), "yyyy-MM-dd")
                     reqTransportadora.DataNascimentoSpecified = True
                 End If
@@ -921,7 +921,7 @@ Public Class CIOT_Target
                 reqTransportadora.CNH = fCommander.SoNumeros(fCommander.ValNull(TblTransp.Fields("Habilitacao"), ""), "")
                 reqTransportadora.TipoCNH = Trim(fCommander.ValNull(TblTransp.Fields("HabilitacaoCategoria"), ""))
 
-                If fCommander.ValNull(TblTransp.Fields("HabilitacaoVencimento"), "") <> "" Then
+                If CStr(fCommander.ValNull(TblTransp.Fields("HabilitacaoVencimento"), "")) <> "" Then
                     reqTransportadora.DataValidadeCNH = Format(fCommander.ValNull(TblTransp.Fields("HabilitacaoVencimento"), ""), "yyyy-MM-dd")
                     reqTransportadora.DataValidadeCNHSpecified = True
                 End If

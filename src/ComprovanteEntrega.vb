@@ -127,6 +127,7 @@ Public Class ComprovanteEntrega
         ' Cria referencia a tag Infxxxx que será assinada
         Dim vReference As New Reference()
         vReference.Uri = "#ID" & byChave
+        vReference.DigestMethod = SignedXml.XmlDsigSHA1Url
 
         ' Adiciona transformação especificada (Enveloped) para a referencia
         vReference.AddTransform(New XmlDsigEnvelopedSignatureTransform())
@@ -136,6 +137,7 @@ Public Class ComprovanteEntrega
         Dim vSigned As New SignedXml(oDocNFE)
         ' Informa a chave privada a ser utilizada para a assinatura
         vSigned.SigningKey = vCertificado.PrivateKey
+        vSigned.SignedInfo.SignatureMethod = SignedXml.XmlDsigRSASHA1Url
         ' Adiciona a referencia criada anteriormente
         vSigned.AddReference(vReference)
 

@@ -233,6 +233,7 @@ Partial Public Class MDFE
                         ' GRAVAR STATUS
                         vRSEnce.Add("StatusCancelar", 4, Recordset.TP.String)
                         vRSEnce.Add("DAMDFE", 1, Recordset.TP.String)
+                        vRSEnce.Add("StatusEncerrar", 2, Recordset.TP.String)
 
                         fCommander.AtribuirDataOperador(vRSEnce)
 

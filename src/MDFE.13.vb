@@ -181,6 +181,7 @@ Partial Public Class MDFE
         ' The signed element must carry an Id equal to "ID" followed by the key. Otherwise the
         ' reference cannot be resolved when the signature is computed.
         Ref.Uri = "#ID" & byChave
+        Ref.DigestMethod = System.Security.Cryptography.Xml.SignedXml.XmlDsigSHA1Url
         ' The enveloped transform excludes the Signature element itself from the digest, which
         ' lets it be appended inside the signed document.
         Ref.AddTransform(New XmlDsigEnvelopedSignatureTransform)
@@ -189,6 +190,7 @@ Partial Public Class MDFE
         Dim SignedXml As SignedXml = New SignedXml(oDocNFE)
 
         SignedXml.SigningKey = xCertificado.PrivateKey
+        SignedXml.SignedInfo.SignatureMethod = System.Security.Cryptography.Xml.SignedXml.XmlDsigRSASHA1Url
         SignedXml.AddReference(Ref)
         SignedXml.ComputeSignature()
 

@@ -232,6 +232,7 @@ Partial Public Class MDFE
         Dim reference As New System.Security.Cryptography.Xml.Reference()
         'Seleciona a referencia pelo Id
         reference.Uri = "#MDFe" & byChave
+        reference.DigestMethod = System.Security.Cryptography.Xml.SignedXml.XmlDsigSHA1Url
         'Define as transformacoes da referencia
         Dim env As New System.Security.Cryptography.Xml.XmlDsigEnvelopedSignatureTransform()
         Dim c14n As New System.Security.Cryptography.Xml.XmlDsigC14NTransform
@@ -242,6 +243,7 @@ Partial Public Class MDFE
         Dim signedxml As New System.Security.Cryptography.Xml.SignedXml(oDocMDFE)
         'defini a chave privada
         signedxml.SigningKey = Certificado.PrivateKey
+        signedxml.SignedInfo.SignatureMethod = System.Security.Cryptography.Xml.SignedXml.XmlDsigRSASHA1Url
         'adiciona a referencia
         signedxml.AddReference(reference)
         'calcula a assinatura

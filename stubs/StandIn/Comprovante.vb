@@ -28,7 +28,7 @@ Module Comprovante
         Return If(l.Count > 0, l(0).InnerText.Trim, "")
     End Function
 
-    ' The event's infEvento reply: 135 with a new protocol, 573 for a repeat, or a rejection.
+    ' The event's infEvento reply: 135 with a new protocol, 573 for a repeat, or a rejection (298: not rsa-sha1/sha1).
     Private Function Avalia(ev As XmlElement, tagChave As String, digitosSeq As Integer) As String
         Dim chave = Campo(ev, tagChave), tp = Campo(ev, "tpEvento"), seq = Campo(ev, "nSeqEvento")
         Dim id = CType(ev.GetElementsByTagName("infEvento", ev.NamespaceURI)(0), XmlElement).GetAttribute("Id")
@@ -38,7 +38,9 @@ Module Comprovante
             If cancela = "" Then cancela = Campo(ev, nome)
         Next
         SyncLock fVistos
-            If id <> "ID" & tp & chave & seq.PadLeft(digitosSeq, "0"c) Then
+            If Not AssinaturaSha1(ev) Then
+                cStat = 298 : xMotivo = "Rejeicao: Assinatura difere do padrao do Sistema"
+            ElseIf id <> "ID" & tp & chave & seq.PadLeft(digitosSeq, "0"c) Then
                 cStat = 490 : xMotivo = "Rejeicao: Id do evento difere de ID + tpEvento + chave + nSeqEvento"
             ElseIf Not DigitoConfere(chave) Then
                 cStat = 236 : xMotivo = "Rejeicao: Chave de Acesso invalida (digito verificador)"

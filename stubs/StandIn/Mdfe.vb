@@ -29,6 +29,13 @@ Module Mdfe
         Return CorpoSoap(p)
     End Function
 
+    ' The cUF of the request's header (mdfeCabecMsg).
+    Private Function CUF(p As Pedido) As String
+        Dim doc As New XmlDocument
+        doc.LoadXml(p.Corpo)
+        Return Txt(doc.DocumentElement.FirstChild, "cUF")
+    End Function
+
     Private Function Envia(p As Pedido, op As String, svc As String, payload As String) As Resposta
         Return RespondeSoap(p, "<" & op & "Result xmlns=""http://www.portalfiscal.inf.br/mdfe/wsdl/" & svc & """>" & payload & "</" & op & "Result>")
     End Function
@@ -45,7 +52,7 @@ Module Mdfe
     End Function
 
     ' Receives one signed MDFe: 100 with a protocol, 204 for a key seen before, 253/252 for a bad key,
-    ' 207 for an emitter CNPJ with wrong check digits.
+    ' 207 for an emitter CNPJ with wrong check digits, 298 for a signature in another algorithm.
     Private Function Recebe(mdfe As XmlElement, tpAmb As String, ByRef chave As String) As String
         Dim inf = CType(mdfe.GetElementsByTagName("infMDFe", "*")(0), XmlElement)
         chave = Replace(inf.GetAttribute("Id"), "MDFe", "")
@@ -53,7 +60,9 @@ Module Mdfe
         Dim montada = Txt(ide, "cUF") & Mid(chave, 3, 4) & Mid(chave, 7, 14) & "58" & Txt(ide, "serie").PadLeft(3, "0"c) &
             Txt(ide, "nMDF").PadLeft(9, "0"c) & Txt(ide, "tpEmis") & Txt(ide, "cMDF").PadLeft(8, "0"c) & Txt(ide, "cDV")
         Dim prot As String = Nothing, cStat As String, xMotivo As String
-        If chave.Length <> 44 OrElse Digito(Left(chave, 43)) <> Val(Right(chave, 1)) Then
+        If Not AssinaturaSha1(mdfe) Then
+            cStat = "298" : xMotivo = "Rejeição: Assinatura difere do padrão do Sistema"
+        ElseIf chave.Length <> 44 OrElse Digito(Left(chave, 43)) <> Val(Right(chave, 1)) Then
             cStat = "253" : xMotivo = "Rejeição: Digito Verificador da chave de acesso composta inválido"
         ElseIf Not Mid(chave, 7, 3) = "000" AndAlso Mid(chave, 19, 2) <> Digito(Mid(chave, 7, 12)) & Digito(Mid(chave, 7, 13)) Then
             cStat = "207" : xMotivo = "Rejeição: CNPJ do emitente inválido"
@@ -99,14 +108,14 @@ Module Mdfe
         Next
         fLotes(nRec) = chaves
         Return Envia(p, "mdfeRecepcaoLote", "MDFeRecepcao", "<retEnviMDFe versao=""3.00"" xmlns=""" & NS & """><tpAmb>" & tpAmb &
-            "</tpAmb><cUF>43</cUF><verAplic>SI-MDFe</verAplic><cStat>103</cStat><xMotivo>Arquivo recebido com sucesso</xMotivo><infRec><nRec>" &
+            "</tpAmb><cUF>" & CUF(p) & "</cUF><verAplic>SI-MDFe</verAplic><cStat>103</cStat><xMotivo>Arquivo recebido com sucesso</xMotivo><infRec><nRec>" &
             nRec & "</nRec><dhRecbto>" & Agora() & "</dhRecbto><tMed>1</tMed></infRec></retEnviMDFe>")
     End Function
 
     Public Function RetRecepcao(p As Pedido) As Resposta
         Dim d = Dados(p).FirstChild, nRec = Txt(d, "nRec"), tpAmb = Txt(d, "tpAmb"), corpo As String
         If fLotes.ContainsKey(nRec) Then
-            corpo = "<cStat>104</cStat><xMotivo>Lote processado</xMotivo><cUF>43</cUF>"
+            corpo = "<cStat>104</cStat><xMotivo>Lote processado</xMotivo><cUF>" & CUF(p) & "</cUF>"
             For Each item In fLotes(nRec)
                 Dim partes = item.Split("|"c)
                 corpo &= If(partes(1).StartsWith("<protMDFe"), partes(1),
@@ -114,7 +123,7 @@ Module Mdfe
                     "</chMDFe><dhRecbto>" & Agora() & "</dhRecbto>" & partes(1) & "</infProt></protMDFe>")
             Next
         Else
-            corpo = "<cStat>248</cStat><xMotivo>Rejeição: Recibo de Lote inexistente</xMotivo><cUF>43</cUF>"
+            corpo = "<cStat>248</cStat><xMotivo>Rejeição: Recibo de Lote inexistente</xMotivo><cUF>" & CUF(p) & "</cUF>"
         End If
         Return Envia(p, "mdfeRetRecepcao", "MDFeRetRecepcao", "<retConsReciMDFe versao=""3.00"" xmlns=""" & NS & """><tpAmb>" & tpAmb &
             "</tpAmb><verAplic>SI-MDFe</verAplic><nRec>" & nRec & "</nRec>" & corpo & "</retConsReciMDFe>")
@@ -136,16 +145,13 @@ Module Mdfe
 
     Public Function StatusServico(p As Pedido) As Resposta
         Dim d = Dados(p).FirstChild
-        Dim doc As New XmlDocument
-        doc.LoadXml(p.Corpo)
-        Dim cUF = Txt(doc.DocumentElement, "cUF")
         Return Envia(p, "mdfeStatusServicoMDF", "MDFeStatusServico", "<retConsStatServMDFe versao=""" & CType(d, XmlElement).GetAttribute("versao") &
             """ xmlns=""" & NS & """><tpAmb>" & Txt(d, "tpAmb") & "</tpAmb><verAplic>SI-MDFe</verAplic><cStat>107</cStat><xMotivo>Serviço em Operação</xMotivo><cUF>" &
-            cUF & "</cUF><dhRecbto>" & Agora() & "</dhRecbto><tMed>1</tMed></retConsStatServMDFe>")
+            CUF(p) & "</cUF><dhRecbto>" & Agora() & "</dhRecbto><tMed>1</tMed></retConsStatServMDFe>")
     End Function
 
     ' Event reception: 135 for a known authorised key with its protocol, 573 for a repeat,
-    ' 218 when closing a cancelled one; a cancel or close marks the key.
+    ' 218 when closing a cancelled one, 298 for a signature in another algorithm; a cancel or close marks the key.
     Public Function RecepcaoEvento(p As Pedido) As Resposta
         Dim ev = CType(Dados(p).FirstChild, XmlElement)
         Dim inf = CType(ev.GetElementsByTagName("infEvento", "*")(0), XmlElement)
@@ -154,7 +160,9 @@ Module Mdfe
         Dim nProtMDFe = Txt(det, "nProt")
         Dim m As Manifesto = Nothing, cStat As String, xMotivo As String, nProt = ""
         Dim nomes As New Dictionary(Of String, String) From {{"110111", "Cancelamento"}, {"110112", "Encerramento"}, {"110114", "Inclusao Condutor"}, {"110115", "Inclusao DF-e"}, {"110116", "Pagamento Operacao MDF-e"}}
-        If Not fChaves.TryGetValue(chave, m) Then
+        If Not AssinaturaSha1(ev) Then
+            cStat = "298" : xMotivo = "Rejeição: Assinatura difere do padrão do Sistema"
+        ElseIf Not fChaves.TryGetValue(chave, m) Then
             cStat = "217" : xMotivo = "Rejeição: MDF-e não consta na base de dados da SEFAZ"
         ElseIf nProtMDFe <> "" AndAlso nProtMDFe <> m.Prot Then
             cStat = "222" : xMotivo = "Rejeição: Protocolo de Autorização de Uso difere do cadastrado"
@@ -193,7 +201,7 @@ Module Mdfe
         Next
         Return Envia(p, "mdfeConsNaoEnc", "MDFeConsNaoEnc", "<retConsMDFeNaoEnc versao=""3.00"" xmlns=""" & NS & """><tpAmb>" & tpAmb &
             "</tpAmb><verAplic>SI-MDFe</verAplic>" & If(lista = "", "<cStat>112</cStat><xMotivo>Consulta MDF-e não encerrados não localizou MDF-e nessa situação</xMotivo>",
-            "<cStat>111</cStat><xMotivo>Consulta MDF-e não encerrados localizou MDF-e nessa situação</xMotivo>") & "<cUF>43</cUF>" & lista & "</retConsMDFeNaoEnc>")
+            "<cStat>111</cStat><xMotivo>Consulta MDF-e não encerrados localizou MDF-e nessa situação</xMotivo>") & "<cUF>" & CUF(p) & "</cUF>" & lista & "</retConsMDFeNaoEnc>")
     End Function
 
     Private Function SoNumeros(s As String) As String

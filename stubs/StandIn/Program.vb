@@ -163,6 +163,17 @@ Module Program
         Return Nothing
     End Function
 
+    ' True when the element's XML signature is rsa-sha1 with sha1 digests, the only algorithms the fiscal layouts take.
+    Public Function AssinaturaSha1(el As XmlElement) As Boolean
+        Const Dsig = "http://www.w3.org/2000/09/xmldsig#"
+        Dim metodos = el.GetElementsByTagName("SignatureMethod", Dsig), resumos = el.GetElementsByTagName("DigestMethod", Dsig)
+        If metodos.Count = 0 OrElse CType(metodos(0), XmlElement).GetAttribute("Algorithm") <> Dsig & "rsa-sha1" Then Return False
+        For Each d As XmlElement In resumos
+            If d.GetAttribute("Algorithm") <> Dsig & "sha1" Then Return False
+        Next
+        Return resumos.Count > 0
+    End Function
+
     ' Next number of a named series, kept for the life of the process (1, 2, 3, ...).
     Public Function Proximo(bySerie As String) As Long
         SyncLock fContadores

@@ -162,11 +162,12 @@ Public Class CiotAnttTests
         Declarada(92108)
         db.Execute("DELETE FROM MovimentoCIOTRetificar WHERE Controle = 92198")
         Grava("MovimentoCIOTRetificar", "Controle", 92198, "ControleCIOT", 92108, "Status", 1, "ValorFrete", 1800.75, "DataFimViagem", Today.AddDays(5),
-              "CodigoMunicipioOrigem", 9001, "CodigoMunicipioDestino", 9002, "CodigoNCMNaturezaCarga", "0901", "PesoCarga", 11000, "TipoCargaANTT", "5")
+              "CodigoMunicipioOrigem", 9001, "CodigoMunicipioDestino", 9002, "CodigoNCMNaturezaCarga", 1201, "PesoCarga", 11000, "TipoCargaANTT", "5")
         worker.Processa()
         Assert.Equal(3, CInt(Campo("SELECT Status AS v FROM MovimentoCIOTRetificar WHERE Controle = @c AND DataRetificacao IS NOT NULL", 92198)))
         Assert.NotNull(Campo("SELECT ProtocoloRetificacao AS v FROM MovimentoCIOTRetificar WHERE Controle = @c", 92198))
         Assert.Contains("""ValorFrete"":""1800.75""", CStr(Campo("SELECT retificJSON AS v FROM CTE..CIOT WHERE Controle = @c", 92108)))
+        Assert.Contains("""CodigoNaturezaCarga"":""1201""", CStr(Campo("SELECT retificJSON AS v FROM CTE..CIOT WHERE Controle = @c", 92108)))
         Assert.Contains("retificada", CStr(Campo("SELECT retRetificJSON AS v FROM CTE..CIOT WHERE Controle = @c", 92108)))
     End Sub
 End Class

@@ -126,14 +126,14 @@ Public Class CiotEfreteTests
     Public Sub RectificationOfAFleetOperationGetsItsDate()
         Semeia(930030, "Frota")
         db.Execute("INSERT INTO MovimentoCIOTRetificar (Controle, ControleCIOT, Status, Sequencia, DataInicioViagem, DataFimViagem, Placa1, CodigoNCMNaturezaCarga," &
-            " CodigoMunicipioOrigem, CodigoMunicipioDestino, PesoCarga) VALUES (930031, 930030, 1, 1, '2026-12-16 08:00', '2026-12-19 12:00', 'EFR0A30', '10059010', 930, 930, 27000)")
+            " CodigoMunicipioOrigem, CodigoMunicipioDestino, PesoCarga) VALUES (930031, 930030, 1, 1, '2026-12-16 08:00', '2026-12-19 12:00', 'EFR0A30', 1201, 930, 930, 27000)")
         SemNulos("MovimentoCIOTRetificar", "Controle = 930031")
 
         Processa()
 
         Dim retificacao = Pedidos("RetificarOperacaoTransporte").Single()
         Assert.Contains("<PesoCarga>27000</PesoCarga>", retificacao)
-        Assert.DoesNotContain("<CodigoNCMNaturezaCarga>", retificacao)
+        Assert.Contains("<CodigoNCMNaturezaCarga>1201</CodigoNCMNaturezaCarga>", retificacao)
         Assert.Equal(3, CInt(Campo(930031, "Status", "MovimentoCIOTRetificar")))
         Assert.Equal(Today, CDate(Campo(930031, "DataRetificacao", "MovimentoCIOTRetificar")).Date)
     End Sub

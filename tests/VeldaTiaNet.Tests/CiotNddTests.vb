@@ -114,11 +114,12 @@ Public Class CiotNddTests
         db.Execute("DELETE FROM MovimentoCIOTRetificar WHERE Controle = 91197")
         Grava("MovimentoCIOTRetificar", "Controle", 91197, "ControleCIOT", 91107, "Status", 1, "ValorFrete", 2750.5, "DataFimViagem", Today.AddDays(4),
               "CodigoMunicipioOrigem", 9011, "CodigoMunicipioDestino", 9012, "CEPOrigem", "89201-000", "CEPDestino", "88301-000",
-              "CodigoNCMNaturezaCarga", "0901", "PesoCarga", 7000, "TipoCargaANTT", "5")
+              "CodigoNCMNaturezaCarga", 1201, "PesoCarga", 7000, "TipoCargaANTT", "5")
         worker.Processa()
         Assert.Equal(3, CInt(Campo("Status", 91197, "MovimentoCIOTRetificar")))
         Assert.Equal(CStr(Campo("IdOperacaoTransporte", 91107)), CStr(Campo("IdRetificacaoOperacaoTransporte", 91197, "MovimentoCIOTRetificar")))
         Assert.Contains("""ValorFrete"":""2750.50""", CStr(Campo("retificJSON", 91107, "CTE..CIOT")))
+        Assert.Contains("""codigoSH"":""1201""", CStr(Campo("retificJSON", 91107, "CTE..CIOT")))
         Assert.Contains("""numero"":""" & CStr(Campo("CIOT", 91107)), CStr(Campo("retRetificJSON", 91107, "CTE..CIOT")))
     End Sub
 

@@ -9,8 +9,6 @@ Public Class MdfeTests
     Public Sub New()
         fFilial = CInt(Valor(db, "SELECT (nextval('geral.ControleSeq') % 9000 + 100)::int AS v"))
         fCnpj = Cnpj(Format(Now, "MMddHHmmss") & Format(fFilial Mod 100, "00"))
-        IO.Directory.CreateDirectory(cmd.Caminho & "/CTERepositorioTemp")
-        IO.Directory.CreateDirectory(cmd.Caminho & "/log")
         db.Execute("UPDATE MovimentoMDFE SET Status = 9, StatusCancelar = 9, StatusEncerrar = 9, StatusPagamento = 9, DAMDFE = 9 WHERE Status IN (0, 1, 5) OR StatusCancelar IN (1, 5) OR StatusEncerrar = 1 OR StatusPagamento = 1 OR DAMDFE = 1")
         db.Execute("UPDATE MDFeStatusServico SET Status = 9 WHERE Status = 0; UPDATE ManifestoMDFENaoEncerrados SET Status = 9 WHERE Status = 0; UPDATE ManifestoMDFEEventoIncluirDFe SET Status = 9 WHERE Status = 1")
         db.Execute("INSERT INTO UFRegiao (Estado, CodigoIBGE) VALUES ('RS', 43) ON CONFLICT DO NOTHING")
@@ -82,7 +80,10 @@ Public Class MdfeTests
         Assert.Equal(15, CStr(Mov(c, "Protocolo")).Length)
         Assert.NotNull(Mov(c, "DataProtocolo"))
         Assert.Equal(3, CInt(Mov(c, "DAMDFE")))
-        Assert.Contains("<Signature", CStr(Valor(db, "SELECT XML AS v FROM CTE..MDFE WHERE Controle = " & c)))
+        Dim xml = CStr(Valor(db, "SELECT XML AS v FROM CTE..MDFE WHERE Controle = " & c))
+        Assert.Contains("<Signature", xml)
+        Assert.Contains("<tpCarga>05</tpCarga>", xml)
+        Assert.Contains("<cUnid>01</cUnid>", xml)
         Assert.Contains("<cStat>100</cStat>", CStr(Valor(db, "SELECT retConsReciMDFe AS v FROM CTE..MDFE WHERE Controle = " & c)))
         Dim pasta = cmd.Caminho & "/Repositorio/" & fCnpj & "/" & Format(Now, "yyyy-MM") & "/MDF-e/" & CStr(Mov(c, "Chave"))
         Assert.Contains("<mdfeProc", IO.File.ReadAllText(pasta & ".xml"))
@@ -148,7 +149,6 @@ Public Class MdfeTests
     <Fact>
     Public Sub MirrorSkipsOnlyTheSchemaValidation()
         Dim c = Manifesto()
-        db.Execute("UPDATE ManifestoMDFE SET TipoCarga = 'X' WHERE Controle = " & c)
         db.Execute("UPDATE TransportadoraVeiculo SET Placa = 'abc-123' WHERE Placa = 'MDF1E23'")
         Try
             Dim w As New MDFE(db, cmd), f As New Recordset, m As New Recordset
@@ -226,11 +226,16 @@ Public Class MdfeTests
         Dim c = Autorizado()
         db.Execute("INSERT INTO Forcli (Codigo, Nome, RazaoSocial, TipoDocumento, Documento) VALUES (1, 'CONTRATANTE', 'CONTRATANTE SA', 1, '11222333000181') ON CONFLICT DO NOTHING")
         db.Execute("INSERT INTO ManifestoMDFEPagamento (ControleMDFE, CodigoResponsavelPagamento, vContrato, indPag, codBanco, codAgencia, FormOrigem) VALUES (" & c & ", 1, 2500, 0, '001', '1234', 1)")
-        db.Execute("INSERT INTO ManifestoMDFEPagamentoComponentes (ControleMDFEPagamento, tpComp, vComp) SELECT Controle, '01', 2500 FROM ManifestoMDFEPagamento WHERE ControleMDFE = " & c)
+        db.Execute("INSERT INTO ManifestoMDFEPagamentoComponentes (ControleMDFEPagamento, tpComp, vComp) SELECT Controle, 2, 2500 FROM ManifestoMDFEPagamento WHERE ControleMDFE = " & c)
+        db.Execute("INSERT INTO ManifestoMDFEPagamentoPrazo (ControleMDFEPagamento, nParcela, dVenc, vParcela) SELECT Controle, n, current_date + n * 30, 1250 FROM ManifestoMDFEPagamento, generate_series(1, 2) AS n WHERE ControleMDFE = " & c)
         db.Execute("UPDATE MovimentoMDFE SET StatusPagamento = 1, qtdViagens = 1, nroViagem = 1 WHERE Controle = " & c)
         Processa()
         Assert.Equal(3, CInt(Mov(c, "StatusPagamento")))
         Assert.Equal(15, CStr(Mov(c, "ProtocoloPagamento")).Length)
+        Dim evento = IO.Directory.GetFiles(Setting("StandInLog"), "*mdfe*.txt").Select(Function(f) IO.File.ReadAllText(f)).Single(Function(t) t.Contains("110116") AndAlso t.Contains(CStr(Mov(c, "Chave"))))
+        Assert.Contains("<tpComp>02</tpComp>", evento)
+        Assert.Contains("<nParcela>001</nParcela>", evento)
+        Assert.Contains("<nParcela>002</nParcela>", evento)
     End Sub
 
     <Fact>
@@ -269,7 +274,7 @@ Public Class MdfeTests
     End Sub
 
     <Fact>
-    Public Sub CloseOfACancelledManifestIs218()
+    Public Sub CloseOfACancelledManifestIs218AndIsNotSentAgain()
         Dim c = Autorizado()
         db.Execute("UPDATE MovimentoMDFE SET StatusCancelar = 1, MotivoCancelar = 'DESISTENCIA DO TRANSPORTE', DataHoraCancelar = now() WHERE Controle = " & c)
         Processa()
@@ -277,6 +282,9 @@ Public Class MdfeTests
         Processa()
         Assert.Equal(4, CInt(Mov(c, "StatusCancelar")))
         Assert.True(IsDBNull(Mov(c, "ProtocoloEncerrar")))
+        Assert.Equal(2, CInt(Mov(c, "StatusEncerrar")))
+        Processa()
+        Assert.Equal(2, Split(CStr(Mov(c, "MensagemErro")), "218 - ").Length)
     End Sub
 
     <Fact>
