@@ -23,11 +23,11 @@ fi
 pg_ctlcluster "$(ls /usr/lib/postgresql | sort -n | tail -1)" main start 2>/dev/null || true
 until su postgres -c "psql -qAtc 'SELECT 1'" >/dev/null 2>&1; do sleep 1; done
 su postgres -c "psql -qc \"DO \\\$\\\$ BEGIN CREATE ROLE veldatia LOGIN SUPERUSER PASSWORD 'veldatia'; EXCEPTION WHEN duplicate_object THEN NULL; END \\\$\\\$\""
-su postgres -c "dropdb --if-exists $DB && createdb -O veldatia $DB"
+su postgres -c "dropdb --if-exists --force $DB && createdb -O veldatia $DB"
 PGPASSWORD=veldatia psql -q -h localhost -U veldatia -d "$DB" -v ON_ERROR_STOP=1 -f db/schema.sql
 
 # --- data files under Caminho ---
-mkdir -p "$CAMINHO/log"
+mkdir -p "$CAMINHO/log" "$CAMINHO/CTERepositorioTemp" "$CAMINHO/Repositorio"
 if [ -d src/Caminho ]; then cp -r src/Caminho/. "$CAMINHO/"; fi
 
 # --- stand-ins ---
@@ -116,20 +116,13 @@ if [ ! -s "$PKI/a1.pfx" ] || ! openssl pkcs12 -in "$PKI/a1.pfx" -passin "file:$P
   si_a1 a1 "$(date -u -d "-1 day" +%Y%m%d000000Z)" "$(date -u -d '+2 years' +%Y%m%d000000Z)"
 fi
 [ -s "$PKI/a1-expired.pfx" ] || si_a1 a1-expired "$(date -u -d '-2 years' +%Y%m%d000000Z)" "$(date -u -d '-1 day' +%Y%m%d000000Z)"
-# Branches without a certificate get the valid A1 the way ObterCertificado reads it (once the columns exist).
-SI_DB="${SI_DB:-$DB}"
-if [ "$(runuser -u postgres -- psql -d "$SI_DB" -tAc "SELECT 1 FROM information_schema.columns WHERE table_schema='crp0001'
-     AND lower(table_name)='filial' AND lower(column_name)='certificadobase64'" 2>/dev/null)" = 1 ]; then
-  echo "UPDATE crp0001.Filial SET CertificadoBase64='$(base64 -w0 "$PKI/a1.pfx")', CertificadoSenha='$(cat "$PKI/a1.pwd")'
-        WHERE COALESCE(CertificadoBase64,'')='';" | runuser -u postgres -- psql -q -d "$SI_DB"
-fi
 
 # The stand-in: built, (re)started in the background, waited for.
 dotnet build "$SI_ROOT/stubs/StandIn/StandIn.vbproj" -nologo -v q
 SI_PID="$PKI/standin-$STANDIN_PORT.pid"
 if [ -s "$SI_PID" ] && grep -q StandIn.exe "/proc/$(cat "$SI_PID")/cmdline" 2>/dev/null; then kill "$(cat "$SI_PID")"; sleep 1; fi
 mkdir -p "$STANDIN_LOG"
-nohup mono "$SI_ROOT/stubs/StandIn/bin/Debug/net48/StandIn.exe" "$STANDIN_PORT" "$STANDIN_LOG" > "$STANDIN_LOG.out" 2>&1 &
+TZ=America/Sao_Paulo nohup mono "$SI_ROOT/stubs/StandIn/bin/Debug/net48/StandIn.exe" "$STANDIN_PORT" "$STANDIN_LOG" > "$STANDIN_LOG.out" 2>&1 &
 echo $! > "$SI_PID"
 for i in $(seq 60); do (exec 3<>"/dev/tcp/127.0.0.1/$STANDIN_PORT") 2>/dev/null && break; sleep 0.5; done
 (exec 3<>"/dev/tcp/127.0.0.1/$STANDIN_PORT") 2>/dev/null || { echo "stand-in did not start, see $STANDIN_LOG.out"; exit 1; }
