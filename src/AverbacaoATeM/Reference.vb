@@ -258,13 +258,13 @@ Namespace AverbacaoATeM
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="urn:ATMWebSvr")>  _
     Partial Public Class ErroProcessoRCV
         
-        Private codigoField As Date
+        Private codigoField As String
         
-        Private descricaoField As Date
+        Private descricaoField As String
         
         '''<remarks/>
         <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
-        Public Property Codigo() As Date
+        Public Property Codigo() As String
             Get
                 Return Me.codigoField
             End Get
@@ -275,7 +275,7 @@ Namespace AverbacaoATeM
         
         '''<remarks/>
         <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
-        Public Property Descricao() As Date
+        Public Property Descricao() As String
             Get
                 Return Me.descricaoField
             End Get
