@@ -330,9 +330,9 @@ Public Class CIOT_ANTT
                 vCIOTEnvio.CpfCnpjContratante = fCommander.TrataMascaraDocumento(tblCIOTMovto.Fields("ContratanteDocumento"))
                 vCIOTEnvio.CpfCnpjDestinatario = fCommander.TrataMascaraDocumento(tblCIOTMovto.Fields("DestinatarioDocumento"))
                 ' Format with "0.00" uses the current culture's decimal separator. 1500.5 gives
-                ' "1500.50", or "1500,50" under a comma culture. This value is sent without
-                ' CPonto.
-                vCIOTEnvio.ValorFrete = Format(tblCIOTMovto.Fields("ValorFrete"), "0.00")
+                ' "1500.50", or "1500,50" under a comma culture. CPonto turns the comma into a
+                ' dot before it is sent.
+                vCIOTEnvio.ValorFrete = CPonto(Format(tblCIOTMovto.Fields("ValorFrete"), "0.00"))
                 ' T is not a format letter, so it is copied as is between the date and the time.
                 vCIOTEnvio.DataDeclaracao = Format(tblCIOTMovto.Fields("DataCIOT"), "yyyy-MM-ddTHH:mm:ss")
                 vCIOTEnvio.IndContingencia = "false"
@@ -412,7 +412,7 @@ Public Class CIOT_ANTT
                 vEtapa = "Dados Carga"
                 vCIOTEnvio.DadosCarga = New DadosCarga
                 vCIOTEnvio.DadosCarga.CodigoNaturezaCarga = tblCIOTMovto.Fields("CodigoNCMNaturezaCarga")
-                vCIOTEnvio.DadosCarga.PesoCarga = Format(tblCIOTMovto.Fields("PesoCarga"), "0.00")
+                vCIOTEnvio.DadosCarga.PesoCarga = CPonto(Format(tblCIOTMovto.Fields("PesoCarga"), "0.00"))
                 vCIOTEnvio.DadosCarga.CodigoTipoCarga = tblCIOTMovto.Fields("TipoCargaANTT")
 
                 vEtapa = "Dados remetentes"
@@ -466,11 +466,10 @@ Public Class CIOT_ANTT
                     If "1, 2, 3, 4".Contains(vTipo) Then vPagamento.CodigoInstituicaoFinanceira = tblPagamento.Fields("InstituicaoBancaria") 'Banco
                     If "2, 3, 4".Contains(vTipo) Then vPagamento.NumeroAgencia = tblPagamento.Fields("Agencia") 'Agencia
                     If "1, 2, 3, 4".Contains(vTipo) Then vPagamento.NumeroConta = tblPagamento.Fields("Conta") 'Conta
-                    ' Only type 6 carries ChavePix and IdentificadorPix. The PIX default (5)
-                    ' carries neither.
-                    If vTipo = 6 Then vPagamento.ChavePix = tblPagamento.Fields("ChavePIX") 'ChavePIX
+                    ' Types 5 (PIX) and 6 carry ChavePix and IdentificadorPix.
+                    If vTipo = 5 Or vTipo = 6 Then vPagamento.ChavePix = tblPagamento.Fields("ChavePIX") 'ChavePIX
                     vPagamento.CpfCnpjCreditado = fCommander.TrataMascaraDocumento(fCommander.ValNull(tblPagamento.Fields("CIOTPagamentosRecebedorPagamentoDocumento"), ""))
-                    If vTipo = 6 Then vPagamento.IdentificadorPix = tblPagamento.Fields("IdentificadorPIX")
+                    If vTipo = 5 Or vTipo = 6 Then vPagamento.IdentificadorPix = fCommander.ValNull(tblPagamento.Fields("IdentificadorPIX"), Nothing)
 
                     ' Parcelas is the constant 1 in the SELECT above, so IndPagamento is always
                     ' "0" here.
@@ -597,15 +596,15 @@ Public Class CIOT_ANTT
 
                         dbCIOT.Execute("UPDATE MovimentoCIOT " & tblMovtoCIOT.Update(False) & " WHERE Controle = " & byControleCIOT)
 
-                        ' The stored MensagemErro is read back so the new reply text can be joined
-                        ' to it before logging.
+                        ' The stored MensagemErro is read back. Imprime itself puts the new reply
+                        ' text in front of it.
                         SQL = "SELECT ISNULL(MensagemErro, '') MensagemErro"
                         SQL = SQL & " FROM MovimentoCIOT"
                         SQL = SQL & " WHERE MovimentoCIOT.Controle = " & byControleCIOT
                         tblEstabelecimentos.Open(SQL, dbCIOT, True, 0, 10, 0, "")
 
                         If tblEstabelecimentos.EOF = False Then
-                            vMsgRet = fCommander.ValNull(tblEstabelecimentos.Fields("MensagemErro"), "")
+                            vMsgRet = ""
                         End If
 
                         If IsNothing(vCIOTResponse.Mensagem) = False Then
@@ -692,7 +691,7 @@ Public Class CIOT_ANTT
             vClientCertificado = ObterCertificado(byTblFilial.Fields("CertificadoBase64"), byTblFilial.Fields("certificado"), byTblFilial.Fields("CertificadoSenha"), byTblFilial.Fields("CertificadoA3"), byTblFilial.Fields("CertificadoA3Senha"))
             If vClientCertificado.NotAfter < Now Then
                 Dim vMsg As String = "CERTIFICADO VENCEU EM [" & vClientCertificado.NotAfter.ToString() & "]."
-                Imprime(vMsg, byCIOT.Controle, True, True, False, 2)
+                Imprime(vMsg, byCIOT.Controle, True, True, True, 2)
                 Exit Sub
             End If
 
@@ -764,13 +763,12 @@ Public Class CIOT_ANTT
                     End If
                 Else
                     Dim vMsg As String = "Erro no retorno de cancelamento do CIOT"
-                    ' With only two arguments Imprime writes Status = 2, not StatusCancelar, so
-                    ' StatusCancelar stays 1 and this row is selected again on the next run.
-                    Imprime(vMsg, byCIOT.Controle)
+                    ' This sets StatusCancelar to 2, so the row leaves the LeCancelarCIOT query.
+                    Imprime(vMsg, byCIOT.Controle, True, True, True, 2)
                 End If
             End If
         Catch ex As Exception
-            Imprime("Erro CancelarCIOT - " & vEtapa & ": " & ex.Message, byCIOT.Controle, True, True, False, 2)
+            Imprime("Erro CancelarCIOT - " & vEtapa & ": " & ex.Message, byCIOT.Controle, True, True, True, 2)
         End Try
     End Sub
 
@@ -806,8 +804,7 @@ Public Class CIOT_ANTT
         Dim vResponse As ConsultaCIOTGeradoResponse = New ConsultaCIOTGeradoResponse
         Dim tblMovtoCIOT As Recordset = New Recordset, vLinkAPI As String = "", vClientCertificado As New X509Certificate2, vRequestJson As String = ""
 
-        ' Any exception in this method is dropped without a log line. The row keeps Status 5 and
-        ' is consulted again on each run.
+        ' Any exception in this method is logged and sets Status 2.
         Try
             LinkWebService(byTblFilial.Fields("AmbienteCIOT"), vLinkAPI, 3)
 
@@ -860,6 +857,7 @@ Public Class CIOT_ANTT
             End If
 
         Catch ex As Exception
+            Imprime("Erro ConsultaCIOT: " & ex.Message, byCIOT.Controle, True, True, False, 2)
         End Try
     End Sub
 
@@ -916,7 +914,7 @@ Public Class CIOT_ANTT
                 vClientCertificado = ObterCertificado(byTblFilial.Fields("CertificadoBase64"), byTblFilial.Fields("certificado"), byTblFilial.Fields("CertificadoSenha"), byTblFilial.Fields("CertificadoA3"), byTblFilial.Fields("CertificadoA3Senha"))
                 If vClientCertificado.NotAfter < Now Then
                     Dim vMsg As String = "CERTIFICADO VENCEU EM [" & vClientCertificado.NotAfter.ToString() & "]."
-                    Imprime(vMsg, byCIOT.Controle, True, True, False, 2)
+                    Imprime(vMsg, byCIOT.Controle, True, True, False, 0, True)
                     Exit Sub
                 End If
 
