@@ -319,10 +319,12 @@ Partial Public Class CIOT_eFrete
 
             MensagemWS.Veiculo = MensagemVeiculo
 
+        Else
+            Call Imprime("Veículo [" & byPlaca & "] não encontrado.", byControleCIOT, True, True, False, 0, False, 0, False)
+            Exit Function
         End If
 
-        ' This block runs whether or not the vehicle row was found. With no row, Integrador,
-        ' Versao and Veiculo stay at their defaults.
+        ' This block runs only when the vehicle row was found.
         Try
 
             CIOT.ClientCertificates.Add(fResCert)
