@@ -52,6 +52,9 @@ Partial Public Class CIOT_eFrete
                 ' RNTRC is set only when the stored RNTC is numeric.
                 If IsNumeric(tblTransportadoraVeiculo.Fields("RNTC")) Then eFreteInput.RNTRC = Trim(tblTransportadoraVeiculo.Fields("RNTC"))
                 eFreteInput.Versao = 1
+            Else
+                Imprime("Veículo [" & byPlaca & "] não encontrado no cadastro.", byControleCIOT, True, True, False, 0, False, 0, False)
+                Exit Function
             End If
             Try
                 eFrete.ClientCertificates.Add(certificado)
