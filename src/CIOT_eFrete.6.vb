@@ -208,10 +208,10 @@ Partial Public Class CIOT_eFrete
 
             If Not xTbl.EOF Then
                 ' The previous state is the other retification of this operation with the highest
-                ' Sequencia, excluding the current row. For example, when rows with Sequencia 1
+                ' Sequencia below the current row's. For example, when rows with Sequencia 1
                 ' and 2 exist and the row with Sequencia 3 is processed, fields are compared
                 ' against row 2.
-                xTblRet1.Open("SELECT TOP 1 DataInicioViagem, DataFimViagem, Placa1, Placa2, Placa3, Placa4, Placa5, CodigoNCMNaturezaCarga, CodigoMunicipioOrigem, CodigoMunicipioDestino, PesoCarga FROM MovimentoCIOTRetificar WHERE ControleCIOT = " & xTbl.Fields("ControleCIOT") & " AND Controle <> " & byControleRetificar & " ORDER BY Sequencia DESC", dbCIOT, True, 0, 10, 0, "")
+                xTblRet1.Open("SELECT TOP 1 DataInicioViagem, DataFimViagem, Placa1, Placa2, Placa3, Placa4, Placa5, CodigoNCMNaturezaCarga, CodigoMunicipioOrigem, CodigoMunicipioDestino, PesoCarga FROM MovimentoCIOTRetificar WHERE ControleCIOT = " & xTbl.Fields("ControleCIOT") & " AND Controle <> " & byControleRetificar & " AND Sequencia < (SELECT Sequencia FROM MovimentoCIOTRetificar WHERE Controle = " & byControleRetificar & ") ORDER BY Sequencia DESC", dbCIOT, True, 0, 10, 0, "")
 
                 If xTblRet1.EOF Then
                     ' When no other retification exists, the first retification is compared
