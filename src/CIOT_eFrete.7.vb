@@ -121,7 +121,9 @@ Partial Public Class CIOT_eFrete
         ' A store certificate named by byCertificadoA3 takes priority over file content.
         If Not Trim(byCertificadoA3) = "" Then
             mCertificado = obterCertificadoRepositorio(byCertificadoA3)
-            fCommander.GravaEntradaPadrao("DATA VALIDADE CERTIFICADO", mCertificado.NotAfter.ToString, dbCIOT)
+            If Not mCertificado Is Nothing Then
+                fCommander.GravaEntradaPadrao("DATA VALIDADE CERTIFICADO", mCertificado.NotAfter.ToString, dbCIOT)
+            End If
             Return mCertificado
         ElseIf Not byCertificado = "" Then
             mCertificado = New Security.Cryptography.X509Certificates.X509Certificate2(Buffer, bySenha)
