@@ -195,6 +195,7 @@ Partial Public Class ComprovanteEntregaAnt
 
         Dim lMsg As String
         Dim lSQL As String
+        Dim lFilial As Object = Nothing
 
         If byModelo = 55 Then
             fTipoEventoCanc = 110131
@@ -251,21 +252,22 @@ Partial Public Class ComprovanteEntregaAnt
 
                 ' The callee receives this recordset, so the cursor must be on the same row when
                 ' control returns here.
+                lFilial = tblMovimento.Fields("Filial")
                 tblMovimento.MoveNext()
             End While
 
         End If
 
-        If Not tblMovimento.EOF Then
+        If lFilial IsNot Nothing Then
 
-            tblMovimento.Open("SELECT MovimentoComprovanteEntrega.Guid, MovimentoComprovanteEntrega.OperadorAlt FROM MovimentoComprovanteEntrega WHERE StatusCancelar = 3 AND MovimentoComprovanteEntrega.Filial = " & tblMovimento.Fields("Filial") & " AND Origem = '" & fModeloSigla & "'", dbGeral, True)
+            tblMovimento.Open("SELECT MovimentoComprovanteEntrega.Guid, MovimentoComprovanteEntrega.OperadorAlt FROM MovimentoComprovanteEntrega WHERE StatusCancelar = 3 AND MovimentoComprovanteEntrega.Filial = " & lFilial & " AND Origem = '" & fModeloSigla & "'", dbGeral, True)
 
             While Not tblMovimento.EOF
                 Try
                     tblStatus.Add()
                     tblStatus.Add("StatusCancelar", 4, CentralDranolix.Net.Recordset.TP.Integer)
                     fCommander.AtribuirDataOperador(tblStatus)
-                    dbGeral.Execute("UPDATE MovimentoComprovanteEntrega " + tblStatus.Update() + " WHERE Guid = " & tblMovimento.Fields("Guid"))
+                    dbGeral.Execute("UPDATE MovimentoComprovanteEntrega " + tblStatus.Update() + " WHERE Guid = '" & tblMovimento.Fields("Guid") & "'")
                 Catch ex As Exception
                     lMsg = "Erro processando cancelamento no sistema. Erro: " & ex.Message
                     ImprimeComprovanteEntrega(lMsg, tblMovimento.Fields("Guid"), 0, True, True, True, 0)
