@@ -9,6 +9,8 @@ Imports CentralDranolix.Net
 
 Partial Public Class ComprovanteEntregaAnt
 
+    Private errCancelarCE As Boolean
+
     Private Sub CancelarWEBComprovanteEntregaEvento(byProtocoloCE As Double, byProtocoloNFeCTe As Double, byAmbiente As Byte, byChave As String,
                                               byControle As Guid, mTblCE As Recordset, byHorarioVerao As Byte, byDataHoraCancelar As String, byVersao As String, bySeqEvento As Integer)
         Dim oCertificado As New X509Certificate2
@@ -39,8 +41,7 @@ Partial Public Class ComprovanteEntregaAnt
             byTimeZone = "-02:00"
         End If
 
-        ' This check covers only byDataHoraCancelar. The NF-e branch takes dhEvento from the
-        ' stored DataEvento instead.
+        ' This check covers only byDataHoraCancelar. Both branches take dhEvento from it.
         If Not IsDate(byDataHoraCancelar) Then
             iTPEV = "ERRO: DATA DO CANCELAMENTO NÃO INFORMADO! Atualizar " & fModeloSigla & "Impressao.dll"
             ImprimeComprovanteEntrega(iTPEV, byControle, 0, True, True, True, 0)
@@ -83,7 +84,7 @@ Partial Public Class ComprovanteEntregaAnt
                 ' "00000000000123".
                 byXML = byXML & "<CNPJ>" & Format(CDbl(fCommander.ValNull(fCommander.SoNumeros(mTblCE.Fields("Documento"), ""), "**")), "00000000000000") & "</CNPJ>"
                 byXML = byXML & "<chNFe>" & mTblCE.Fields("ChaveEvento") & "</chNFe>"
-                byXML = byXML & "<dhEvento>" & Format(CDate(mTblCE.Fields("DataEvento")), "yyyy-MM-ddTHH:mm:ss") & byTimeZone & "</dhEvento>"
+                byXML = byXML & "<dhEvento>" & Format(CDate(byDataHoraCancelar), "yyyy-MM-ddTHH:mm:ss") & byTimeZone & "</dhEvento>"
                 byXML = byXML & "<tpEvento>110131</tpEvento>"
                 byXML = byXML & "<nSeqEvento>" & mTblCE.Fields("SequenciaEvento") & "</nSeqEvento>"
                 byXML = byXML & "<verEvento>1.00</verEvento>"
@@ -125,7 +126,9 @@ Partial Public Class ComprovanteEntregaAnt
                 errControleCE = mTblCE.Fields("Guid")
                 ' Schema errors are logged by the handler rather than thrown, so the request is
                 ' still sent afterwards.
+                errCancelarCE = True
                 validaXML(mdocReturno, fCommander.Caminho & "\Schema\envEventoCancEntregaNFe_v1.00.xsd", mLote)
+                errCancelarCE = False
 
                 Dim fNFe As New NFe4RecepcaoEventoAN.NFeRecepcaoEvento4
                 fNFe.Url = BuscarURL4("NACIONAL", "RecepcaoEvento", mTblCE.Fields("Versao"), 55, byAmbiente, False, 1)
@@ -168,10 +171,11 @@ Partial Public Class ComprovanteEntregaAnt
                     Exit Sub
                 End Try
 
+                errCancelarCE = True
                 validaXML(mdocReturno, fCommander.Caminho & "\Schema\evCancCECTe_v" & byVersao & ".xsd", byVersao)
+                errCancelarCE = False
 
-                ' Only version "3.00" looks up the URL and sends the cteCabecMsg header. Other
-                ' versions set no Url or header here.
+                ' Every version looks up the URL. Only version "3.00" sends the cteCabecMsg header.
                 If byVersao = "3.00" Then
                     Dim iURL As String = ""
                     Dim fCTeRecepcaoEvento As New CTeRecepcaoEvento.CteRecepcaoEvento
@@ -186,7 +190,12 @@ Partial Public Class ComprovanteEntregaAnt
                     fCTeRecepcaoEvento.ClientCertificates.Add(oCertificado)
                     fResult = fCTeRecepcaoEvento.cteRecepcaoEvento(mdocReturno)
                 Else
+                    Dim iURL As String = ""
                     Dim fCTeRecepcaoEventoV4 As New CTeRecepcaoEventoV4.CTeRecepcaoEventoV4
+                    If Not LinkWebService(CTe_TipoLink.CTeRecepcaoEvento, mTblCE.Fields("UF"), byAmbiente, byVersao, iURL, byControle, 1, 0) Then
+                        Exit Sub
+                    End If
+                    fCTeRecepcaoEventoV4.Url = iURL
                     fCTeRecepcaoEventoV4.ClientCertificates.Add(oCertificado)
                     fResult = fCTeRecepcaoEventoV4.cteRecepcaoEvento(mdocReturno)
                 End If
@@ -194,9 +203,10 @@ Partial Public Class ComprovanteEntregaAnt
             End If
 
         Catch ex As Exception
+            errCancelarCE = False
             iTPEV = "Erro montando XML: " & ex.Message
-            ' Status 4 together with byCancelar True stores StatusCancelar = 4.
-            ImprimeComprovanteEntrega(iTPEV, byControle, 0, True, True, True, 4)
+            ' Status 0 together with byCancelar True stores StatusCancelar = 2.
+            ImprimeComprovanteEntrega(iTPEV, byControle, 0, True, True, True, 0)
             Exit Sub
         End Try
 
@@ -351,9 +361,9 @@ Partial Public Class ComprovanteEntregaAnt
 
         Dim mMsgErro As String = ("Erro na linha: " & e.Exception.LineNumber & ", coluna: " & e.Exception.LinePosition & ", mensagem: " & e.Exception.Message).ToString
 
-        ' Schema errors are recorded with byCancelar False, so they set StatusEvento, not
-        ' StatusCancelar.
-        ImprimeComprovanteEntrega(mMsgErro, errControleCE, 0, True, True, False, 0)
+        ' Schema errors during a cancellation set StatusCancelar; otherwise they set
+        ' StatusEvento.
+        ImprimeComprovanteEntrega(mMsgErro, errControleCE, 0, True, True, errCancelarCE, 0)
     End Sub
 
     Private Sub ValidationCallBack(sender As Object, e As Schema.ValidationEventArgs)
