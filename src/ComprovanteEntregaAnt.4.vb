@@ -35,6 +35,9 @@ Partial Public Class ComprovanteEntregaAnt
 		Dim Certificado As Byte() = System.Text.Encoding.Default.GetBytes(byCertificado)
 		If Trim(byCertificadoA3) <> "" Then
 			oCertA1_A3 = obterCertificadoRepositorio(byCertificadoA3)
+			If IsNothing(oCertA1_A3) Then
+				Throw New Exception("Certificado Digital A3 não encontrado ou inválido")
+			End If
 			fCommander.GravaEntradaPadrao("DATA VALIDADE CERTIFICADO", oCertA1_A3.NotAfter.ToString, dbGeral, 0)
 			Return oCertA1_A3
 		Else
@@ -303,10 +306,10 @@ Partial Public Class ComprovanteEntregaAnt
 					RetornoLink = "https://homologacao.cte.fazenda.pr.gov.br/cte/CteInutilizacao?wsdl"
 				End If
 				If byTipoLink = CTe_TipoLink.CTeRecepcaoOS Then
-					RetornoLink = vbTab & "https://homologacao.cte.fazenda.pr.gov.br/cte/CteRecepcaoOS?wsdl"
+					RetornoLink = "https://homologacao.cte.fazenda.pr.gov.br/cte/CteRecepcaoOS?wsdl"
 				End If
 				If byAmbiente <> 2 Then
-					RetornoLink = Replace(RetornoLink, "https://homologacao.cte.fazenda.pr.gov.br", vbTab & "https://cte.fazenda.pr.gov.br")
+					RetornoLink = Replace(RetornoLink, "https://homologacao.cte.fazenda.pr.gov.br", "https://cte.fazenda.pr.gov.br")
 				End If
 			' PA and SC use the same addresses as RS version 3.00.
 			Case "PA", "SC"
