@@ -140,8 +140,8 @@ Partial Public Class ComprovanteEntregaAnt
                     strXml &= " <tpAutor>1</tpAutor>"
                     strXml &= " <verAplic>1.00</verAplic>"
                     strXml &= " <dhEntrega>" & Format(CDate(dbRecordset2.Fields("DataEvento")), "yyyy-MM-ddTHH:mm:ss") & strTimeZone & "</dhEntrega>"
-                    strXml &= " <nDoc>" & Trim(dbRecordset2.Fields("DocRecebedor")) & "</nDoc>"
-                    strXml &= " <xNome>" & Trim(dbRecordset2.Fields("NomeRecebedor")) & "</xNome>"
+                    strXml &= " <nDoc>" & System.Security.SecurityElement.Escape(Trim(dbRecordset2.Fields("DocRecebedor"))) & "</nDoc>"
+                    strXml &= " <xNome>" & System.Security.SecurityElement.Escape(Trim(dbRecordset2.Fields("NomeRecebedor"))) & "</xNome>"
 
 
                     ' Coordinates are sent only when both are filled in.
@@ -219,8 +219,8 @@ Partial Public Class ComprovanteEntregaAnt
                     strXml &= "<descEvento>Comprovante de Entrega do CT-e</descEvento>"
                     strXml &= "<nProt>" & dbRecordset2.Fields("protocolo") & "</nProt>"
                     strXml &= "<dhEntrega>" & Format(CDate(dbRecordset2.Fields("DataEvento")), "yyyy-MM-ddTHH:mm:ss") & strTimeZone & "</dhEntrega>"
-                    strXml &= "<nDoc>" & Trim(dbRecordset2.Fields("DocRecebedor")) & "</nDoc>"
-                    strXml &= "<xNome>" & Trim(dbRecordset2.Fields("NomeRecebedor")) & "</xNome>"
+                    strXml &= "<nDoc>" & System.Security.SecurityElement.Escape(Trim(dbRecordset2.Fields("DocRecebedor"))) & "</nDoc>"
+                    strXml &= "<xNome>" & System.Security.SecurityElement.Escape(Trim(dbRecordset2.Fields("NomeRecebedor"))) & "</xNome>"
                     If dbRecordset2.Fields("Latitude") <> "" And dbRecordset2.Fields("Longitude") <> "" Then
                         strXml &= "<latitude>" & dbRecordset2.Fields("Latitude") & "</latitude><longitude>" & dbRecordset2.Fields("Longitude") & "</longitude>"
                     End If
