@@ -100,7 +100,7 @@ Partial Public Class MDFE
         End If
 
         ' VALIDA CÓDIGO DO IBGE ( CODIGO DO IBGE DO ESTADO NO QUAL VAI SER ENCERRADO, QUANDO NÃO INFORMADO O CÓDIGO CADASTRADO PODE NÃO SER CORRETO )
-        If byCodigoUFEncerrar = 0 Then
+        If Val(byCodigoUFEncerrar) = 0 Then
             vMensagem = "Código do IBGE não informado no cadastro do estado de encerramento!"
             ImprimeNovo(vMensagem, byControle, 0, True, True, 0)
             Exit Sub
@@ -184,6 +184,7 @@ Partial Public Class MDFE
             ' examined, so they are kept whatever the result code is.
             dbMDFE.Execute("UPDATE CTE..MDFE " & vRSEnce.Update(False) & " WHERE Controle = " & byControle)
 
+            vListaEns.Clear()
             vListaEns.ReadXml(XmlReader.Create(New StringReader(vXMLRetorno.OuterXml)))
 
             ' Only the first infEvento row is read. A response without infEvento or cStat throws,
