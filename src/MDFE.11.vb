@@ -105,12 +105,12 @@ Partial Public Class MDFE
             ' TipoDocumento 1 sends the company name with a CNPJ. Type 2 sends the person's name
             ' with a CPF. Any other type sends the name with idEstrangeiro.
             If byTblGuia.Fields("TipoDocumento") = 1 Then
-                byStrEVENTOInside = byStrEVENTOInside & "<xNome>" & Trim(byTblGuia.Fields("RazaoSocial")) & "</xNome>"
+                byStrEVENTOInside = byStrEVENTOInside & "<xNome>" & System.Security.SecurityElement.Escape(Trim(byTblGuia.Fields("RazaoSocial"))) & "</xNome>"
                 ' The company document is stripped to letters and digits and left-padded to 14
                 ' characters. For example, 13 digits get one leading "0".
                 byStrEVENTOInside = byStrEVENTOInside & "<CNPJ>" & System.Text.RegularExpressions.Regex.Replace(byTblGuia.Fields("Documento").ToString, "[^a-zA-Z0-9]", "").PadLeft(14, "0"c) & "</CNPJ>"
             Else
-                byStrEVENTOInside = byStrEVENTOInside & "<xNome>" & Trim(byTblGuia.Fields("Nome")) & "</xNome>"
+                byStrEVENTOInside = byStrEVENTOInside & "<xNome>" & System.Security.SecurityElement.Escape(Trim(byTblGuia.Fields("Nome"))) & "</xNome>"
                 If byTblGuia.Fields("TipoDocumento") = 2 Then
                     ' CDbl drops leading zeros and the 11-digit format restores them. For example,
                     ' "012.345.678-90" gives digits 01234567890, then 1234567890, and the output
@@ -136,7 +136,7 @@ Partial Public Class MDFE
                 byStrEVENTOInside = byStrEVENTOInside & "<vComp>" & CPonto(Format(byTblGuiaChave.Fields("vComp"), "0.00")) & "</vComp>"
 
                 If Trim(byTblGuiaChave.Fields("xComp")) <> "" Then
-                    byStrEVENTOInside = byStrEVENTOInside & "<xComp>" & Trim(byTblGuiaChave.Fields("xComp")) & "</xComp>"
+                    byStrEVENTOInside = byStrEVENTOInside & "<xComp>" & System.Security.SecurityElement.Escape(Trim(byTblGuiaChave.Fields("xComp"))) & "</xComp>"
                 End If
 
                 byStrEVENTOInside = byStrEVENTOInside & "</Comp>"
