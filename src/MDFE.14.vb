@@ -144,21 +144,22 @@ Partial Public Class MDFE
                   'MDFe CANCELADA
                   Dim nodeProcEvento As XmlNodeList
                   Dim nodeRetEvento As XmlNodeList
+                  Dim nodeEvento As XmlNodeList
                   Dim nodeProc As XmlElement
                   Dim dsEventoMDFe As New DataSet
                   Dim dsRetEventoMDFe As New DataSet
                   nodeProcEvento = xmlnodeRet.GetElementsByTagName("procEventoMDFe")
 
                   If nodeProcEvento.Count > 0 Then
-                     ' idRet is reused as the loop index and also picks the infProt row at 152.
+                     ' idRet is reused as the loop index.
                      For idRet = 0 To nodeProcEvento.Count - 1
 
                         nodeProc = nodeProcEvento.Item(idRet)
-                        nodeProcEvento = nodeProc.GetElementsByTagName("eventoMDFe")
+                        nodeEvento = nodeProc.GetElementsByTagName("eventoMDFe")
                         nodeRetEvento = nodeProc.GetElementsByTagName("retEventoMDFe")
 
                         dsEventoMDFe.Reset()
-                        dsEventoMDFe.ReadXml(New StringReader(nodeProcEvento.Item(0).OuterXml))
+                        dsEventoMDFe.ReadXml(New StringReader(nodeEvento.Item(0).OuterXml))
 
                         dsRetEventoMDFe.Reset()
                         dsRetEventoMDFe.ReadXml(New StringReader(nodeRetEvento.Item(0).OuterXml))
@@ -166,7 +167,7 @@ Partial Public Class MDFE
                         ' Only an event matching both this type and this status updates the
                         ' record. Other events are skipped silently.
                         If dsEventoMDFe.Tables("infEvento").Rows(0).Item("tpEvento") = "110111" And dsRetEventoMDFe.Tables("infEvento").Rows(0).Item("cStat") = 135 Then
-                           rsMensagemErro.Open("SELECT Controle, MensagemErro FROM MovimentoMDFE WHERE Chave = '" & Replace(dsRet.Tables("infProt").Rows(idRet).Item("chMDFe").ToString(), "'", "''") & "'", dbMDFE)
+                           rsMensagemErro.Open("SELECT Controle, MensagemErro FROM MovimentoMDFE WHERE Chave = '" & Replace(dsEventoMDFe.Tables("infEvento").Rows(0).Item("chMDFe").ToString(), "'", "''") & "'", dbMDFE)
                            If Not rsMensagemErro.EOF Then
                               rsMovimentoMDFE.Add("")
                               rsMovimentoMDFE.Add("MensagemErro", dsRetEventoMDFe.Tables("infEvento").Rows(0).Item("cStat") & " - " & dsRetEventoMDFe.Tables("infEvento").Rows(0).Item("xMotivo") & vbNewLine & vbNewLine & rsMensagemErro("MensagemErro"), 2)
