@@ -132,9 +132,11 @@ Partial Public Class MDFE
                 End If
             Next
 
-            xmlFragment = xmlDoc.CreateDocumentFragment()
-            xmlFragment.InnerXml = MDFeProt.OuterXml
-            xmlElem.AppendChild(xmlFragment)
+            If Not MDFeProt Is Nothing Then
+                xmlFragment = xmlDoc.CreateDocumentFragment()
+                xmlFragment.InnerXml = MDFeProt.OuterXml
+                xmlElem.AppendChild(xmlFragment)
+            End If
         End If
 
         ' With bySomentePDF the XML file is not written, but the PDF is still generated and
