@@ -965,6 +965,9 @@ Partial Public Class MDFE
             rNew("xContato") = "Suporte Tecnico"
             rNew("email") = "suporte@empresa.example"
             rNew("fone") = "5100000000"
+        Else
+            ImprimeNovo("Manifesto MDFE não encontrado...", byTblMDFE.Fields("controle"), 0, True, True)
+            Exit Function
         End If
 
         ' This is added outside the manifest block. The QR code uses the stored key and the
