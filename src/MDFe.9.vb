@@ -53,12 +53,13 @@ Partial Public Class MDFE
         ' Example Id: "110111", then the manifest key, then "01". The infEvento attribute prefixes
         ' it with "ID", and signing refers to this same value.
         Id = tpEvento & byChave & Format(nSeqEvento, "00")
+        byMotivo = System.Security.SecurityElement.Escape(byMotivo)
 
         ' Version is tested before TipoDocumento, so a 1.00 branch always sends CNPJ. Only this
         ' branch leaves the time zone suffix off dhEvento.
         If byTblFilial.Fields("VersaoMDFE") = "1.00" Then 'se a versão o arquivo XML muda
-            ' Values are concatenated without escaping, so the justification must not contain
-            ' markup characters. LoadXml is outside any Try, so malformed XML propagates to the
+            ' Values are concatenated directly; only the justification is escaped beforehand.
+            ' LoadXml is outside any Try, so malformed XML propagates to the
             ' caller.
             cXML = "<eventoMDFe versao=" & Chr(34) & versaoEvento & Chr(34) & " xmlns=" & Chr(34) & "http://www.portalfiscal.inf.br/mdfe" & Chr(34) & "><infEvento Id=" & Chr(34) & "ID" & Id & Chr(34) & "><cOrgao>" & byTblFilial.Fields("CodigoIBGE") & "</cOrgao>" &
                                          "<tpAmb>" & byTblFilial.Fields("AmbienteMDFE") & "</tpAmb>" &
@@ -169,6 +170,7 @@ Partial Public Class MDFE
             ' kept for rejections as well as for success.
             dbMDFE.Execute("UPDATE CTE..MDFE " & tblMovimento.Update(False) & " WHERE Controle = " & byControle)
 
+            dsRetorno.Clear()
             dsRetorno.ReadXml(XmlReader.Create(New System.IO.StringReader(retCancMDFe.OuterXml)))
 
             ' 135 is the only status handled as success. Every other status leaves MovimentoMDFE
