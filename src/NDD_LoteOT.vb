@@ -28,9 +28,13 @@ Public Class NDD_LoteOT
             If token.Type = JTokenType.Array Then
                 For Each erro As JToken In token
                     If resultado <> "" Then resultado &= vbCrLf
-                    ' Each item needs codigo and mensagem; for example {codigo:1, mensagem:x}
-                    ' gives "Codigo: 1 - x".
-                    resultado &= "Codigo: " & erro("codigo").ToString() & " - " & erro("mensagem").ToString()
+                    ' Each object item gives codigo and mensagem; for example {codigo:1, mensagem:x}
+                    ' gives "Codigo: 1 - x". Any other item is added as its own text.
+                    If erro.Type = JTokenType.Object Then
+                        resultado &= "Codigo: " & Convert.ToString(erro("codigo")) & " - " & Convert.ToString(erro("mensagem"))
+                    Else
+                        resultado &= erro.ToString()
+                    End If
                 Next
             End If
 
