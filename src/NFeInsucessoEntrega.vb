@@ -156,7 +156,9 @@ Public Class NFeInsucessoEntrega
             Return oCertDigital
         Else
             oCertDigital = obterCertificadoRepositorio(byCertificadoA3)
-            fCommander.GravaEntradaPadrao("DATA VALIDADE CERTIFICADO", oCertDigital.NotAfter.ToString, dbNFE, 0)
+            If oCertDigital IsNot Nothing Then
+                fCommander.GravaEntradaPadrao("DATA VALIDADE CERTIFICADO", oCertDigital.NotAfter.ToString, dbNFE, 0)
+            End If
             Return oCertDigital
         End If
     End Function
@@ -292,7 +294,7 @@ Public Class NFeInsucessoEntrega
             sValor = " <evento versao=""1.00"" xmlns=""http://www.portalfiscal.inf.br/nfe"">"
             sValor = sValor & " <infEvento Id=""ID" & ChaveEvento & """>"
             sValor = sValor & " <cOrgao>92</cOrgao>"
-            sValor = sValor & " <tpAmb>" & tblMovimentoComprovanteEntrega.Fields("tpAmb") & "</tpAmb>"
+            sValor = sValor & " <tpAmb>" & tpAmb & "</tpAmb>"
             If byTblFilial.Fields("TipoDocumento") = 2 Then
                 sValor = sValor & " <CPF>" & Format(CDbl(fCommander.SoNumeros(CStr(fCommander.ValNull(byTblFilial.Fields("Documento"), CStr(0))), "")), "00000000000") & "</CPF>"
             Else
@@ -559,7 +561,7 @@ Public Class NFeInsucessoEntrega
                 Exit Sub
             End Try
 
-            tblConsulta.Open("SELECT MAX(LoteCancelamento) AS Lote FROM NFeInsucessoEntrega", dbNFE, True, 0, 10, 0, "")
+            tblConsulta.Open("SELECT MAX(LoteCancelamento) AS Lote FROM MovimentoComprovanteEntrega", dbNFE, True, 0, 10, 0, "")
             Lote = fCommander.ValNull(tblConsulta.Fields("Lote"), "**") + 1
             oDocNfe.LoadXml("<envEvento versao=""1.00"" xmlns=""http://www.portalfiscal.inf.br/nfe""> <idLote>" & Lote & "</idLote>" & oDocNfe.OuterXml & "</envEvento>")
 
@@ -576,14 +578,14 @@ Public Class NFeInsucessoEntrega
             oResultado = oAss.nfeRecepcaoEventoNF(oDocNfe)
         Catch ex As Exception
             Msg = "Erro montando XML: " & ex.Message
-            Call Imprime(Msg, byTblNFeInsucessoEntrega.Fields("Guid"), True, True, True, 4)
+            Call Imprime(Msg, byTblNFeInsucessoEntrega.Fields("Guid"), True, True, True)
             Exit Sub
         End Try
         Try
             oRetornoNfe = New System.Data.DataSet
             oRetornoNfe.ReadXml(XmlReader.Create(New StringReader(oResultado.OuterXml)))
             If oRetornoNfe.Tables("infEvento").Rows(0).Item("cStat") = 135 Then
-                tblConsulta.Open("SELECT Mensagem FROM NFeInsucessoEntrega WHERE Guid = '" & byTblNFeInsucessoEntrega.Fields("Guid").ToString & "'", dbNFE, True, 0, 10, 0, "")
+                tblConsulta.Open("SELECT MensagemErroEvento FROM MovimentoComprovanteEntrega WHERE Guid = '" & byTblNFeInsucessoEntrega.Fields("Guid").ToString & "'", dbNFE, True, 0, 10, 0, "")
                 If Not tblConsulta.EOF Then
                     Try
                         XMLDistribuicao = GerarXMLDistribuicaoNFE(oDocNfe.OuterXml, oResultado.OuterXml)
@@ -591,13 +593,13 @@ Public Class NFeInsucessoEntrega
                     End Try
                     Call tblUpdate.Add("", Nothing, Recordset.TP.Numero)
                     Call tblUpdate.Add("LoteCancelamento", Lote, Recordset.TP.Numero)
-                    Call tblUpdate.Add("Mensagem", oRetornoNfe.Tables("infEvento").Rows(0).Item("cStat") & " - " & oRetornoNfe.Tables("infEvento").Rows(0).Item("xMotivo") & vbNewLine & vbNewLine & tblConsulta.Fields("Mensagem"), Recordset.TP.Texto)
+                    Call tblUpdate.Add("MensagemErroEvento", oRetornoNfe.Tables("infEvento").Rows(0).Item("cStat") & " - " & oRetornoNfe.Tables("infEvento").Rows(0).Item("xMotivo") & vbNewLine & vbNewLine & tblConsulta.Fields("MensagemErroEvento"), Recordset.TP.Texto)
                     Call tblUpdate.Add("StatusCancelar", 4, Recordset.TP.Numero)
                     Call tblUpdate.Add("ProtocoloCancelar", oRetornoNfe.Tables("infEvento").Rows(0).Item("nProt"), Recordset.TP.Numero)
                     Call tblUpdate.Add("DataReciboCancelar", oRetornoNfe.Tables("infEvento").Rows(0).Item("dhRegEvento"), Recordset.TP.Data)
                     Call tblUpdate.Add("XMLDistribuicaoCancelamento", XMLDistribuicao, Recordset.TP.Texto)
                     Call fCommander.AtribuirDataOperador(tblUpdate)
-                    dbNFE.Execute("UPDATE NFeInsucessoEntrega " & tblUpdate.Update(False) & " WHERE Guid = '" & byTblNFeInsucessoEntrega.Fields("Guid").ToString & "'")
+                    dbNFE.Execute("UPDATE MovimentoComprovanteEntrega " & tblUpdate.Update(False) & " WHERE Guid = '" & byTblNFeInsucessoEntrega.Fields("Guid").ToString & "'")
                     Msg = "Cancelamento de Insucesso de Entrega Chave : [" & oRetornoNfe.Tables("infEvento").Rows(0).Item("chNFe") & "] OK. " & oRetornoNfe.Tables("infEvento").Rows(0).Item("cStat") & " - " & oRetornoNfe.Tables("infEvento").Rows(0).Item("xMotivo")
                     Call Imprime(Msg, byTblNFeInsucessoEntrega.Fields("Guid"), False, False, True)
                 End If
@@ -682,7 +684,7 @@ Public Class NFeInsucessoEntrega
             sValor = sValor & " <nDoc>" & Trim(tblMovimentoComprovanteEntrega.Fields("DocRecebedor")) & "</nDoc>"
             sValor = sValor & " <xNome>" & Trim(tblMovimentoComprovanteEntrega.Fields("NomeRecebedor")) & "</xNome>"
             'Latitude / longitude
-            If tblMovimentoComprovanteEntrega.Fields("Latitude") <> "" And tblMovimentoComprovanteEntrega.Fields("Longitude") <> "" Then
+            If fCommander.ValNull(tblMovimentoComprovanteEntrega.Fields("Latitude"), "") <> "" And fCommander.ValNull(tblMovimentoComprovanteEntrega.Fields("Longitude"), "") <> "" Then
                 Dim vLatitude() As String = Split(tblMovimentoComprovanteEntrega.Fields("Latitude"), ".")
                 Dim cLatitude As String = vLatitude(0) & "." & vLatitude(1).PadRight(6, "0"c)
                 Dim vLongitude() As String = Split(tblMovimentoComprovanteEntrega.Fields("Longitude"), ".")
@@ -805,7 +807,7 @@ Public Class NFeInsucessoEntrega
         Dim sValor As String
 
         fErrGuid = System.Guid.Empty
-        sValor = "SELECT TOP 1 MovimentoComprovanteEntrega.SequenciaEvento, MovimentoComprovanteEntrega.ChaveEvento, MovimentoComprovanteEntrega.tpAmb, MovimentoComprovanteEntrega.ProtocoloEvento"
+        sValor = "SELECT TOP 1 MovimentoComprovanteEntrega.Guid, MovimentoComprovanteEntrega.SequenciaEvento, MovimentoComprovanteEntrega.ChaveEvento, MovimentoComprovanteEntrega.tpAmb, MovimentoComprovanteEntrega.ProtocoloEvento"
         sValor = sValor & " FROM MovimentoComprovanteEntrega "
         sValor = sValor & " WHERE MovimentoComprovanteEntrega.StatusCancelar = 1"
         sValor = sValor & " AND MovimentoComprovanteEntrega.Origem = 'NFe'"
@@ -841,12 +843,12 @@ Public Class NFeInsucessoEntrega
             cCert = ObterCertificado(byTblFilial.Fields("CertificadoBase64"), byTblFilial.Fields("Certificado"), byTblFilial.Fields("CertificadoSenha"), byTblFilial.Fields("CertificadoA3"), byTblFilial.Fields("CertificadoA3Senha"))
             If cCert.NotAfter < Now Then
                 Msg = "CERTIFICADO VENCEU EM [" & cCert.NotAfter.ToString & "]."
-                Call Imprime(Msg, byTblFilial.Fields("Guid"), True, True, True)
+                Call Imprime(Msg, byTblComprovanteEntrega.Fields("Guid"), True, True, True)
                 Exit Sub
             End If
         Catch ex As Exception
-            Msg = "Erro ao ler Certificado. Solicitando Cancelamento da nota ref. Chave [" & byTblFilial.Fields("ChaveEvento") & "]"
-            Call Imprime(Msg, byTblFilial.Fields("Guid"), True, True, True)
+            Msg = "Erro ao ler Certificado. Solicitando Cancelamento da nota ref. Chave [" & byTblComprovanteEntrega.Fields("ChaveEvento") & "]"
+            Call Imprime(Msg, byTblComprovanteEntrega.Fields("Guid"), True, True, True)
             Exit Sub
         End Try
 
@@ -860,7 +862,7 @@ Public Class NFeInsucessoEntrega
         Lote = fCommander.ValNull(tblConsulta.Fields("Lote"), "**") + 1
 
         Try
-            Chave = tpEvento & byTblFilial.Fields("ChaveEvento") & Format(byTblComprovanteEntrega.Fields("SequenciaEvento"), "00")
+            Chave = tpEvento & byTblComprovanteEntrega.Fields("ChaveEvento") & Format(byTblComprovanteEntrega.Fields("SequenciaEvento"), "00")
             XML = "<evento versao=""1.00"" xmlns=""http://www.portalfiscal.inf.br/nfe"">"
             XML = XML & "<infEvento Id=""ID" & Chave & """>"
             XML = XML & "<cOrgao>91</cOrgao>"
@@ -889,7 +891,7 @@ Public Class NFeInsucessoEntrega
                 Call geraAssinaturaDigitalXMLID(byTblFilial, oDocNfe, Chave)
             Catch ex As Exception
                 Msg = "Erro ao carregar certificado da Filial [" & byTblFilial.Fields("Codigo") & "]: " & ex.Message
-                Call Imprime(Msg, byTblFilial.Fields("Guid"), True, True, True)
+                Call Imprime(Msg, byTblComprovanteEntrega.Fields("Guid"), True, True, True)
                 Exit Sub
             End Try
 
@@ -905,7 +907,7 @@ Public Class NFeInsucessoEntrega
             oResultado = oAss.nfeRecepcaoEventoNF(oDocNfe)
         Catch ex As Exception
             Msg = "Erro montando XML: " & ex.Message
-            Call Imprime(Msg, byTblFilial.Fields("Guid"), True, True, True)
+            Call Imprime(Msg, byTblComprovanteEntrega.Fields("Guid"), True, True, True)
             Exit Sub
         End Try
 
@@ -913,7 +915,7 @@ Public Class NFeInsucessoEntrega
             oRetornoNfe = New System.Data.DataSet
             oRetornoNfe.ReadXml(XmlReader.Create(New StringReader(oResultado.OuterXml)))
             If oRetornoNfe.Tables("infEvento").Rows(0).Item("cStat") = 135 Then
-                tblConsulta.Open("SELECT Guid, MensagemErroEvento FROM MovimentoComprovanteEntrega WHERE Guid = '" & byTblFilial.Fields("Guid").ToString & "'", dbNFE, True, 0, 10, 0, "")
+                tblConsulta.Open("SELECT Guid, MensagemErroEvento FROM MovimentoComprovanteEntrega WHERE Guid = '" & byTblComprovanteEntrega.Fields("Guid").ToString & "'", dbNFE, True, 0, 10, 0, "")
                 If Not tblConsulta.EOF Then
                     Try
                         XMLDistribuicao = GerarXMLDistribuicaoNFE(oDocNfe.OuterXml, oResultado.OuterXml)
@@ -927,23 +929,23 @@ Public Class NFeInsucessoEntrega
                     Call tblUpdate.Add("DataReciboCancelar", oRetornoNfe.Tables("infEvento").Rows(0).Item("dhRegEvento"), Recordset.TP.Data)
                     Call tblUpdate.Add("XMLDistribuicaoCancelamento", XMLDistribuicao, Recordset.TP.Texto)
                     Call fCommander.AtribuirDataOperador(tblUpdate)
-                    dbNFE.Execute("UPDATE MovimentoComprovanteEntrega " & tblUpdate.Update(False) & " WHERE Guid = '" & byTblFilial.Fields("Guid").ToString & "'")
+                    dbNFE.Execute("UPDATE MovimentoComprovanteEntrega " & tblUpdate.Update(False) & " WHERE Guid = '" & byTblComprovanteEntrega.Fields("Guid").ToString & "'")
                     Msg = " Comprovante de Entrega ref. a Chave : [" & oRetornoNfe.Tables("infEvento").Rows(0).Item("chNFe") & "] OK. " & oRetornoNfe.Tables("infEvento").Rows(0).Item("cStat") & " - " & oRetornoNfe.Tables("infEvento").Rows(0).Item("xMotivo")
-                    Call Imprime(Msg, byTblFilial.Fields("Guid"), False, False, True)
+                    Call Imprime(Msg, byTblComprovanteEntrega.Fields("Guid"), False, False, True)
                 End If
             Else
                 If oRetornoNfe.Tables("infEvento").Rows(0).Item("cStat") = 573 Then
                     ' Duplicidade de evento
-                    Msg = "Erro cancelando chave: [" & byTblFilial.Fields("ChaveEvento") & "]. Erro: " & oRetornoNfe.Tables("infEvento").Rows(0).Item("cStat") & " - " & oRetornoNfe.Tables("infEvento").Rows(0).Item("xMotivo")
-                    Call Imprime(Msg, byTblFilial.Fields("Guid"), True, True, True, 4)
+                    Msg = "Erro cancelando chave: [" & byTblComprovanteEntrega.Fields("ChaveEvento") & "]. Erro: " & oRetornoNfe.Tables("infEvento").Rows(0).Item("cStat") & " - " & oRetornoNfe.Tables("infEvento").Rows(0).Item("xMotivo")
+                    Call Imprime(Msg, byTblComprovanteEntrega.Fields("Guid"), True, True, True, 4)
                 Else
-                    Msg = "Erro cancelando chave: [" & byTblFilial.Fields("ChaveEvento") & "]. Erro: " & oRetornoNfe.Tables("infEvento").Rows(0).Item("cStat") & " - " & oRetornoNfe.Tables("infEvento").Rows(0).Item("xMotivo")
-                    Call Imprime(Msg, byTblFilial.Fields("Guid"), True, True, True)
+                    Msg = "Erro cancelando chave: [" & byTblComprovanteEntrega.Fields("ChaveEvento") & "]. Erro: " & oRetornoNfe.Tables("infEvento").Rows(0).Item("cStat") & " - " & oRetornoNfe.Tables("infEvento").Rows(0).Item("xMotivo")
+                    Call Imprime(Msg, byTblComprovanteEntrega.Fields("Guid"), True, True, True)
                 End If
             End If
         Catch ex As Exception
-            Msg = "Erro ao tentar receber retorno do envio de cancelamento. Chave: [" & byTblFilial.Fields("ChaveEvento") & "]. Erro: " & ex.Message
-            Call Imprime(Msg, byTblFilial.Fields("Guid"), True, True, True)
+            Msg = "Erro ao tentar receber retorno do envio de cancelamento. Chave: [" & byTblComprovanteEntrega.Fields("ChaveEvento") & "]. Erro: " & ex.Message
+            Call Imprime(Msg, byTblComprovanteEntrega.Fields("Guid"), True, True, True)
         End Try
     End Sub
     Private Sub LerComprovanteEntregaCTe(ByVal byTblFilial As CentralDranolix.Net.Recordset)
@@ -1214,7 +1216,7 @@ Public Class NFeInsucessoEntrega
                 Call geraAssinaturaDigitalXMLID(byTblFilial, oDocCTe, Chave)
             Catch ex As Exception
                 Msg = "Erro ao carregar certificado da Filial [" & byTblFilial.Fields("Codigo") & "]: " & ex.Message
-                Call Imprime(Msg, byTblComprovanteEntrega.Fields("Guid"), False, True, False, 255)
+                Call Imprime(Msg, byTblComprovanteEntrega.Fields("Guid"), True, True, True)
                 Exit Sub
             End Try
 
