@@ -163,10 +163,9 @@ Public Class SimFrete
         Try
             client.Headers("content-type") = "application/json"
 
-            Dim mStringData As Byte() = Encoding.Default.GetBytes(byJSon)
+            Dim mStringData As Byte() = Encoding.UTF8.GetBytes(byJSon)
             mResponse = client.UploadData(GetURL(Me.fTblFilial.Fields("SimFreteAmbiente")), "post", mStringData)
             mResponseSTR = Encoding.Default.GetString(mResponse)
-            client.Dispose()
 
             ProcessaRetorno(mResponseSTR)
         Catch ex As Exception
@@ -177,9 +176,17 @@ Public Class SimFrete
 
             Me.fCommander.AtribuirDataOperador(mQueryResponse)
 
-            Me.dbCTE.Execute("UPDATE OcorrenciaEntrega " & mQueryResponse.Update(False) & " WHERE Controle = " & Me.fTblRegistrosOcorrencia.Fields("Controle"))
+            Me.fTblRegistrosOcorrencia.MoveFirst()
+
+            Do While Not Me.fTblRegistrosOcorrencia.EOF
+                Me.dbCTE.Execute("UPDATE OcorrenciaEntrega " & mQueryResponse.Update(False) & " WHERE Controle = " & Me.fTblRegistrosOcorrencia.Fields("Controle"))
+
+                Me.fTblRegistrosOcorrencia.MoveNext()
+            Loop
 
             Imprime(ex.Message)
+        Finally
+            client.Dispose()
         End Try
     End Sub
 
