@@ -2009,7 +2009,7 @@ Public Class CIOT_Target
             '* serem tratadas                               *
             '************************************************
 
-            tblMovimentoCIOTRetificar.Open("SELECT TOP 1 DataInicioViagem, DataFimViagem, Placa1, Placa2, Placa3, Placa4, Placa5, CodigoNCMNaturezaCarga, CodigoMunicipioOrigem, CodigoMunicipioDestino, PesoCarga FROM MovimentoCIOTRetificar WHERE ControleCIOT = " & tblMovimentoCIOT.Fields("ControleCIOT") & " AND Controle <> " & byControleRetificar & " ORDER BY Sequencia DESC", dbCIOT, True, 0, 10, 0, "")
+            tblMovimentoCIOTRetificar.Open("SELECT TOP 1 DataInicioViagem, DataFimViagem, Placa1, Placa2, Placa3, Placa4, Placa5, CodigoNCMNaturezaCarga, CodigoMunicipioOrigem, CodigoMunicipioDestino, PesoCarga FROM MovimentoCIOTRetificar WHERE ControleCIOT = " & tblMovimentoCIOT.Fields("ControleCIOT") & " AND Controle <> " & byControleRetificar & " AND Sequencia < (SELECT Sequencia FROM MovimentoCIOTRetificar WHERE Controle = " & byControleRetificar & ") ORDER BY Sequencia DESC", dbCIOT, True, 0, 10, 0, "")
             If tblMovimentoCIOTRetificar.EOF Then
                 tblMovimentoCIOTRetificar.Open("SELECT DataInicioViagem, DataFimViagem, Placa1, Placa2, Placa3, Placa4, Placa5, CodigoNCMNaturezaCarga, CodigoMunicipioOrigem, CodigoMunicipioDestino, PesoCarga FROM CIOTMovto WHERE Controle = " & tblMovimentoCIOT.Fields("ControleCIOT"), dbCIOT, True, 0, 10, 0, "")
             End If
