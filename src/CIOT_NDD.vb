@@ -1005,13 +1005,13 @@ Public Class CIOT_NDD
             Else
                 fMSG = "Erro no retorno de cancelamento do CIOT"
                 ' byStatusErro 0 makes Imprime fall back to StatusCancelar = 2.
-                Imprime(fMSG, byCIOT.Controle, True, True, False, 0)
+                Imprime(fMSG, byCIOT.Controle, True, True, True, 0)
             End If
 
 
         Catch ex As Exception
             fMSG = "Erro CancelarCIOT - " & fEtapa & ": " & ex.Message
-            Imprime(fMSG, byCIOT.Controle)
+            Imprime(fMSG, byCIOT.Controle, True, True, True)
         End Try
     End Sub
 
