@@ -369,7 +369,7 @@ Public Class ComprovanteEntrega
                 vLogEvento = vLogEvento & " <tpMotivo>" & vtblInsucessoEntrega.Fields("tpMotivo") & "</tpMotivo>"
 
                 If Trim(fCommander.ValNull(vtblInsucessoEntrega.Fields("xJustMotivo"), "")) <> "" Then
-                    vLogEvento = vLogEvento & " <xJustMotivo>" & Trim(vtblInsucessoEntrega.Fields("xJustMotivo")) & "</xJustMotivo>"
+                    vLogEvento = vLogEvento & " <xJustMotivo>" & System.Security.SecurityElement.Escape(Trim(vtblInsucessoEntrega.Fields("xJustMotivo"))) & "</xJustMotivo>"
                 End If
 
                 'ARMAZENA LOCALIZACAO
@@ -429,7 +429,7 @@ Public Class ComprovanteEntrega
                 vLogEvento = vLogEvento & " <tpMotivo>" & vtblInsucessoEntrega.Fields("tpMotivo") & "</tpMotivo>"
 
                 If Trim(fCommander.ValNull(vtblInsucessoEntrega.Fields("xJustMotivo"), "")) <> "" And vtblInsucessoEntrega.Fields("tpMotivo") = 4 Then
-                    vLogEvento = vLogEvento & " <xJustMotivo>" & Trim(vtblInsucessoEntrega.Fields("xJustMotivo")) & "</xJustMotivo>"
+                    vLogEvento = vLogEvento & " <xJustMotivo>" & System.Security.SecurityElement.Escape(Trim(vtblInsucessoEntrega.Fields("xJustMotivo"))) & "</xJustMotivo>"
                 End If
 
                 'ARMAZENA LOCALIZACAO
@@ -871,7 +871,7 @@ Public Class ComprovanteEntrega
 
         Catch ex As Exception
             vLogVal = "Erro montando XML: " & ex.Message
-            Imprime(vLogVal, byGuid, True, True, True, 4)
+            Imprime(vLogVal, byGuid, True, True, True)
             Exit Sub
         End Try
 
@@ -998,11 +998,11 @@ Public Class ComprovanteEntrega
             vLogEvento = vLogEvento & " <verAplic>1.00</verAplic>"
             vLogEvento = vLogEvento & " <dhEntrega>" & Format(CType(vtblComprovanteEntrega.Fields("DataHoraEntrega"), Date), "yyyy-MM-ddTHH:mm:ss") & vFuso & "</dhEntrega>"
 
-            vLogEvento = vLogEvento & " <nDoc>" & Trim(vtblComprovanteEntrega.Fields("DocRecebedor")) & "</nDoc>"
-            vLogEvento = vLogEvento & " <xNome>" & Trim(vtblComprovanteEntrega.Fields("NomeRecebedor")) & "</xNome>"
+            vLogEvento = vLogEvento & " <nDoc>" & System.Security.SecurityElement.Escape(Trim(vtblComprovanteEntrega.Fields("DocRecebedor"))) & "</nDoc>"
+            vLogEvento = vLogEvento & " <xNome>" & System.Security.SecurityElement.Escape(Trim(vtblComprovanteEntrega.Fields("NomeRecebedor"))) & "</xNome>"
 
             'ARMAZENA LOCALIZACAO
-            If vtblComprovanteEntrega.Fields("Latitude") <> "" And vtblComprovanteEntrega.Fields("Longitude") <> "" Then
+            If fCommander.ValNull(vtblComprovanteEntrega.Fields("Latitude"), "") <> "" And fCommander.ValNull(vtblComprovanteEntrega.Fields("Longitude"), "") <> "" Then
 
                 Dim vArraySplitLatitude() As String = Split(vtblComprovanteEntrega.Fields("Latitude"), ".")
                 Dim vLatitude As String = vArraySplitLatitude(0) & "." & vArraySplitLatitude(1).PadRight(6, "0")
@@ -1404,11 +1404,11 @@ Public Class ComprovanteEntrega
                 vLogEvento = vLogEvento & "<nProt>" & fCommander.ValNull(vtblComprovanteEntrega.Fields("MovimentoCTeProtocolo"), "**") & "</nProt>"
                 vLogEvento = vLogEvento & "<dhEntrega>" & Format(CType(vtblComprovanteEntrega.Fields("DataHoraEntrega"), Date), "yyyy-MM-ddTHH:mm:ss") & vFuso & "</dhEntrega>"
 
-                vLogEvento = vLogEvento & "<nDoc>" & Trim(vtblComprovanteEntrega.Fields("DocRecebedor")) & "</nDoc>"
-                vLogEvento = vLogEvento & "<xNome>" & Trim(vtblComprovanteEntrega.Fields("NomeRecebedor")) & "</xNome>"
+                vLogEvento = vLogEvento & "<nDoc>" & System.Security.SecurityElement.Escape(Trim(vtblComprovanteEntrega.Fields("DocRecebedor"))) & "</nDoc>"
+                vLogEvento = vLogEvento & "<xNome>" & System.Security.SecurityElement.Escape(Trim(vtblComprovanteEntrega.Fields("NomeRecebedor"))) & "</xNome>"
 
                 'ARMAZENA LOCALIZACAO
-                If vtblComprovanteEntrega.Fields("Latitude") <> "" And vtblComprovanteEntrega.Fields("Longitude") <> "" Then
+                If fCommander.ValNull(vtblComprovanteEntrega.Fields("Latitude"), "") <> "" And fCommander.ValNull(vtblComprovanteEntrega.Fields("Longitude"), "") <> "" Then
                     vLogEvento = vLogEvento & "<latitude>" & vtblComprovanteEntrega.Fields("Latitude") & "</latitude><longitude>" & vtblComprovanteEntrega.Fields("Longitude") & "</longitude>"
                 End If
 
@@ -1656,7 +1656,7 @@ Public Class ComprovanteEntrega
                 geraAssinaturaDigitalXMLID(byTblFilial, oDocCTe, vIdAcesso)
             Catch ex As Exception
                 vLogVal = "Erro ao carregar certificado da Filial [" & byTblFilial.Fields("Codigo") & "]: " & ex.Message
-                Imprime(vLogVal, byGuid, False, True, False, 255)
+                Imprime(vLogVal, byGuid, True, True, True)
 
                 Exit Sub
             End Try
@@ -1735,7 +1735,7 @@ Public Class ComprovanteEntrega
                 If byAmbiente <> 2 Then byRetornoLink = Replace(byRetornoLink, "https://cte-homologacao.svrs.rs.gov.br", "https://cte.svrs.rs.gov.br")
             Case "PR"
                 byRetornoLink = "https://homologacao.cte.fazenda.pr.gov.br/cte/CteRecepcaoEvento?wsdl"
-                If byAmbiente <> 2 Then byRetornoLink = Replace(byRetornoLink, "https://homologacao.cte.fazenda.pr.gov.br", vbTab & "https://cte.fazenda.pr.gov.br")
+                If byAmbiente <> 2 Then byRetornoLink = Replace(byRetornoLink, "https://homologacao.cte.fazenda.pr.gov.br", "https://cte.fazenda.pr.gov.br")
             Case "PA", "SC"
                 byRetornoLink = "https://cte-homologacao.svrs.rs.gov.br/ws/cterecepcaoevento/cterecepcaoevento.asmx"
                 If byAmbiente <> 2 Then byRetornoLink = Replace(byRetornoLink, "https://cte-homologacao.svrs.rs.gov.br", "https://cte.svrs.rs.gov.br")
