@@ -994,8 +994,8 @@ Public Class AverbaATeM
                         lsXml = lsXml & "<CPF>" & fCommander.SoNumeros(tblFornecedor.Fields("Documento")) & "</CPF>"
                     End If
                     lsXml = lsXml & "<IE>" & tblFornecedor.Fields("IE") & "</IE>"
-                    lsXml = lsXml & "<xNome>" & tblFornecedor.Fields("Nome") & "</xNome>"
-                    lsXml = lsXml & "<xFant>" & tblFornecedor.Fields("RazaoSocial") & "</xFant>"
+                    lsXml = lsXml & "<xNome>" & System.Security.SecurityElement.Escape(tblFornecedor.Fields("Nome") & "") & "</xNome>"
+                    lsXml = lsXml & "<xFant>" & System.Security.SecurityElement.Escape(tblFornecedor.Fields("RazaoSocial") & "") & "</xFant>"
                     lsXml = lsXml & "<enderToma>"
                     lsXml = lsXml & "<xLgr>" & tblFornecedor.Fields("Endereco") & "</xLgr>"
                     lsXml = lsXml & "<nro>" & tblFornecedor.Fields("NumeroEndereco") & "</nro>"
