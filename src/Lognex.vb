@@ -296,9 +296,9 @@ Public Class Lognex
             client.Headers("accountkey") = byAccountKey
             client.Headers("company") = fCommander.SoNumeros(byCompany, "")
 
-            ' The body is encoded with the system default code page, and the response is decoded
-            ' the same way.
-            myData = System.Text.Encoding.Default.GetBytes(byJSon)
+            ' The body is encoded in UTF-8, and the response is decoded with the system default
+            ' code page.
+            myData = System.Text.Encoding.UTF8.GetBytes(byJSon)
 
             ' UploadData throws on HTTP error codes and network failures. The catch only logs, so
             ' the record's status is left untouched.
@@ -306,11 +306,11 @@ Public Class Lognex
 
             lsResponse = System.Text.Encoding.Default.GetString(byReturnContent)
 
-            client.Dispose()
-
             ProcessaRetorno(byTipoArquivo, lsResponse, byControleRegistro)
         Catch ex As Exception
             Imprime("Erro no TransmiteRegistro: " & ex.Message)
+        Finally
+            client.Dispose()
         End Try
     End Sub
 
