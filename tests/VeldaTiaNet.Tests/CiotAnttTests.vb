@@ -88,6 +88,8 @@ Public Class CiotAnttTests
         Assert.Matches("^[0-9A-F]{4}$", CStr(rs.Fields("CIOT")))
         Assert.Equal(Year(Now) & CStr(rs.Fields("IdOperacaoTransporte")), rs.Fields("Protocolo"))
         Assert.Contains("""RNTRCContratado"":""000012345""", CStr(rs.Fields("JSON")))
+        Assert.Contains("""ValorFrete"":""1500.50""", CStr(rs.Fields("JSON")))
+        Assert.Contains("""PesoCarga"":""12000.00""", CStr(rs.Fields("JSON")))
         Assert.Contains("""Codigo"":""110""", CStr(rs.Fields("retJSON")))
         Assert.True(IO.File.Exists(NovoCommander().Caminho & "/Repositorio/UltimoCIOTGerado.txt"))
     End Sub
@@ -98,6 +100,27 @@ Public Class CiotAnttTests
         worker.Processa()
         Assert.Equal(2, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 92103)))
         Assert.Contains("RNTRCContratado deve ter 9", CStr(Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 92103)))
+    End Sub
+
+    <Fact>
+    Public Sub DeclarationAfterARefusalKeepsTheEarlierMessageOnce()
+        Semeia(92111, rntrc:="1234567890")
+        worker.Processa()
+        Muda("Transportadora", 901, "RNTRC", "12345")
+        Muda("MovimentoCIOT", 92111, "Status", 0)
+        worker.Processa()
+        Assert.Equal(4, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 92111)))
+        Dim mensagem = CStr(Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 92111))
+        Assert.Single(Text.RegularExpressions.Regex.Matches(mensagem, "RNTRCContratado deve ter 9"))
+    End Sub
+
+    <Fact>
+    Public Sub PixPaymentSendsItsKeyWithOrWithoutAnIdentifier()
+        Semeia(92112)
+        db.Execute("UPDATE CIOTPagamentos SET TipoPagamento = '1 - PIX', CartaoPagamento = 'pix@transportador.example', InformacaoAdicional = NULL WHERE ControleCIOT = 92112")
+        worker.Processa()
+        Assert.Equal(4, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 92112)))
+        Assert.Contains("""ChavePix"":""pix@transportador.example""", CStr(Campo("SELECT JSON AS v FROM CTE..CIOT WHERE Controle = @c", 92112)))
     End Sub
 
     <Fact>
@@ -145,6 +168,18 @@ Public Class CiotAnttTests
         worker.Processa()
         Assert.Equal(4, CInt(Campo("SELECT StatusCancelar AS v FROM MovimentoCIOT WHERE Controle = @c", 92106)))
         Assert.Contains("já cancelada", CStr(Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 92106)))
+    End Sub
+
+    <Fact>
+    Public Sub CancelWithAnExpiredCertificateMarksStatusCancelarAndKeepsTheDeclaration()
+        Declarada(92113)
+        Muda("CRP0001..Filial", 901, "CertificadoBase64", Convert.ToBase64String(IO.File.ReadAllBytes("/var/lib/veldatia/a1-expired.pfx")),
+             "CertificadoSenha", IO.File.ReadAllText("/var/lib/veldatia/a1-expired.pwd").Trim())
+        Muda("MovimentoCIOT", 92113, "StatusCancelar", 1, "MotivoCancelar", "Viagem desfeita")
+        worker.Processa()
+        Assert.Equal(4, CInt(Campo("SELECT Status AS v FROM MovimentoCIOT WHERE Controle = @c", 92113)))
+        Assert.Equal(2, CInt(Campo("SELECT StatusCancelar AS v FROM MovimentoCIOT WHERE Controle = @c", 92113)))
+        Assert.Contains("CERTIFICADO VENCEU", CStr(Campo("SELECT MensagemErro AS v FROM MovimentoCIOT WHERE Controle = @c", 92113)))
     End Sub
 
     <Fact>
