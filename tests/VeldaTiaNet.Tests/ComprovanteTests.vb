@@ -55,7 +55,7 @@ Public Class ComprovanteTests
     End Function
 
     ' Seeds the documents of the origin and a row to send, runs Processa, and checks the protocol it got.
-    Private Function Prova(origem As String, tpEvento As String, ByRef chave As String, ByRef controle As Double) As Guid
+    Private Function Prova(origem As String, tpEvento As String, ByRef chave As String, ByRef controle As Double, ParamArray extra As Object()) As Guid
         chave = NovaChave(If(origem.StartsWith("NFe"), "55", "57"))
         controle = Sorteio.Next(1, 1000000000)
         If origem = "NFe" Then
@@ -66,7 +66,7 @@ Public Class ComprovanteTests
             Grava("ConhecimentoE", "Controle", controle, {"Controle", controle, "StatusConhecimento", 1})
             Grava("ConhecimentoNF", "ControleCTE", controle, {"ControleCTE", controle, "Chave", NovaChave("55")})
         End If
-        Dim g = Semeia(origem, chave)
+        Dim g = Semeia(origem, chave, extra)
         Call New ComprovanteEntrega(db, cmd).Processa()
         Assert.Equal(3, CInt(Campo(g, "StatusEvento")))
         Assert.Matches("^43\d{13}$", Campo(g, "ProtocoloEvento"))
@@ -99,6 +99,15 @@ Public Class ComprovanteTests
         Prova("NFe", "110130", chave, controle)
         Assert.Equal(7, CInt(Valor(db, "SELECT StatusPedido AS v FROM Movimento WHERE Controle = " & controle)))
         Assert.Equal(7, CInt(Valor(db, "SELECT NovoStatus AS v FROM HistoricoPedido WHERE Operador = 5 AND ControleNota = " & controle)))
+    End Sub
+
+    <Fact>
+    Public Sub ComprovanteSemGpsComEComercialNoRecebedor()
+        Dim chave = "", controle = 0.0
+        Prova("NFe", "110130", chave, controle, "Latitude", Nothing, "Longitude", Nothing, "NomeRecebedor", "Silva & Filhos")
+        Assert.Contains("<xNome>Silva &amp; Filhos</xNome>", Enviados("110130", chave)(0))
+        Prova("CTe", "110180", chave, controle, "Latitude", Nothing, "Longitude", Nothing, "NomeRecebedor", "Silva & Filhos")
+        Assert.Contains("<xNome>Silva &amp; Filhos</xNome>", Enviados("110180", chave)(0))
     End Sub
 
     <Fact>
