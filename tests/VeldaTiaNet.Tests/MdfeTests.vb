@@ -239,6 +239,20 @@ Public Class MdfeTests
     End Sub
 
     <Fact>
+    Public Sub AmpersandInThePayerNameAndTheCancelReasonGoesEscaped()
+        Dim c = Autorizado()
+        db.Execute("INSERT INTO Forcli (Codigo, Nome, RazaoSocial, TipoDocumento, Documento) VALUES (2, 'SILVA & FILHOS', 'SILVA & FILHOS LTDA', 1, '11222333000181') ON CONFLICT DO NOTHING")
+        db.Execute("INSERT INTO ManifestoMDFEPagamento (ControleMDFE, CodigoResponsavelPagamento, vContrato, indPag, codBanco, codAgencia, FormOrigem) VALUES (" & c & ", 2, 2500, 0, '001', '1234', 1)")
+        db.Execute("INSERT INTO ManifestoMDFEPagamentoComponentes (ControleMDFEPagamento, tpComp, vComp) SELECT Controle, 2, 2500 FROM ManifestoMDFEPagamento WHERE ControleMDFE = " & c)
+        db.Execute("UPDATE MovimentoMDFE SET StatusPagamento = 1, qtdViagens = 1, nroViagem = 1 WHERE Controle = " & c)
+        Processa()
+        Assert.Equal(3, CInt(Mov(c, "StatusPagamento")))
+        db.Execute("UPDATE MovimentoMDFE SET StatusCancelar = 1, MotivoCancelar = 'PERDA & AVARIA DA CARGA', DataHoraCancelar = now() WHERE Controle = " & c)
+        Processa()
+        Assert.Equal(4, CInt(Mov(c, "StatusCancelar")))
+    End Sub
+
+    <Fact>
     Public Sub DfeInclusionEventGetsItsProtocol()
         Dim c = Autorizado()
         Dim e = CDbl(Valor(db, "SELECT RetornaIDTerminal(1) AS v"))
