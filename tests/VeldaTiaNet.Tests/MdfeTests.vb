@@ -189,7 +189,7 @@ Public Class MdfeTests
 
     <Fact>
     Public Sub RejectionOtherThan100SetsStatus2()
-        db.Execute("UPDATE CRP0001..Filial SET Documento = '" & Left(fCnpj, 12) & "00' WHERE Codigo = " & fFilial)
+        db.Execute("UPDATE CRP0001..Filial SET Documento = '" & Left(fCnpj, 12) & If(fCnpj.EndsWith("00"), "01", "00") & "' WHERE Codigo = " & fFilial)
         Dim c = Manifesto()
         Processa()
         Assert.Equal(2, CInt(Mov(c, "Status")))
