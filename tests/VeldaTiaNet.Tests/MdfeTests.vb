@@ -70,8 +70,6 @@ Public Class MdfeTests
         Return c
     End Function
 
-    ' ---- issue 5 ----
-
     <Fact>
     Public Sub IssueAuthorisesTheManifestFilesItsXmlAndDamdfeAndHandsOffTheAverbacao()
         Dim c = Manifesto()
@@ -195,8 +193,6 @@ Public Class MdfeTests
         Assert.Equal(2, CInt(Mov(c, "Status")))
         Assert.Contains("207", CStr(Mov(c, "MensagemErro")))
     End Sub
-
-    ' ---- issue 6 ----
 
     <Fact>
     Public Sub CancelRecordsProtocolDistributionXmlAndAverbacaoCancel()
