@@ -35,7 +35,7 @@ Public Class AverbacaoTests
 
     ''' <summary>The requests the stand-in logged that contain the text.</summary>
     Public Shared Function Pedidos(texto As String) As String()
-        Return IO.Directory.GetFiles(Setting("StandInLog"), "*.txt").Select(Function(f) IO.File.ReadAllText(f)).Where(Function(t) t.Contains(texto)).ToArray()
+        Return IO.Directory.GetFiles(Setting("StandInLog"), "*.txt").OrderBy(Function(f) f).Select(Function(f) IO.File.ReadAllText(f)).Where(Function(t) t.Contains(texto)).ToArray()
     End Function
 
     <Fact>

@@ -38,6 +38,7 @@ Public Class LognexSimFreteTests
             db.Execute(String.Format("INSERT INTO ConhecimentoNF (ControleCTE, Cnpj, Numero, Serie, Chave) VALUES ({0} + 101, '{1}', {2}, '1', '{3}')", c, notas(2 * i + 1), c + 501 + i, notas(2 * i)))
             db.Execute(String.Format("INSERT INTO OcorrenciaEntrega (Controle, Tipo, Chave, Numero, Serie, OcorrenciaCodigo, OcorrenciaData, ImagemBase64, DataHoraEntrega, Status) " &
                 "VALUES ({0} + 201 + {1}, 'NF-e', '{2}', {3}, 1, {4}, '2024-05-03 14:0{1}:00', {5}, '2024-05-03 13:00:00', 2)", c, i, notas(2 * i), c + 501 + i, If(i = 0, 1, 5), If(i = 0, "'/9j/4AAQSkZJRg=='", "NULL")))
+            db.Execute(String.Format("DELETE FROM Forcli WHERE Documento = '{0}'", notas(2 * i + 1)))
             db.Execute(String.Format("INSERT INTO Forcli (Codigo, Documento, Nome, LognexAccountId, LognexAccountKey, LognexCompany) VALUES ({0} + 801 + {1}, '{2}', 'EMBARCADOR', 'acc{3}', 'key{3}', '{3}-01') ON CONFLICT DO NOTHING", c, i, notas(2 * i + 1), f))
         Next
     End Sub
