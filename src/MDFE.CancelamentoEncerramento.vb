@@ -59,8 +59,7 @@ Partial Public Class MDFE
         ' branch leaves the time zone suffix off dhEvento.
         If byTblFilial.Fields("VersaoMDFE") = "1.00" Then 'se a versão o arquivo XML muda
             ' Values are concatenated directly; only the justification is escaped beforehand.
-            ' LoadXml is outside any Try, so malformed XML propagates to the
-            ' caller.
+            ' LoadXml is outside any Try, so malformed XML propagates to the caller.
             cXML = "<eventoMDFe versao=" & Chr(34) & versaoEvento & Chr(34) & " xmlns=" & Chr(34) & "http://www.portalfiscal.inf.br/mdfe" & Chr(34) & "><infEvento Id=" & Chr(34) & "ID" & Id & Chr(34) & "><cOrgao>" & byTblFilial.Fields("CodigoIBGE") & "</cOrgao>" &
                                          "<tpAmb>" & byTblFilial.Fields("AmbienteMDFE") & "</tpAmb>" &
                                          "<CNPJ>" & Regex.Replace(byTblFilial.Fields("Documento").ToString(), "[^a-zA-Z0-9]", "") & "</CNPJ>" &
