@@ -543,7 +543,7 @@ Public Class CIOT_ANTT
         Dim vCIOTJSon As String = ""
         Dim tblMovtoCIOT As Recordset = New Recordset, SQL As String = "", tblMensagem As New Recordset
         Dim vCIOTResponse As DeclaracaoOperacaoTransporteResponse = New DeclaracaoOperacaoTransporteResponse, vLista As New List(Of String), Msg As String = ""
-        Dim vMsgRet As String = "", vClientCertificado As New X509Certificate2, vDocXML As New XmlDocument, dtsRetornoWS As New DataSet, tblEstabelecimentos As New Recordset
+        Dim vMsgRet As String = "", vClientCertificado As New X509Certificate2, vDocXML As New XmlDocument, dtsRetornoWS As New DataSet
         Dim vClient As RestClient, vRequest As RestRequest, vResponse As RestResponse
 
         Try
@@ -596,17 +596,7 @@ Public Class CIOT_ANTT
 
                         dbCIOT.Execute("UPDATE MovimentoCIOT " & tblMovtoCIOT.Update(False) & " WHERE Controle = " & byControleCIOT)
 
-                        ' The stored MensagemErro is read back. Imprime itself puts the new reply
-                        ' text in front of it.
-                        SQL = "SELECT ISNULL(MensagemErro, '') MensagemErro"
-                        SQL = SQL & " FROM MovimentoCIOT"
-                        SQL = SQL & " WHERE MovimentoCIOT.Controle = " & byControleCIOT
-                        tblEstabelecimentos.Open(SQL, dbCIOT, True, 0, 10, 0, "")
-
-                        If tblEstabelecimentos.EOF = False Then
-                            vMsgRet = ""
-                        End If
-
+                        ' Imprime puts the reply text in front of the stored MensagemErro.
                         If IsNothing(vCIOTResponse.Mensagem) = False Then
                             vMsgRet = vMsgRet & vbCrLf & vCIOTResponse.Mensagem
                         End If
