@@ -169,9 +169,6 @@ Partial Public Class MDFE
             ' kept for rejections as well as for success.
             dbMDFE.Execute("UPDATE CTE..MDFE " & tblMovimento.Update(False) & " WHERE Controle = " & byControle)
 
-            dsRetorno.Clear()
-            dsRetorno.ReadXml(XmlReader.Create(New System.IO.StringReader(retCancMDFe.OuterXml)))
-
             ' 135 is the only status handled as success. Every other status leaves MovimentoMDFE
             ' unchanged.
             If dsRetorno.Tables("infEvento").Rows(0).Item("cStat") = 135 Then

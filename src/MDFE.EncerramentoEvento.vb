@@ -184,9 +184,6 @@ Partial Public Class MDFE
             ' examined, so they are kept whatever the result code is.
             dbMDFE.Execute("UPDATE CTE..MDFE " & vRSEnce.Update(False) & " WHERE Controle = " & byControle)
 
-            vListaEns.Clear()
-            vListaEns.ReadXml(XmlReader.Create(New StringReader(vXMLRetorno.OuterXml)))
-
             ' Only the first infEvento row is read. A response without infEvento or cStat throws,
             ' and the outer Catch reports it as a receive error.
             Select Case vListaEns.Tables("infEvento").Rows(0).Item("cStat")
