@@ -276,8 +276,7 @@ Public Class AverbaATeM
                     tblTransportadoraAverbacaoDadosSeguro.Add("Status", 3)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoProtocolo", retAverbaCTE.Averbado.Protocolo, Recordset.TP.Text)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoData", retAverbaCTE.Averbado.dhAverbacao, Recordset.TP.DateTime)
-                End If
-                If byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
+                ElseIf byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
                     tblTransportadoraAverbacaoDadosSeguro.Add("StatusCancelar", 3)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoProtocoloCancelar", retAverbaCTE.Averbado.Protocolo, Recordset.TP.Text)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoDataCancelar", retAverbaCTE.Averbado.dhAverbacao, Recordset.TP.DateTime)
@@ -335,17 +334,15 @@ Public Class AverbaATeM
 
                 If byTblTransportadoraAverbacao.Fields("Status") = 1 Then
                     Imprime("Averbado com sucesso!", byTblTransportadoraAverbacao.Fields("Controle"), Imprime_Modo.LogMensagem)
-                End If
-                If byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
+                ElseIf byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
                     Imprime("Cancelado com sucesso!", byTblTransportadoraAverbacao.Fields("Controle"), Imprime_Modo.LogMensagem)
                 End If
             Else
-                ' If both Status and StatusCancelar are 1, the cancellation prefix wins.
+                ' The prefix names the action that was sent, the first pending one.
                 Dim lsMensagem As String = ""
                 If byTblTransportadoraAverbacao.Fields("Status") = 1 Then
                     lsMensagem = "Erro ao averbar CT-e: "
-                End If
-                If byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
+                ElseIf byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
                     lsMensagem = "Erro ao cancelar averbação do CT-e: "
                 End If
 
@@ -483,18 +480,16 @@ Public Class AverbaATeM
             If retAverbaMDFE.Erros Is Nothing Then
                 tblTransportadoraAverbacaoDadosSeguro.Clear()
 
+                ' Only the action that was sent, the first pending one, is set to 3.
                 If byTblTransportadoraAverbacao.Fields("Status") = 1 Then
                     tblTransportadoraAverbacaoDadosSeguro.Add("Status", 3)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoProtocolo", retAverbaMDFE.Declarado.Protocolo, Recordset.TP.Text)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoData", retAverbaMDFE.Declarado.dhChancela, Recordset.TP.DateTime)
-                End If
-                If byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
+                ElseIf byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
                     tblTransportadoraAverbacaoDadosSeguro.Add("StatusCancelar", 3)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoProtocoloCancelar", retAverbaMDFE.Declarado.Protocolo, Recordset.TP.Text)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoDataCancelar", retAverbaMDFE.Declarado.dhChancela, Recordset.TP.DateTime)
-                End If
-                ' Each pending status that is 1 is set to 3 with the same protocol and date.
-                If byTblTransportadoraAverbacao.Fields("StatusEncerrar") = 1 Then
+                ElseIf byTblTransportadoraAverbacao.Fields("StatusEncerrar") = 1 Then
                     tblTransportadoraAverbacaoDadosSeguro.Add("StatusEncerrar", 3)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoProtocoloEncerrar", retAverbaMDFE.Declarado.Protocolo, Recordset.TP.Text)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoDataEncerrar", retAverbaMDFE.Declarado.dhChancela, Recordset.TP.DateTime)
@@ -505,22 +500,18 @@ Public Class AverbaATeM
 
                 If byTblTransportadoraAverbacao.Fields("Status") = 1 Then
                     Imprime("Declarado com sucesso!", byTblTransportadoraAverbacao.Fields("Controle"), Imprime_Modo.LogMensagem)
-                End If
-                If byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
+                ElseIf byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
                     Imprime("Cancelado com sucesso!", byTblTransportadoraAverbacao.Fields("Controle"), Imprime_Modo.LogMensagem)
-                End If
-                If byTblTransportadoraAverbacao.Fields("StatusEncerrar") = 1 Then
+                ElseIf byTblTransportadoraAverbacao.Fields("StatusEncerrar") = 1 Then
                     Imprime("Encerrado com sucesso!", byTblTransportadoraAverbacao.Fields("Controle"), Imprime_Modo.LogMensagem)
                 End If
             Else
                 Dim lsMensagem As String = ""
                 If byTblTransportadoraAverbacao.Fields("Status") = 1 Then
                     lsMensagem = "Erro ao declarar MDF-e: "
-                End If
-                If byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
+                ElseIf byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
                     lsMensagem = "Erro ao cancelar declaração do MDF-e: "
-                End If
-                If byTblTransportadoraAverbacao.Fields("StatusEncerrar") = 1 Then
+                ElseIf byTblTransportadoraAverbacao.Fields("StatusEncerrar") = 1 Then
                     lsMensagem = "Erro ao encerrar declaração do MDF-e: "
                 End If
 
@@ -688,8 +679,7 @@ Public Class AverbaATeM
                     tblTransportadoraAverbacaoDadosSeguro.Add("Status", 3)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoProtocolo", retAverbaNFE.Averbado.Protocolo, Recordset.TP.Text)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoData", retAverbaNFE.Averbado.dhAverbacao, Recordset.TP.DateTime)
-                End If
-                If byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
+                ElseIf byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
                     tblTransportadoraAverbacaoDadosSeguro.Add("StatusCancelar", 3)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoProtocoloCancelar", retAverbaNFE.Averbado.Protocolo, Recordset.TP.Text)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoDataCancelar", retAverbaNFE.Averbado.dhAverbacao, Recordset.TP.DateTime)
@@ -740,16 +730,14 @@ Public Class AverbaATeM
 
                 If byTblTransportadoraAverbacao.Fields("Status") = 1 Then
                     Imprime("Averbado com sucesso!", byTblTransportadoraAverbacao.Fields("Controle"), Imprime_Modo.LogMensagem)
-                End If
-                If byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
+                ElseIf byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
                     Imprime("Cancelado com sucesso!", byTblTransportadoraAverbacao.Fields("Controle"), Imprime_Modo.LogMensagem)
                 End If
             Else
                 Dim lsMensagem As String = ""
                 If byTblTransportadoraAverbacao.Fields("Status") = 1 Then
                     lsMensagem = "Erro ao averbar NF-e: "
-                End If
-                If byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
+                ElseIf byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
                     lsMensagem = "Erro ao cancelar averbação da NF-e: "
                 End If
 
@@ -835,8 +823,7 @@ Public Class AverbaATeM
                     tblTransportadoraAverbacaoDadosSeguro.Add("Status", 3)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoProtocolo", retAverbaOC.Averbado.Protocolo, Recordset.TP.Text)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoData", retAverbaOC.Averbado.dhAverbacao, Recordset.TP.DateTime)
-                End If
-                If byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
+                ElseIf byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
                     tblTransportadoraAverbacaoDadosSeguro.Add("StatusCancelar", 3)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoProtocoloCancelar", retAverbaOC.Averbado.Protocolo, Recordset.TP.Text)
                     tblTransportadoraAverbacaoDadosSeguro.Add("AverbacaoDataCancelar", retAverbaOC.Averbado.dhAverbacao, Recordset.TP.DateTime)
@@ -884,16 +871,14 @@ Public Class AverbaATeM
 
                 If byTblTransportadoraAverbacao.Fields("Status") = 1 Then
                     Imprime("Averbado com sucesso!", byTblTransportadoraAverbacao.Fields("Controle"), Imprime_Modo.LogMensagem)
-                End If
-                If byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
+                ElseIf byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
                     Imprime("Cancelado com sucesso!", byTblTransportadoraAverbacao.Fields("Controle"), Imprime_Modo.LogMensagem)
                 End If
             Else
                 Dim lsMensagem As String = ""
                 If byTblTransportadoraAverbacao.Fields("Status") = 1 Then
                     lsMensagem = "Erro ao averbar Coleta: "
-                End If
-                If byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
+                ElseIf byTblTransportadoraAverbacao.Fields("StatusCancelar") = 1 Then
                     lsMensagem = "Erro ao cancelar averbação do Coleta: "
                 End If
 
@@ -1198,7 +1183,10 @@ Public Class AverbaATeM
         End If
 
         lsXMLProt = lsXML.CreateDocumentFragment
-        lsXMLProt.InnerXml = lsElementProtocolo.OuterXml
+        ' Only a protocol of this key is appended. Without one, the result has no protocol.
+        If Not IsNothing(lsElementProtocolo) AndAlso lsElementProtocolo.GetElementsByTagName("chCTe").Item(0).InnerText = byChave Then
+            lsXMLProt.InnerXml = lsElementProtocolo.OuterXml
+        End If
         lsElementXMLDis.AppendChild(lsXMLProt)
 
         Return lsXML.OuterXml
@@ -1251,8 +1239,8 @@ Public Class AverbaATeM
         End If
 
         lsXMLProt = lsXML.CreateDocumentFragment
-        ' With no protNFe element, an empty fragment is appended, so the result has no protocol.
-        If Not IsNothing(lsElementProtocolo) Then
+        ' With no protNFe of this key, an empty fragment is appended, so the result has no protocol.
+        If Not IsNothing(lsElementProtocolo) AndAlso lsElementProtocolo.GetElementsByTagName("chNFe").Item(0).InnerText = byChave Then
             lsXMLProt.InnerXml = lsElementProtocolo.OuterXml
         End If
         lsElementXMLDis.AppendChild(lsXMLProt)
@@ -1306,7 +1294,10 @@ Public Class AverbaATeM
         End If
 
         lsXMLProt = lsXML.CreateDocumentFragment
-        lsXMLProt.InnerXml = lsElementProtocolo.OuterXml
+        ' Only a protocol of this key is appended. Without one, the result has no protocol.
+        If Not IsNothing(lsElementProtocolo) AndAlso lsElementProtocolo.GetElementsByTagName("chMDFe").Item(0).InnerText = byChave Then
+            lsXMLProt.InnerXml = lsElementProtocolo.OuterXml
+        End If
         lsElementXMLDis.AppendChild(lsXMLProt)
 
         Return lsXML.OuterXml

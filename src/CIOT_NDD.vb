@@ -26,10 +26,11 @@ Public Class CIOT_NDD
     Private fRodando As Boolean
     Private fRepositorio As String
     ''' <summary>
-    ''' One token is cached for the whole instance and reused for every branch until fTokenValidade
-    ''' passes. It is reused no matter which branch's credentials obtained it.
+    ''' One token is cached for the whole instance and reused until fTokenValidade passes, while
+    ''' the branch's UsuarioCIOT equals fTokenUsuario, the client that obtained it.
     ''' </summary>
     Private fToken As String
+    Private fTokenUsuario As String
     ''' <summary>
     ''' Starts at Date.MinValue, so the first GerarToken call always requests a new token.
     ''' </summary>
@@ -114,7 +115,7 @@ Public Class CIOT_NDD
             fEtapa = "Verificando se Token está válido"
             ' A request goes out only once the cached expiry has passed. No margin is subtracted,
             ' so a token that expires in transit is still sent.
-            If Date.Now < fTokenValidade Then
+            If Date.Now < fTokenValidade And fTokenUsuario = byTblFilial.Fields("UsuarioCIOT") Then
                 retorno = True
             Else
                 fEtapa = "Obtendo link"
@@ -142,6 +143,7 @@ Public Class CIOT_NDD
                 If response.StatusCode = System.Net.HttpStatusCode.OK Then
                     If responseToken.access_token <> "" Then
                         fToken = responseToken.access_token
+                        fTokenUsuario = byTblFilial.Fields("UsuarioCIOT")
                         ' Example: expires_in = 3600 received at 10:00:00 keeps the token until
                         ' 11:00:00.
                         fTokenValidade = DateAdd(DateInterval.Second, CInt(responseToken.expires_in), Date.Now)
@@ -149,7 +151,8 @@ Public Class CIOT_NDD
                     End If
                 Else
                     ' Imprime with default flags appends this text and sets MovimentoCIOT.Status =
-                    ' 2 on the calling record, whichever operation asked for the token.
+                    ' 2 on the calling record, whichever operation asked for the token. An amendment
+                    ' passes 0, as its Controle is no MovimentoCIOT key, so only the file gets it.
                     fMSG = "Erro gerando Token: " & response.Content
                     Imprime(fMSG, byControle)
                 End If
@@ -1078,11 +1081,11 @@ Public Class CIOT_NDD
                     End With
                 Else
                     fMSG = ResponseConsultas.erros
-                    Imprime(fMSG, byCIOT.Controle)
+                    Imprime(fMSG, byCIOT.Controle, True, True, True)
                 End If
             Else
                 fMSG = "Erro ao consutar CIOT"
-                Imprime(fMSG, byCIOT.Controle)
+                Imprime(fMSG, byCIOT.Controle, True, True, True)
             End If
 
         Catch ex As Exception
@@ -1346,11 +1349,11 @@ Public Class CIOT_NDD
                     End With
                 Else
                     fMSG = ResponseConsultas.erros
-                    Imprime(fMSG, byCIOT.Controle)
+                    Imprime(fMSG, byCIOT.Controle, True, True, False, 0, True, 2)
                 End If
             Else
                 fMSG = "Erro na consulta de encerrar CIOT"
-                Imprime(fMSG, byCIOT.Controle)
+                Imprime(fMSG, byCIOT.Controle, True, True, False, 0, True, 2)
             End If
 
 
@@ -1501,7 +1504,7 @@ Public Class CIOT_NDD
             End With
 
             fEtapa = "Gerando Token"
-            If GerarToken(byTblFilial, byCIOT.Controle) = False Then
+            If GerarToken(byTblFilial, 0) = False Then
                 Exit Sub
             End If
 
@@ -1586,7 +1589,7 @@ Public Class CIOT_NDD
             fLinkWebService = fLinkWebService.Replace("{guid}", byCIOT.Protocolo)
 
             fEtapa = "Gerando Token"
-            If GerarToken(byTblFilial, byCIOT.Controle) = False Then
+            If GerarToken(byTblFilial, 0) = False Then
                 Exit Sub
             End If
 
@@ -1642,11 +1645,11 @@ Public Class CIOT_NDD
                     End With
                 Else
                     fMSG = ResponseConsultas.erros
-                    Imprime(fMSG, byCIOT.Controle)
+                    Imprime(fMSG, byCIOT.Controle, True, True, False, 0, False, 0, True)
                 End If
             Else
                 fMSG = "Erro ao alterar CIOT"
-                Imprime(fMSG, byCIOT.Controle)
+                Imprime(fMSG, byCIOT.Controle, True, True, False, 0, False, 0, True)
             End If
 
         Catch ex As Exception

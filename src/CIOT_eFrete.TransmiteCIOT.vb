@@ -554,7 +554,7 @@ Partial Public Class CIOT_eFrete
 
                     Telefones = New Telefones
 
-                    strSQL = "SELECT TOP 1 DDD, Fone FROM Telefone WHERE TabelaOrigem = 'Forcli' AND Codigo = " & tbTransp("Codigo") & " AND Tipo = 'CELULAR' ORDER BY DataAlt"
+                    strSQL = "SELECT TOP 1 DDD, Fone FROM Telefone WHERE TabelaOrigem = 'Transportadora' AND Codigo = " & tbTransp("Codigo") & " AND Tipo = 'CELULAR' ORDER BY DataAlt"
                     tbDestinatario.Open(strSQL, dbCIOT)
                     If tbDestinatario.EOF = False Then
                         Telefone = New Telefone
@@ -563,7 +563,7 @@ Partial Public Class CIOT_eFrete
                         Telefones.Celular = Telefone
                     End If
 
-                    strSQL = "SELECT TOP 1 DDD, Fone FROM Telefone WHERE TabelaOrigem = 'Forcli' AND Codigo = " & tbTransp("Codigo") & " AND (Tipo = 'COMERCIAL' OR Tipo = 'RESIDENCIAL') ORDER BY DataAlt"
+                    strSQL = "SELECT TOP 1 DDD, Fone FROM Telefone WHERE TabelaOrigem = 'Transportadora' AND Codigo = " & tbTransp("Codigo") & " AND (Tipo = 'COMERCIAL' OR Tipo = 'RESIDENCIAL') ORDER BY DataAlt"
                     tbDestinatario.Open(strSQL, dbCIOT)
                     If tbDestinatario.EOF = False Then
                         Telefone = New Telefone
@@ -572,7 +572,7 @@ Partial Public Class CIOT_eFrete
                         Telefones.Fixo = Telefone
                     End If
 
-                    strSQL = "SELECT TOP 1 DDD, Fone FROM Telefone WHERE TabelaOrigem = 'Forcli' AND Codigo = " & tbTransp("Codigo") & " AND Tipo = 'FAX' ORDER BY DataAlt"
+                    strSQL = "SELECT TOP 1 DDD, Fone FROM Telefone WHERE TabelaOrigem = 'Transportadora' AND Codigo = " & tbTransp("Codigo") & " AND Tipo = 'FAX' ORDER BY DataAlt"
                     tbDestinatario.Open(strSQL, dbCIOT)
                     If tbDestinatario.EOF = False Then
                         Telefone = New Telefone
@@ -619,7 +619,7 @@ Partial Public Class CIOT_eFrete
 
                     Telefones = New Telefones
 
-                    strSQL = "SELECT TOP 1 DDD, Fone FROM Telefone WHERE TabelaOrigem = 'Forcli' AND Codigo = " & tbTransp("Codigo") & " AND Tipo = 'CELULAR' ORDER BY DataAlt"
+                    strSQL = "SELECT TOP 1 DDD, Fone FROM Telefone WHERE TabelaOrigem = 'Transportadora' AND Codigo = " & tbTransp("Codigo") & " AND Tipo = 'CELULAR' ORDER BY DataAlt"
                     tbDestinatario.Open(strSQL, dbCIOT)
                     If tbDestinatario.EOF = False Then
                         Telefone = New Telefone
@@ -628,7 +628,7 @@ Partial Public Class CIOT_eFrete
                         Telefones.Celular = Telefone
                     End If
 
-                    strSQL = "SELECT TOP 1 DDD, Fone FROM Telefone WHERE TabelaOrigem = 'Forcli' AND Codigo = " & tbTransp("Codigo") & " AND (Tipo = 'COMERCIAL' OR Tipo = 'RESIDENCIAL') ORDER BY DataAlt"
+                    strSQL = "SELECT TOP 1 DDD, Fone FROM Telefone WHERE TabelaOrigem = 'Transportadora' AND Codigo = " & tbTransp("Codigo") & " AND (Tipo = 'COMERCIAL' OR Tipo = 'RESIDENCIAL') ORDER BY DataAlt"
                     tbDestinatario.Open(strSQL, dbCIOT)
                     If tbDestinatario.EOF = False Then
                         Telefone = New Telefone
@@ -637,7 +637,7 @@ Partial Public Class CIOT_eFrete
                         Telefones.Fixo = Telefone
                     End If
 
-                    strSQL = "SELECT TOP 1 DDD, Fone FROM Telefone WHERE TabelaOrigem = 'Forcli' AND Codigo = " & tbTransp("Codigo") & " AND Tipo = 'FAX' ORDER BY DataAlt"
+                    strSQL = "SELECT TOP 1 DDD, Fone FROM Telefone WHERE TabelaOrigem = 'Transportadora' AND Codigo = " & tbTransp("Codigo") & " AND Tipo = 'FAX' ORDER BY DataAlt"
                     tbDestinatario.Open(strSQL, dbCIOT)
                     If tbDestinatario.EOF = False Then
                         Telefone = New Telefone

@@ -374,9 +374,9 @@ Public Class ComprovanteEntrega
 
                 'ARMAZENA LOCALIZACAO
                 If fCommander.ValNull(vtblInsucessoEntrega.Fields("Latitude"), "") <> "" And fCommander.ValNull(vtblInsucessoEntrega.Fields("Longitude"), "") <> "" Then
-                    Dim vArraySplitLatitude() As String = Split(vtblInsucessoEntrega.Fields("Latitude"), ".")
+                    Dim vArraySplitLatitude() As String = Split(vtblInsucessoEntrega.Fields("Latitude") & ".", ".")
                     Dim vLatitude As String = vArraySplitLatitude(0) & "." & vArraySplitLatitude(1).PadRight(6, "0")
-                    Dim vArraySplitLongitude() As String = Split(vtblInsucessoEntrega.Fields("Longitude"), ".")
+                    Dim vArraySplitLongitude() As String = Split(vtblInsucessoEntrega.Fields("Longitude") & ".", ".")
                     Dim vLongitude As String = vArraySplitLongitude(0) & "." & vArraySplitLongitude(1).PadRight(6, "0")
 
                     vLogEvento = vLogEvento & " <latGPS>" & vLatitude & "</latGPS>"
@@ -435,9 +435,9 @@ Public Class ComprovanteEntrega
                 'ARMAZENA LOCALIZACAO
                 If fCommander.ValNull(vtblInsucessoEntrega.Fields("Latitude"), "") <> "" And fCommander.ValNull(vtblInsucessoEntrega.Fields("Longitude"), "") <> "" Then
 
-                    Dim vArraySplitLatitude() As String = Split(vtblInsucessoEntrega.Fields("Latitude"), ".")
+                    Dim vArraySplitLatitude() As String = Split(vtblInsucessoEntrega.Fields("Latitude") & ".", ".")
                     Dim vLatitude As String = vArraySplitLatitude(0) & "." & vArraySplitLatitude(1).PadRight(6, "0")
-                    Dim vArraySplitLongitude() As String = Split(vtblInsucessoEntrega.Fields("Longitude"), ".")
+                    Dim vArraySplitLongitude() As String = Split(vtblInsucessoEntrega.Fields("Longitude") & ".", ".")
                     Dim vLongitude As String = vArraySplitLongitude(0) & "." & vArraySplitLongitude(1).PadRight(6, "0")
 
                     vLogEvento = vLogEvento & " <latitude>" & vLatitude & "</latitude>"
@@ -1004,9 +1004,9 @@ Public Class ComprovanteEntrega
             'ARMAZENA LOCALIZACAO
             If fCommander.ValNull(vtblComprovanteEntrega.Fields("Latitude"), "") <> "" And fCommander.ValNull(vtblComprovanteEntrega.Fields("Longitude"), "") <> "" Then
 
-                Dim vArraySplitLatitude() As String = Split(vtblComprovanteEntrega.Fields("Latitude"), ".")
+                Dim vArraySplitLatitude() As String = Split(vtblComprovanteEntrega.Fields("Latitude") & ".", ".")
                 Dim vLatitude As String = vArraySplitLatitude(0) & "." & vArraySplitLatitude(1).PadRight(6, "0")
-                Dim vArraySplitLongitude() As String = Split(vtblComprovanteEntrega.Fields("Longitude"), ".")
+                Dim vArraySplitLongitude() As String = Split(vtblComprovanteEntrega.Fields("Longitude") & ".", ".")
                 Dim vLongitude As String = vArraySplitLongitude(0) & "." & vArraySplitLongitude(1).PadRight(6, "0")
 
                 vLogEvento = vLogEvento & " <latGPS>" & vLatitude & "</latGPS>"

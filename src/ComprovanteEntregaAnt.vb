@@ -147,13 +147,12 @@ Partial Public Class ComprovanteEntregaAnt
                     ' Coordinates are sent only when both are filled in.
                     If dbRecordset2.Fields("Latitude") <> "" And dbRecordset2.Fields("Longitude") <> "" Then
 
-                        ' Each value must contain a decimal point. The decimals are padded to six
-                        ' places, e.g. "-23.5" becomes "-23.500000". Longer decimals are kept as
-                        ' they are.
-                        asLatCK = Split(dbRecordset2.Fields("Latitude"), ".")
+                        ' The decimals are padded to six places, e.g. "-23.5" becomes "-23.500000"
+                        ' and "-23" becomes "-23.000000". Longer decimals are kept as they are.
+                        asLatCK = Split(dbRecordset2.Fields("Latitude") & ".", ".")
                         strLatCK = asLatCK(0) & "." & asLatCK(1).PadRight(6, "0"c)
 
-                        asLongCK = Split(dbRecordset2.Fields("Longitude"), ".")
+                        asLongCK = Split(dbRecordset2.Fields("Longitude") & ".", ".")
                         strLongCK = asLongCK(0) & "." & asLongCK(1).PadRight(6, "0"c)
 
                         strXml &= " <latGPS>" & strLatCK & "</latGPS>"

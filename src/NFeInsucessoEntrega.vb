@@ -320,9 +320,9 @@ Public Class NFeInsucessoEntrega
             End If
             'Latitude / longitude
             If fCommander.ValNull(tblMovimentoComprovanteEntrega.Fields("Latitude"), "") <> "" And fCommander.ValNull(tblMovimentoComprovanteEntrega.Fields("Longitude"), "") <> "" Then
-                Dim vLatitude() As String = Split(tblMovimentoComprovanteEntrega.Fields("Latitude"), ".")
+                Dim vLatitude() As String = Split(tblMovimentoComprovanteEntrega.Fields("Latitude") & ".", ".")
                 Dim cLatitude As String = vLatitude(0) & "." & vLatitude(1).PadRight(6, "0"c)
-                Dim vLongitude() As String = Split(tblMovimentoComprovanteEntrega.Fields("Longitude"), ".")
+                Dim vLongitude() As String = Split(tblMovimentoComprovanteEntrega.Fields("Longitude") & ".", ".")
                 Dim cLongitude As String = vLongitude(0) & "." & vLongitude(1).PadRight(6, "0"c)
                 sValor = sValor & " <latGPS>" & cLatitude & "</latGPS>"
                 sValor = sValor & " <longGPS>" & cLongitude & "</longGPS>"
@@ -685,9 +685,9 @@ Public Class NFeInsucessoEntrega
             sValor = sValor & " <xNome>" & Trim(tblMovimentoComprovanteEntrega.Fields("NomeRecebedor")) & "</xNome>"
             'Latitude / longitude
             If fCommander.ValNull(tblMovimentoComprovanteEntrega.Fields("Latitude"), "") <> "" And fCommander.ValNull(tblMovimentoComprovanteEntrega.Fields("Longitude"), "") <> "" Then
-                Dim vLatitude() As String = Split(tblMovimentoComprovanteEntrega.Fields("Latitude"), ".")
+                Dim vLatitude() As String = Split(tblMovimentoComprovanteEntrega.Fields("Latitude") & ".", ".")
                 Dim cLatitude As String = vLatitude(0) & "." & vLatitude(1).PadRight(6, "0"c)
-                Dim vLongitude() As String = Split(tblMovimentoComprovanteEntrega.Fields("Longitude"), ".")
+                Dim vLongitude() As String = Split(tblMovimentoComprovanteEntrega.Fields("Longitude") & ".", ".")
                 Dim cLongitude As String = vLongitude(0) & "." & vLongitude(1).PadRight(6, "0"c)
                 sValor = sValor & " <latGPS>" & cLatitude & "</latGPS>"
                 sValor = sValor & " <longGPS>" & cLongitude & "</longGPS>"

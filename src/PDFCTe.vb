@@ -245,8 +245,8 @@ Public Class PDFCTe
 
             ' fDSProt is never reset, so rows read by earlier calls on this instance remain. Only
             ' rows whose chCTe equals the key are used, and the last one wins if several match.
-            ' Any failure leaves the protocol box showing whatever fProtocolo and fdhProtocolo
-            ' already held.
+            ' Any failure leaves the protocol box empty.
+            fProtocolo = "" : fdhProtocolo = ""
             fDSProt.ReadXml(System.Xml.XmlReader.Create(New System.IO.StringReader(fXmlProt)))
             For I As Integer = 0 To fDSProt.Tables("infProt").Rows.Count - 1
                 If fDSProt.Tables("infProt").Rows(I)("chCTe") = fChave Then
@@ -1003,14 +1003,14 @@ Public Class PDFCTe
 
         ' tpAmb 1 shows the barcode, or CANCELADO when byStatusCancelar is 3 or 4. tpAmb 2 shows
         ' HOMOLOGAÇÃO only when the recipient name equals the fixed test text, compared
-        ' case-insensitively. Anything else prints ESPELHO.
+        ' case-insensitively. Anything else, a CT-e without a recipient too, prints ESPELHO.
         If fDS.Tables("ide").Rows(0)("tpAmb") = 1 Then
             If byStatusCancelar = 3 Or byStatusCancelar = 4 Then
                 PDFTexto(fX + 248 + (219 / 2), fY + 5, iTextSharp.text.FontFactory.HELVETICA, 20, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "CANCELADO")
             Else
                 PDFImagem(fX + 248, fY - 9, fBarra, 70)
             End If
-        ElseIf fDS.Tables("ide").Rows(0)("tpAmb") = 2 And fDS.Tables("dest").Rows(0)("xNOME") = "CT-E EMITIDO EM AMBIENTE DE HOMOLOGACAO - SEM VALOR FISCAL" Then
+        ElseIf fDS.Tables("ide").Rows(0)("tpAmb") = 2 AndAlso fDS.Tables("dest").Rows.Count > 0 AndAlso fDS.Tables("dest").Rows(0)("xNOME") = "CT-E EMITIDO EM AMBIENTE DE HOMOLOGACAO - SEM VALOR FISCAL" Then
             If byStatusCancelar = 3 Or byStatusCancelar = 4 Then
                 PDFTexto(fX + 248 + (219 / 2), fY + 5, iTextSharp.text.FontFactory.HELVETICA, 20, iTextSharp.text.pdf.PdfContentByte.ALIGN_CENTER, iTextSharp.text.Font.BOLD, "CANCELADO")
             Else
@@ -2447,6 +2447,12 @@ Public Class PDFCTe
 
                     End If
                 Next
+                ' The last part of a long line is printed before the next line is read.
+                If vLinha <> "" Then
+                    PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, vLinha)
+                    byPosicaoY = byPosicaoY - byEspacamentoEntreLinhas
+                    vLinha = ""
+                End If
             End If
 
         Next

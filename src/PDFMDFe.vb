@@ -330,15 +330,18 @@ Public Class PDFMDFe
                     fY -= 10
                 End If
 
-                ' Row n of infSeg is read as the insurer of row n of seg, so the two tables
-                ' must stay in the same order.
-                fCNPJForn = fDS.Tables("infSeg").Rows(mvarIndice)("CNPJ").ToString.PadLeft(14, "0")
-                fCNPJForn = String.Format("{0}.{1}.{2}/{3}-{4}", fCNPJForn.Substring(0, 2), fCNPJForn.Substring(2, 3), fCNPJForn.Substring(5, 3), fCNPJForn.Substring(8, 4), fCNPJForn.Substring(12, 2))
+                ' The insurer is the infSeg inside this seg row. A row without one leaves the
+                ' insurer columns blank.
+                Dim vInfSeg() As DataRow = fDS.Tables("seg").Rows(mvarIndice).GetChildRows("seg_infSeg")
+                If vInfSeg.Length > 0 Then
+                    fCNPJForn = vInfSeg(0)("CNPJ").ToString.PadLeft(14, "0")
+                    fCNPJForn = String.Format("{0}.{1}.{2}/{3}-{4}", fCNPJForn.Substring(0, 2), fCNPJForn.Substring(2, 3), fCNPJForn.Substring(5, 3), fCNPJForn.Substring(8, 4), fCNPJForn.Substring(12, 2))
 
-                PDFTexto(fX + 2, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCNPJForn)
-                fCNPJForn = ""
+                    PDFTexto(fX + 2, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCNPJForn)
+                    fCNPJForn = ""
 
-                PDFTexto(fX + 85, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCommander.ValNull(fDS.Tables("infSeg").Rows(mvarIndice)("xSeg"), ""))
+                    PDFTexto(fX + 85, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCommander.ValNull(vInfSeg(0)("xSeg"), ""))
+                End If
 
                 PDFTexto(fX + 225, fY, iTextSharp.text.FontFactory.HELVETICA, 8, PDF_Alinhamento.Left, PDF_Tipo.Normal, fCommander.ValNull(fDS.Tables("seg").Rows(mvarIndice)("nApol"), ""))
 
@@ -1010,6 +1013,12 @@ Public Class PDFMDFe
                         End If
                     End If
                 Next
+                ' The last part of a long line is printed before the next line is read.
+                If mvarLinha <> "" Then
+                    PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, mvarLinha)
+                    byPosicaoY = byPosicaoY - byEspacamentoEntreLinhas
+                    mvarLinha = ""
+                End If
             End If
         Next
 

@@ -162,4 +162,48 @@ Public Class AverbacaoTests
         Assert.Contains("Erro ao averbar CT-e: 002 - Usuário ou senha inválidos", CStr(Coluna(885102, "MensagemErro")))
         Assert.True(IsDBNull(Coluna(885102, "AverbacaoData")))
     End Sub
+
+    ''' <summary>A CT-e and an MDF-e (own issuer) of the branch with the replies their issue stored.</summary>
+    Private Sub CTeEMDFe(codigo As Integer, chCTe As String, retCTe As String, chMDFe As String, retMDFe As String)
+        Filial(codigo, "Senha" & codigo, mdfe:=1)
+        Documento("cte.CTE", codigo * 1000 + 1, "XML", "<CTe xmlns=""" & NsCTe & """><infCte Id=""CTe" & chCTe & """ versao=""4.00""/></CTe>", "retConsSitCTe", "", "retConsReciCTe", retCTe,
+                  "xmlDistribuicaoCancelamento", "<procEventoCTe xmlns=""" & NsCTe & """ versao=""4.00""><eventoCTe><infEvento><chCTe>" & chCTe & "</chCTe><tpEvento>110111</tpEvento></infEvento></eventoCTe></procEventoCTe>")
+        Documento("MovimentoCTE", codigo * 1000 + 1, "Versao", "4.00")
+        Documento("cte.MDFE", codigo * 1000 + 2, "XML", "<MDFe xmlns=""" & NsMDFe & """><infMDFe Id=""MDFe" & chMDFe & """ versao=""3.00""/></MDFe>", "retConsSitMDFe", "", "retConsReciMDFe", retMDFe,
+                  "xmlDistribuicaoCancelamento", "<procEventoMDFe xmlns=""" & NsMDFe & """ versao=""3.00""><eventoMDFe><infEvento><chMDFe>" & chMDFe & "</chMDFe><tpEvento>110111</tpEvento></infEvento></eventoMDFe></procEventoMDFe>")
+        Documento("MovimentoMDFE", codigo * 1000 + 2, "Versao", "3.00")
+        Documento("ManifestoMDFE", codigo * 1000 + 2, "TipoEmitente", "1")
+    End Sub
+
+    <Fact>
+    Public Sub AcoesPendentesDaMesmaLinhaVaoUmaPorPasse()
+        Dim chCTe = "35240512345678000195570010000886011000886010", chMDFe = "35240512345678000195580010000886011000886010"
+        CTeEMDFe(886, chCTe, "<retConsReciCTe xmlns=""" & NsCTe & """><protCTe><infProt><chCTe>" & chCTe & "</chCTe><cStat>100</cStat></infProt></protCTe></retConsReciCTe>",
+                 chMDFe, "<retConsReciMDFe xmlns=""" & NsMDFe & """><protMDFe><infProt><chMDFe>" & chMDFe & "</chMDFe><cStat>100</cStat></infProt></protMDFe></retConsReciMDFe>")
+        Linha(886101, 886001, "CT-e", 886, chCTe, 1, cancelar:=1)
+        Linha(886102, 886002, "MDF-e", 886, chMDFe, 1, cancelar:=1)
+        Processa()
+        For Each c In {886101, 886102}
+            Assert.Equal(3, CInt(Coluna(c, "Status")))
+            Assert.Equal(1, CInt(Coluna(c, "StatusCancelar")))
+        Next
+        Processa()
+        For Each c In {886101, 886102}
+            Assert.Equal(3, CInt(Coluna(c, "StatusCancelar")))
+            Assert.NotEqual(Coluna(c, "AverbacaoProtocolo"), Coluna(c, "AverbacaoProtocoloCancelar"))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SemProtocoloDaPropriaChaveODocumentoVaiSemProtocolo()
+        Dim chCTe = "35240512345678000195570010000887011000887010", outra = "35240512345678000195570010000887021000887020", chMDFe = "35240512345678000195580010000887011000887010"
+        CTeEMDFe(887, chCTe, "<retConsReciCTe xmlns=""" & NsCTe & """><protCTe><infProt><chCTe>" & outra & "</chCTe><cStat>100</cStat><nProt>135240000887002</nProt></infProt></protCTe></retConsReciCTe>",
+                 chMDFe, "<retConsReciMDFe xmlns=""" & NsMDFe & """><cStat>105</cStat></retConsReciMDFe>")
+        Linha(887101, 887001, "CT-e", 887, chCTe, 1)
+        Linha(887102, 887002, "MDF-e", 887, chMDFe, 1)
+        Processa()
+        Assert.Equal(3, CInt(Coluna(887101, "Status")))
+        Assert.Contains("Erro ao declarar MDF-e: 003", CStr(Coluna(887102, "MensagemErro")))
+        Assert.DoesNotContain("135240000887002", Pedidos(chCTe).Last())
+    End Sub
 End Class

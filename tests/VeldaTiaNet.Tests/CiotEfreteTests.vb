@@ -86,6 +86,7 @@ Public Class CiotEfreteTests
             " VALUES (930010, 'P1', '2026-12-16', 2000, 'Transferência Bancária', 'Adiantamento', '001', '1234', '5678-9'), (930010, 'P2', '2026-12-20', 3000, 'Transferência Bancária', 'Quitação', '341', '4321', '9876-5')")
         SemNulos("CIOTNotasFiscais", "ControleCIOT = 930010")
         SemNulos("CIOTPagamentos", "ControleCIOT = 930010")
+        db.Execute("INSERT INTO Telefone (TabelaOrigem, Codigo, Tipo, DDD, Fone, DataAlt) VALUES ('Transportadora', 930, 'CELULAR', '65', '99999-0001', now()), ('Forcli', 930, 'CELULAR', '21', '98888-0002', now())")
 
         Processa()
 
@@ -98,6 +99,8 @@ Public Class CiotEfreteTests
         Assert.NotEmpty(CStr(Campo(930010, "Protocolo")))
         Assert.Equal({"1", "50"}, Regex.Matches(emissao, "<ToleranciaDePerdaDeMercadoria[^>]*>.*?<Valor>([^<]*)<").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
         Assert.Equal({"001", "341"}, Regex.Matches(emissao, "<InstituicaoBancaria>([^<]*)<").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
+        ' Contratante and Subcontratante are carriers: their phones are the carrier's, not those of the customer with the same code.
+        Assert.Equal({"21", "65", "65", "21", "21"}, Regex.Matches(emissao, "<(?:Destinatario|Contratante|Subcontratante|Consignatario|TomadorServico)>.*?<DDD[^>]*>([^<]*)<").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
         ' Issued (3), its PDF fetched (4), then closed: Status back to 3 for the closed operation's PDF.
         Assert.Contains("<CodigoIdentificacaoOperacao>" & ciot & "<", Pedidos("EncerrarOperacaoTransporte").Single())
         Assert.Equal(4, CInt(Campo(930010, "StatusEncerrar")))

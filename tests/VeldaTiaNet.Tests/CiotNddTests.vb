@@ -137,4 +137,33 @@ Public Class CiotNddTests
         Assert.Equal(codigo, Campo("IdOperacaoTransporte", 91108))
         Assert.Contains("""status"":""0""", CStr(Campo("retJSON", 91108, "CTE..CIOT")))
     End Sub
+
+    <Fact>
+    Public Sub FailedQueriesMarkTheStatusOfTheirOwnRequest()
+        Declarada(91109)
+        Declarada(91110)
+        Muda("MovimentoCIOT", 91109, "StatusCancelar", 3, "Protocolo", "sem-pedido-cancelar")
+        Muda("MovimentoCIOT", 91110, "StatusEncerrar", 3, "Protocolo", "sem-pedido-encerrar")
+        db.Execute("DELETE FROM MovimentoCIOTRetificar WHERE Controle = 91198")
+        Grava("MovimentoCIOTRetificar", "Controle", 91198, "ControleCIOT", 91110, "Status", 5, "ProtocoloRetificacao", "sem-pedido-alterar", "Mensagem", "")
+        worker.Processa()
+        Assert.Equal(2, CInt(Campo("StatusCancelar", 91109)))
+        Assert.Equal(2, CInt(Campo("StatusEncerrar", 91110)))
+        Assert.Equal(4, CInt(Campo("Status", 91109)))
+        Assert.Equal(4, CInt(Campo("Status", 91110)))
+        Assert.Equal(2, CInt(Campo("Status", 91198, "MovimentoCIOTRetificar")))
+        Assert.Contains("Nenhum pedido de alterar", CStr(Campo("Mensagem", 91198, "MovimentoCIOTRetificar")))
+    End Sub
+
+    <Fact>
+    Public Sub EachBranchAsksForATokenWithItsOwnClient()
+        Dim antes As New HashSet(Of String)(IO.Directory.GetFiles(Setting("StandInLog")))
+        Semeia(91111)
+        Semeia(91112, 912)
+        worker.Processa()
+        Assert.Equal(4, CInt(Campo("Status", 91112)))
+        Dim tokens = IO.Directory.GetFiles(Setting("StandInLog")).Where(Function(f) Not antes.Contains(f)).Select(Function(f) IO.File.ReadAllText(f)).Where(Function(t) t.Contains("/auth/token")).ToList()
+        Assert.Contains(tokens, Function(t) t.Contains("client_id=cliente-911&"))
+        Assert.Contains(tokens, Function(t) t.Contains("client_id=cliente-912&"))
+    End Sub
 End Class

@@ -96,7 +96,9 @@ Public Class ComprovanteTests
     <Fact>
     Public Sub ComprovanteNFe110130MudaOStatusDoPedido()
         Dim chave = "", controle = 0.0
-        Prova("NFe", "110130", chave, controle)
+        Dim g = Prova("NFe", "110130", chave, controle, "Latitude", "-30")
+        Assert.Contains("<latGPS>-30.000000</latGPS>", Enviados("110130", chave)(0))
+        Assert.Equal("-30.000000", Campo(g, "Latitude"))
         Assert.Equal(7, CInt(Valor(db, "SELECT StatusPedido AS v FROM Movimento WHERE Controle = " & controle)))
         Assert.Equal(7, CInt(Valor(db, "SELECT NovoStatus AS v FROM HistoricoPedido WHERE Operador = 5 AND ControleNota = " & controle)))
     End Sub

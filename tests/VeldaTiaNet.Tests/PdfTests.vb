@@ -81,6 +81,18 @@ Public Class PdfTests
         Assert.Contains("CANCELADO", Texto(pdf))
     End Sub
 
+    <Fact>
+    Public Sub DamdfeListsEachInsuranceEntryWithItsOwnInsurer()
+        Dim pdf = Arquivo("seguro.pdf")
+        Dim g As New PDFMDFe(cmd, db)
+        g.Processar(pdf, cmd.Caminho & "\cte", Mdfe(1).Replace("</tot>", "</tot><seg><nApol>APOLICE-SEM</nApol></seg>" &
+            "<seg><infSeg><xSeg>SEGURADORA BOA</xSeg><CNPJ>11222333000181</CNPJ></infSeg><nApol>APOLICE-COM</nApol></seg>"), Protocolo("MDFe", ChaveMDFe), "", 901, False, 0)
+        g.Dispose()
+        Dim linhas = Rodar("pdftotext", "-layout """ & pdf & """ -").Split(CChar(vbLf))
+        Assert.Contains(linhas, Function(l) l.Contains("APOLICE-SEM") AndAlso Not l.Contains("SEGURADORA"))
+        Assert.Contains(linhas, Function(l) l.Contains("11.222.333/0001-81") AndAlso l.Contains("SEGURADORA BOA") AndAlso l.Contains("APOLICE-COM"))
+    End Sub
+
     Private Shared Function Cte() As String
         Return "<CTe xmlns=""http://www.portalfiscal.inf.br/cte""><infCte versao=""4.00"" Id=""CTe" & ChaveCTe & """>" &
             "<ide><CFOP>5353</CFOP><natOp>PRESTACAO DE SERVICO</natOp><mod>57</mod><serie>1</serie><nCT>456</nCT><dhEmi>2026-12-15T10:00:00-03:00</dhEmi>" &
@@ -128,5 +140,17 @@ Public Class PdfTests
         g.Dispose()
         Assert.Contains("PAGADOR:REMETENTEINDUSTRIASA", Texto(pdf))
         Assert.Matches("image\s+50\s+50\s", Rodar("pdfimages", "-list """ & pdf & """"))
+    End Sub
+
+    <Fact>
+    Public Sub DacteOfATestCTeWithoutRecipientAndWithoutProtocolHasNoneOfTheLastOne()
+        Dim g As New PDFCTe(cmd, db)
+        g.Processar(Arquivo(ChaveCTe & ".pdf"), cmd.Caminho & "\cte", Cte(), Protocolo("Cte", ChaveCTe), "", 901, False, 0)
+        Dim pdf = Arquivo("homologacao.pdf")
+        g.Processar(pdf, cmd.Caminho & "\cte", Cte().Replace("<tpAmb>1</tpAmb>", "<tpAmb>2</tpAmb>").Remove(Cte().IndexOf("<dest>"), Cte().IndexOf("<vPrest>") - Cte().IndexOf("<dest>")), "", "", 901, False, 0)
+        g.Dispose()
+        Dim t = Texto(pdf)
+        Assert.Contains("ESPELHO", t)
+        Assert.DoesNotContain("941260000012345", t)
     End Sub
 End Class
