@@ -338,8 +338,8 @@ Partial Public Class MDFE
 
                 End If
                 vIdInfContratante = rNew("infContratante_Id")
-                ' infContrato needs both a contract number and a value above zero.
-                If (fCommander.ValNull(tblConsultaMDFE.Fields("NumeroContrato"), 0) > 0 And fCommander.ValNull(tblConsultaMDFE.Fields("ValorContrato"), 0) > 0) Then
+                ' infContrato needs both a contract number, which may hold letters, and a value above zero.
+                If (fCommander.ValNull(tblConsultaMDFE.Fields("NumeroContrato"), "") <> "" And fCommander.ValNull(tblConsultaMDFE.Fields("ValorContrato"), 0) > 0) Then
                     rNew = ds.Tables("infContrato").Rows.Add()
                     rNew("infContratante_Id") = vIdInfContratante
                     rNew("NroContrato") = tblConsultaMDFE.Fields("NumeroContrato")

@@ -77,10 +77,11 @@ Partial Public Class MDFE
             ' Without a matching ManifestoMDFENaoEncerrados row, the reply is neither saved nor
             ' logged.
             If Not DadosConsulta.EOF Then
-                ' Only cStat 111 stores the returned manifests and marks the consultation Status
-                ' 3. Every other code is recorded as Status 2 with the service's reason.
-                If DsRetorno.Tables("retConsMDFeNaoEnc").Rows(0).Item("cStat") = 111 Then
-                    For i As Integer = 0 To DsRetorno.Tables("infMDFe").Rows.Count - 1 Step 1
+                ' cStat 111 stores the returned manifests and 112 (none found) stores none; both mark
+                ' the consultation Status 3. Every other code is recorded as Status 2 with the
+                ' service's reason.
+                If DsRetorno.Tables("retConsMDFeNaoEnc").Rows(0).Item("cStat") = 111 Or DsRetorno.Tables("retConsMDFeNaoEnc").Rows(0).Item("cStat") = 112 Then
+                    For i As Integer = 0 To If(DsRetorno.Tables.Contains("infMDFe"), DsRetorno.Tables("infMDFe").Rows.Count, 0) - 1 Step 1
                         tbManifestoMDFENaoEncerrados.Clear()
                         tbManifestoMDFENaoEncerrados.Add("ControleConsulta", byTblConsulta.Fields("Controle"), Recordset.TP.adInteger)
                         tbManifestoMDFENaoEncerrados.Add("Chave", DsRetorno.Tables("infMDFe").Rows(i).Item("chMDFe"), Recordset.TP.adVarChar)

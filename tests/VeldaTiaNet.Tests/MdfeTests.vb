@@ -73,6 +73,7 @@ Public Class MdfeTests
     <Fact>
     Public Sub IssueAuthorisesTheManifestFilesItsXmlAndDamdfeAndHandsOffTheAverbacao()
         Dim c = Manifesto()
+        db.Execute("INSERT INTO ManifestoMDFEContratante (ControleMDFE, TipoDocumento, Documento, NumeroContrato, ValorContrato) VALUES (" & c & ", 1, '" & fCnpj & "', 'CT-2026/A', 1500.75)")
         Processa()
         Assert.Equal(3, CInt(Mov(c, "Status")))
         Assert.Equal(15, CStr(Mov(c, "Protocolo")).Length)
@@ -82,6 +83,7 @@ Public Class MdfeTests
         Assert.Contains("<Signature", xml)
         Assert.Contains("<tpCarga>05</tpCarga>", xml)
         Assert.Contains("<cUnid>01</cUnid>", xml)
+        Assert.Contains("<NroContrato>CT-2026/A</NroContrato>", xml)
         Assert.Contains("<cStat>100</cStat>", CStr(Valor(db, "SELECT retConsReciMDFe AS v FROM CTE..MDFE WHERE Controle = " & c)))
         Dim pasta = cmd.Caminho & "/Repositorio/" & fCnpj & "/" & Format(Now, "yyyy-MM") & "/MDF-e/" & CStr(Mov(c, "Chave"))
         Assert.Contains("<mdfeProc", IO.File.ReadAllText(pasta & ".xml"))
@@ -267,8 +269,12 @@ Public Class MdfeTests
         db.Execute("UPDATE MovimentoMDFE SET StatusCancelar = 1, MotivoCancelar = 'DESISTENCIA DO TRANSPORTE', DataHoraCancelar = now() WHERE Controle = " & cancelado)
         Processa()
         db.Execute("INSERT INTO ManifestoMDFENaoEncerrados (Controle, Filial, Status, CNPJ) VALUES (" & fFilial & ", " & fFilial & ", 0, '" & fCnpj & "')")
+        ' An emitter with no manifest open is answered 112, which is no error either.
+        db.Execute("DELETE FROM ManifestoMDFENaoEncerrados WHERE Controle = " & fFilial + 10000)
+        db.Execute("INSERT INTO ManifestoMDFENaoEncerrados (Controle, Filial, Status, CNPJ) VALUES (" & fFilial + 10000 & ", " & fFilial & ", 0, '11222333000181')")
         Processa()
         Assert.Equal(3, CInt(Valor(db, "SELECT Status AS v FROM ManifestoMDFENaoEncerrados WHERE Controle = " & fFilial)))
+        Assert.Equal("112-3", Valor(db, "SELECT cStat || '-' || Status AS v FROM ManifestoMDFENaoEncerrados WHERE Controle = " & fFilial + 10000))
         Assert.Equal(CStr(Mov(aberto, "Chave")), Valor(db, "SELECT string_agg(Chave, ',') AS v FROM ManifestoMDFENaoEncerradosRetorno WHERE ControleConsulta = " & fFilial))
         Assert.Equal(CLng(Mov(aberto, "NumeroMDFE")), CLng(Valor(db, "SELECT NumeroMDFE AS v FROM ManifestoMDFENaoEncerradosRetorno WHERE ControleConsulta = " & fFilial)))
     End Sub
