@@ -2457,12 +2457,6 @@ Public Class PDFCTe
 
         Next
 
-        ' Prints the text still pending after the last paragraph.
-        If vLinha <> "" Then
-            PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, vLinha)
-            byPosicaoY = byPosicaoY - byEspacamentoEntreLinhas
-        End If
-
     End Sub
 
     ''' <summary>

@@ -1021,11 +1021,6 @@ Public Class PDFMDFe
                 End If
             End If
         Next
-
-        If mvarLinha <> "" Then
-            PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, mvarLinha)
-            byPosicaoY = byPosicaoY - byEspacamentoEntreLinhas
-        End If
     End Sub
 
     ''' <summary>
