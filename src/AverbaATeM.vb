@@ -552,20 +552,20 @@ Public Class AverbaATeM
         Dim tblAux As New CentralDranolix.Net.Recordset
 
         While Not byTblMovimentoNFE.EOF
-            tblTransportadoraAverbacao.Open("SELECT Controle FROM TransportadoraAverbacao WHERE ControleOrigem = " & byTblMovimentoNFE.Fields("Controle"), dbATeM)
+            tblTransportadoraAverbacao.Open("SELECT Controle FROM TransportadoraAverbacao WHERE ControleOrigem = " & byTblMovimentoNFE.Fields("Controle") & " AND DocumentoTipo = 'NF-e'", dbATeM)
             If Not tblTransportadoraAverbacao.EOF Then
                 If byCancelar Then
                     tblAux.Add("", Nothing)
                     tblAux.Add("StatusCancelar", 1, Recordset.TP.Int)
                     fCommander.AtribuirDataOperador(tblAux)
-                    dbATeM.Execute("UPDATE TransportadoraAverbacao " & tblAux.Update(False) & " WHERE ControleOrigem = " & byTblMovimentoNFE.Fields("Controle") & " AND StatusCancelar NOT IN (1,3)")
+                    dbATeM.Execute("UPDATE TransportadoraAverbacao " & tblAux.Update(False) & " WHERE ControleOrigem = " & byTblMovimentoNFE.Fields("Controle") & " AND DocumentoTipo = 'NF-e' AND StatusCancelar NOT IN (1,3)")
                 Else
                     tblAux.Add("", Nothing)
                     tblAux.Add("Status", 1, Recordset.TP.Int)
                     fCommander.AtribuirDataOperador(tblAux)
                     ' Rows already at 1 or 3 are left alone, so a queued or completed NF-e is not
                     ' re-queued. Any other value, such as 2, is set back to 1.
-                    dbATeM.Execute("UPDATE TransportadoraAverbacao " & tblAux.Update(False) & " WHERE ControleOrigem = " & byTblMovimentoNFE.Fields("Controle") & " AND Status NOT IN (1,3)")
+                    dbATeM.Execute("UPDATE TransportadoraAverbacao " & tblAux.Update(False) & " WHERE ControleOrigem = " & byTblMovimentoNFE.Fields("Controle") & " AND DocumentoTipo = 'NF-e' AND Status NOT IN (1,3)")
                 End If
             Else
                 If byCancelar Then
@@ -1104,7 +1104,7 @@ Public Class AverbaATeM
         lsSQL = "SELECT AverbacaoProtocolo, Filial.AmbienteCTE, Filial.UF, TransportadoraAverbacao.DataTransmissao"
         lsSQL &= " FROM TransportadoraAverbacao "
         lsSQL &= " INNER JOIN CRP0001..Filial AS Filial ON Filial.Codigo = TransportadoraAverbacao.Filial"
-        lsSQL &= " WHERE ControleOrigem = " & byControleColeta
+        lsSQL &= " WHERE ControleOrigem = " & byControleColeta & " AND DocumentoTipo = 'OC'"
         tblTransportadoraAverbacao.Open(lsSQL, dbATeM)
         If Not tblTransportadoraAverbacao.EOF Then
             lsXml = "<retCancCTe xmlns=""http://www.portalfiscal.inf.br/cte"" versao=""1.04"">"

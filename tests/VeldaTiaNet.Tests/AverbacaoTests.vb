@@ -105,6 +105,7 @@ Public Class AverbacaoTests
         Documento("nfe.NFE", 883202, "xmlDistribuicaoCancelamento", "<procEventoNFe xmlns=""" & NsNFe & """ versao=""1.00""><evento><infEvento><chNFe>" & chNFe2 & "</chNFe><tpEvento>110111</tpEvento></infEvento></evento></procEventoNFe>")
         Linha(883101, 883001, "MDF-e", 883, chMDFe, 1)
         Linha(883102, 883202, "NF-e", 883, chNFe2, 3, cancelar:=1)
+        Linha(883103, 883201, "CT-e", 883, "", 2)
         Processa()
         Assert.Equal(3, CInt(Coluna(883101, "Status")))
         Dim nfe = Valor(db, "SELECT Controle AS v FROM TransportadoraAverbacao WHERE ControleOrigem = 883201 AND DocumentoTipo = 'NF-e' AND Filial = 883")
@@ -112,6 +113,7 @@ Public Class AverbacaoTests
         Assert.Equal(3, CInt(Coluna(nfe, "Status")))
         Assert.Equal("3200,10", Valor(db, "SELECT SeguroValorAverbado AS v FROM TransportadoraAverbacaoDadosSeguro WHERE ControleAverbacao = " & nfe))
         Assert.Equal(3, CInt(Coluna(883102, "StatusCancelar")))
+        Assert.Equal(2, CInt(Coluna(883103, "Status")))
         Assert.Contains(Pedidos(chNFe), Function(t) t.Contains("urn:ATMWebSvr#averbaNFe") AndAlso t.Contains("&lt;nfeProc"))
     End Sub
 
@@ -132,6 +134,7 @@ Public Class AverbacaoTests
             db.Execute(comando)
         Next
         Linha(884101, 884001, "OC", 884, "", 1)
+        db.Execute("INSERT INTO TransportadoraAverbacao (Controle, ControleOrigem, DocumentoTipo, Filial, Status, AverbacaoProtocolo) VALUES (884100, 884002, 'CT-e', 884, 3, 'PROTOCOLO-CTE884')")
         Linha(884102, 884002, "OC", 884, "", 3, cancelar:=1)
         db.Execute("UPDATE TransportadoraAverbacao SET DataTransmissao = '2024-05-02 15:00:00' WHERE Controle = 884102")
         Linha(884103, 884009, "OC", 884, "", 1)
@@ -144,7 +147,7 @@ Public Class AverbacaoTests
         Dim pedido = Pedidos("&lt;nCT&gt;88401&lt;/nCT&gt;").Last()
         Assert.Contains("&lt;dhEmi&gt;2024-05-02T14:30:00-03:00&lt;/dhEmi&gt;", pedido)
         Assert.Contains("&lt;toma04&gt;&lt;toma&gt;4&lt;/toma&gt;&lt;CNPJ&gt;33333333000133&lt;/CNPJ&gt;", pedido)
-        Assert.Contains(Pedidos("&lt;nProt&gt;PROTOCOLO-884002&lt;/nProt&gt;"), Function(t) t.Contains("&lt;retCancCTe"))
+        Assert.Contains("&lt;nProt&gt;PROTOCOLO-884002&lt;/nProt&gt;", Pedidos("&lt;retCancCTe").Last())
     End Sub
 
     <Fact>
